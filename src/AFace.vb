@@ -1,5 +1,12 @@
 <System.Runtime.InteropServices.ComVisible(False)> Public Structure AFace
     Private ElemAndFace As Integer
+    ''' <summary>
+    ''' The two sides of a flat element.
+    ''' </summary>
+    Public Enum FaceNumbering
+        Bottom = 5
+        Top = 6
+    End Enum
     Public Sub New(ByVal NewElemID As Integer, ByVal NewFaceID As Integer)
         ' Packs both ids into one Integer; FaceID must be 0 to 7, e.g. element 12, face 3 stores
         ' 99.

@@ -76,10 +76,10 @@ Friend Class AutoMesh
             If model.element(elem).Shape = ShapeType.LINE2 Then
                 With segment
                     .elemID = elem
-                    .Node1 = model.element(elem).Node(1)
+                    .Node1 = model.element(elem).Links(1)
                     .LocalNode1 = 1
                     .DomainInside = model.element(elem).ComponentId + 1
-                    .Node2 = model.element(elem).Node(2)
+                    .Node2 = model.element(elem).Links(2)
                     .NumberOfPoints = 2
                     .LocalNode2 = 2
                 End With
@@ -176,7 +176,7 @@ Friend Class AutoMesh
                         dx = dx + (DerivV(j1)) * model.element(segment.elemID).GetX(j1)
                         dy = dy - (DerivV(j1)) * model.element(segment.elemID).GetY(j1)
                     Next
-                    testX = (model.X(segment.Node1) + model.X(segment.Node2)) / 2
+                    testX = (model.XGlobal(segment.Node1) + model.XGlobal(segment.Node2)) / 2
                     testY = (model.YGlobal(segment.Node1) + model.YGlobal(segment.Node2)) / 2
                     ' (dy, dx) is the tangent turned 90 degrees counter-clockwise, so the test
                     ' point sits just to the left. The offset is 1/10000 of the tangent length. If
@@ -216,7 +216,7 @@ Friend Class AutoMesh
                     ' segment is tested, which is enough only while loops do not cross.
                     For SegmentCount3 = 1 To outerLoops.Count - 1
                         If SegmentCount3 <> segment.LoopID Then
-                            If PointInsideLoop(model, segments, SegmentCount3, model.X(segment.Node1), model.YGlobal(segment.Node1)) Then
+                            If PointInsideLoop(model, segments, SegmentCount3, model.XGlobal(segment.Node1), model.YGlobal(segment.Node1)) Then
                                 CurrentLoopDef.outerLoops.Add(SegmentCount3)
                             End If
                         End If
@@ -286,13 +286,13 @@ Friend Class AutoMesh
                 ' at pY once. It also drops horizontal segments, which keeps the divisor below
                 ' non-zero.
                 If (model.YGlobal(segment.Node1) > pY) And (model.YGlobal(segment.Node2) <= pY) Or (model.YGlobal(segment.Node2) > pY) And (model.YGlobal(segment.Node1) <= pY) Then
-                    If (model.X(segment.Node1) < pX) And (model.X(segment.Node2) < pX) Then
+                    If (model.XGlobal(segment.Node1) < pX) And (model.XGlobal(segment.Node2) < pX) Then
                         insideIntersections += 1
-                    ElseIf (model.X(segment.Node1) > pX) And (model.X(segment.Node2) > pX) Then
+                    ElseIf (model.XGlobal(segment.Node1) > pX) And (model.XGlobal(segment.Node2) > pX) Then
                         'No intersection
                     Else
                         Ycoord = ((pY - model.YGlobal(segment.Node1)) / (model.YGlobal(segment.Node2) - model.YGlobal(segment.Node1)))
-                        X = Ycoord * (model.X(segment.Node2) - model.X(segment.Node1)) + model.X(segment.Node1)
+                        X = Ycoord * (model.XGlobal(segment.Node2) - model.XGlobal(segment.Node1)) + model.XGlobal(segment.Node1)
                         If X < pX Then
                             insideIntersections += 1
                         Else
@@ -409,12 +409,12 @@ Friend Class AutoMesh
             Dim pointIDtoPointArrayID(Model.NNGESGlobal) As Integer
             For Each segment As Mesh2dSegment In segments
                 If segment.NumberOfPoints = 2 Then
-                    pointIDtoPointArrayID(Model.element(segment.elemID).Node(segment.LocalNode1)) = -1
-                    pointIDtoPointArrayID(Model.element(segment.elemID).Node(segment.LocalNode2)) = -1
+                    pointIDtoPointArrayID(Model.element(segment.elemID).Links(segment.LocalNode1)) = -1
+                    pointIDtoPointArrayID(Model.element(segment.elemID).Links(segment.LocalNode2)) = -1
                 Else
-                    pointIDtoPointArrayID(Model.element(segment.elemID).Node(segment.LocalNode1)) = -1
-                    pointIDtoPointArrayID(Model.element(segment.elemID).Node(segment.LocalNodeMid)) = -1
-                    pointIDtoPointArrayID(Model.element(segment.elemID).Node(segment.LocalNode2)) = -1
+                    pointIDtoPointArrayID(Model.element(segment.elemID).Links(segment.LocalNode1)) = -1
+                    pointIDtoPointArrayID(Model.element(segment.elemID).Links(segment.LocalNodeMid)) = -1
+                    pointIDtoPointArrayID(Model.element(segment.elemID).Links(segment.LocalNode2)) = -1
                 End If
             Next
             Dim points As New ArrayList
@@ -441,7 +441,7 @@ Friend Class AutoMesh
             Dim YNodeCoords As New List(Of Double)
             Dim NodeRefinements As New List(Of Double)
             For Each nodeID As Integer In points
-                XNodeCoords.Add(Model.X(nodeID))
+                XNodeCoords.Add(Model.XGlobal(nodeID))
                 YNodeCoords.Add(Model.YGlobal(nodeID))
                 If refinements.ContainsKey(nodeID) Then
                     NodeRefinements.Add((refinements(nodeID)))
@@ -453,13 +453,13 @@ Friend Class AutoMesh
             For SegmentCount = 0 To segments.Count - 1
                 Dim segment As Mesh2dSegment = CType(segments(SegmentCount), Mesh2dSegment)
                 If segment.NumberOfPoints = 2 Then
-                    segment.Point1 = pointIDtoPointArrayID(Model.element(segment.elemID).Node(segment.LocalNode1))
-                    segment.Point2 = pointIDtoPointArrayID(Model.element(segment.elemID).Node(segment.LocalNode2))
+                    segment.Point1 = pointIDtoPointArrayID(Model.element(segment.elemID).Links(segment.LocalNode1))
+                    segment.Point2 = pointIDtoPointArrayID(Model.element(segment.elemID).Links(segment.LocalNode2))
                 Else
 
-                    segment.Point1 = pointIDtoPointArrayID(Model.element(segment.elemID).Node(segment.LocalNode1))
-                    segment.Point2 = pointIDtoPointArrayID(Model.element(segment.elemID).Node(segment.LocalNodeMid))
-                    segment.Point3 = pointIDtoPointArrayID(Model.element(segment.elemID).Node(segment.LocalNode2))
+                    segment.Point1 = pointIDtoPointArrayID(Model.element(segment.elemID).Links(segment.LocalNode1))
+                    segment.Point2 = pointIDtoPointArrayID(Model.element(segment.elemID).Links(segment.LocalNodeMid))
+                    segment.Point3 = pointIDtoPointArrayID(Model.element(segment.elemID).Links(segment.LocalNode2))
                 End If
                 segments(SegmentCount) = CType(segment, Mesh2dSegment)
             Next
@@ -468,9 +468,9 @@ Friend Class AutoMesh
             Model.AddElement(ShapeType.SPLINE3, {1, 1, 1})
             For Each seg2 As Mesh2dSegment In segments
                 If seg2.NumberOfPoints = 3 Then
-                    Model.ElementNode(Model.NEGESGlobal, 1) = Model.element(seg2.elemID).Node(seg2.LocalNode1)
-                    Model.ElementNode(Model.NEGESGlobal, 2) = Model.element(seg2.elemID).Node(seg2.LocalNodeMid)
-                    Model.ElementNode(Model.NEGESGlobal, 3) = Model.element(seg2.elemID).Node(seg2.LocalNode2)
+                    Model.ElementNode(Model.NEGESGlobal, 1) = Model.element(seg2.elemID).Links(seg2.LocalNode1)
+                    Model.ElementNode(Model.NEGESGlobal, 2) = Model.element(seg2.elemID).Links(seg2.LocalNodeMid)
+                    Model.ElementNode(Model.NEGESGlobal, 3) = Model.element(seg2.elemID).Links(seg2.LocalNode2)
                     Dim xIntersect, yIntersect As Double
                     FindIntersectionPoint(Model.element(Model.NEGESGlobal), xIntersect, yIntersect)
                     ' The middle point of a 3-point segment is written as the crossing of the end
@@ -770,13 +770,13 @@ Friend Class AutoMesh
         Dim originalNodeCount As Integer = Model.NNGESGlobal
         ' Every node is copied, so the copied elements' node IDs stay valid in innerGeo.
         For i = 1 To originalNodeCount
-            innerGeo.AddNode(Model.X(i), Model.YGlobal(i), Model.ZGlobal(i))
+            innerGeo.AddNode(Model.XGlobal(i), Model.YGlobal(i), Model.ZGlobal(i))
         Next
         ' Slots 0 to 19 hold up to 20 node IDs for one element.
         Dim originalNodeIDs(19) As Integer
         For Each elem As Integer In originalElements
             For j = 1 To Model.element(elem).EType
-                originalNodeIDs(j - 1) = Model.element(elem).Node(j)
+                originalNodeIDs(j - 1) = Model.element(elem).Links(j)
             Next
             innerGeo.AddElement(Model.element(elem).Shape, originalNodeIDs)
         Next

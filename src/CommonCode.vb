@@ -24,7 +24,9 @@ Module CommonCode
             MsgBox("An error has occured in LISA:" & vbCrLf & e.Message & vbCrLf & vbCrLf & Left(e.StackTrace, InStr(e.StackTrace, ")")))
         End Sub
     End Class
-    Public Declare Ansi Function AttachConsole Lib "kernel32.dll" (ByVal dwProcessId As Int32) As Boolean
+    Public Function AttachConsole(ByVal dwProcessId As Int32) As Boolean
+        Return LSolverB.Kernel32.AttachConsole(dwProcessId)
+    End Function
 
     ''' <summary>
     ''' With two or more arguments this runs a console batch. Argument 0 is a file pattern matched
@@ -694,8 +696,8 @@ Module CommonCode
             End Set
         End Property
 
-        <DllImport("LSolverB.dll", CallingConvention:=CallingConvention.Cdecl)>
         Public Shared Sub matrixmatrix(ByRef transa As Integer, ByRef transb As Integer, ByRef m As Integer, ByRef n As Integer, ByRef k As Integer, ByRef alpha As Double, <[In]()> a As Double(), <[In]()> b As Double(), <[In](), Out()> c As Double())
+            LSolverB.NativeSolver.matrixmatrix(transa, transb, m, n, k, alpha, a, b, c)
         End Sub
         'a is mxk, or kxm, b is kxn or nxk.  transa is no if a is mxk. transb is no if b is kxn
         'c = alpha*op(a)*op(b), 
@@ -716,8 +718,8 @@ Module CommonCode
             matrixmatrix(trl, trr, mr, mc, ic, factor, left.Matrix1D, right.Matrix1D, Me.Matrix1D)
         End Sub
 
-        <DllImport("LSolverB.dll", CallingConvention:=CallingConvention.Cdecl)>
         Public Shared Sub SolveGeneralLinear(ByRef n As Integer, <[In]()> a As Double(), <[In]()> rhs As Double(), <Out()> solution As Double(), ByRef error1 As Integer)
+            LSolverB.NativeSolver.SolveGeneralLinear(n, a, rhs, solution, error1)
         End Sub
 
         ''' <summary>

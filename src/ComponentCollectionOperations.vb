@@ -220,7 +220,7 @@ Class ComponentCollection
             ' Node ids are 1-based. The loop stops at the first negative value, so the error is
             ' reported once.
             For i As Integer = 1 To model.NNGESGlobal
-                If model.Node(i, False) < 0 Then
+                If model.XGlobal(i, False) < 0 Then
                     outlineNode.ReportError("One or more nodes has a negative X coordinate (radius)", ErrorType.Fatal)
                     Exit For
                 End If
@@ -366,10 +366,10 @@ Class ComponentCollection
                     Writer.WriteAttributeString("shape", ElementWrapper.ShapeName(e.Shape))
 
                     Dim nodestring As String
-                    nodestring = CStr(e.Node(1))
+                    nodestring = CStr(e.Links(1))
                     ' EType gives the node count, and nodes are space separated, e.g. "4 5 9".
                     For k As Integer = 2 To e.EType
-                        nodestring = nodestring & " " & CStr(e.Node(k))
+                        nodestring = nodestring & " " & CStr(e.Links(k))
                     Next
 
                     Writer.WriteAttributeString("nodes", nodestring)

@@ -13,6 +13,16 @@ Module Direct3D
             ' texture coordinates: (3 + 3 + 1 + 2) * 4 = 36.
             Return 36
         End Function
+        ''' <summary>
+        ''' Offsets follow the fields: position 0, normal 12, colour 24, texture coordinates 28.
+        ''' </summary>
+        Public Shared Function VertexElements() As VertexElement()
+            Return New VertexElement() { _
+                New VertexElement(0, 0, VertexElementFormat.Vector3, VertexElementMethod.Default, VertexElementUsage.Position, 0), _
+                New VertexElement(0, 12, VertexElementFormat.Vector3, VertexElementMethod.Default, VertexElementUsage.Normal, 0), _
+                New VertexElement(0, 24, VertexElementFormat.Color, VertexElementMethod.Default, VertexElementUsage.Color, 0), _
+                New VertexElement(0, 28, VertexElementFormat.Vector2, VertexElementMethod.Default, VertexElementUsage.TextureCoordinate, 0)}
+        End Function
     End Structure
     Public Structure VertexPositionNormalColor
         Public position As Vector3
@@ -20,6 +30,12 @@ Module Direct3D
         Public color As Color
         Public Shared Function SizeInBytes() As Integer
             Return 28 '(3+3+1)*4
+        End Function
+        Public Shared Function VertexElements() As VertexElement()
+            Return New VertexElement() { _
+                New VertexElement(0, 0, VertexElementFormat.Vector3, VertexElementMethod.Default, VertexElementUsage.Position, 0), _
+                New VertexElement(0, 12, VertexElementFormat.Vector3, VertexElementMethod.Default, VertexElementUsage.Normal, 0), _
+                New VertexElement(0, 24, VertexElementFormat.Color, VertexElementMethod.Default, VertexElementUsage.Color, 0)}
         End Function
     End Structure
 

@@ -50,6 +50,15 @@ Friend Class ElementImplementation
         End Set
     End Property
 
+    Default Public Property Item(ByVal LocalNode As Integer) As Integer
+        Get
+            Return _Links(LocalNode)
+        End Get
+        Set(ByVal Value As Integer)
+            _Links(LocalNode) = Value
+        End Set
+    End Property
+
     Public ReadOnly Property Links() As Integer()
         Get
             ' Returns a copy, so edits to the array do not reach the element.

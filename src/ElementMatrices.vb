@@ -616,10 +616,10 @@ Partial Class ElementMatrices
                 ' = 4, LAMB = 5 and length 3 give 3·5/3 = 5.
                 REQU = (A + A2) / 2.0# * LAMB / FI
             End If
-            Conductance1DofLine(1, 1) = REQU
-            Conductance1DofLine(1, 2) = -REQU
-            Conductance1DofLine(2, 1) = -REQU
-            Conductance1DofLine(2, 2) = REQU
+            Conductance1DofLine.ValueByIndex(1, 1) = REQU
+            Conductance1DofLine.ValueByIndex(1, 2) = -REQU
+            Conductance1DofLine.ValueByIndex(2, 1) = -REQU
+            Conductance1DofLine.ValueByIndex(2, 2) = REQU
         Else
             'for a quadratic 1dof line element
             If Extensive Then
@@ -634,15 +634,15 @@ Partial Class ElementMatrices
             End If
             ' Standard quadratic line matrix divided by 3, with each row summing to zero. A
             ' uniform potential therefore gives no flux.
-            Conductance1DofLine(1, 1) = REQU / 3.0# * 7.0#
-            Conductance1DofLine(1, 2) = REQU / 3.0# * -8.0#
-            Conductance1DofLine(1, 3) = REQU / 3.0# * 1.0#
-            Conductance1DofLine(2, 1) = REQU / 3.0# * -8.0#
-            Conductance1DofLine(2, 2) = REQU / 3.0# * 16.0#
-            Conductance1DofLine(2, 3) = REQU / 3.0# * -8.0#
-            Conductance1DofLine(3, 1) = REQU / 3.0# * 1.0#
-            Conductance1DofLine(3, 2) = REQU / 3.0# * -8.0#
-            Conductance1DofLine(3, 3) = REQU / 3.0# * 7.0#
+            Conductance1DofLine.ValueByIndex(1, 1) = REQU / 3.0# * 7.0#
+            Conductance1DofLine.ValueByIndex(1, 2) = REQU / 3.0# * -8.0#
+            Conductance1DofLine.ValueByIndex(1, 3) = REQU / 3.0# * 1.0#
+            Conductance1DofLine.ValueByIndex(2, 1) = REQU / 3.0# * -8.0#
+            Conductance1DofLine.ValueByIndex(2, 2) = REQU / 3.0# * 16.0#
+            Conductance1DofLine.ValueByIndex(2, 3) = REQU / 3.0# * -8.0#
+            Conductance1DofLine.ValueByIndex(3, 1) = REQU / 3.0# * 1.0#
+            Conductance1DofLine.ValueByIndex(3, 2) = REQU / 3.0# * -8.0#
+            Conductance1DofLine.ValueByIndex(3, 3) = REQU / 3.0# * 7.0#
         End If
     End Function
 

@@ -30,13 +30,13 @@ Friend Class ElementSelection
     ''' Does nothing when oldElemID is not in the selection, so a renumbering never adds an element
     ''' that was not already selected.
     ''' </summary>
-    Public Sub ChangeEID(ByVal oldElemID As Integer, ByVal newElemID As Integer)
+    Public Sub ChangeEID(ByVal oldElemID As Integer, ByVal newElemID As Integer) Implements INamedSelection.ChangeEID
         If Elements.Remove(oldElemID) Then
             Elements.Add(newElemID, Nothing)
         End If
     End Sub
 
-    Public Function GetEnumerator() As System.Collections.IEnumerator
+    Public Function GetEnumerator() As System.Collections.IEnumerator Implements INamedSelection.GetEnumerator
         Return Elements.Keys.GetEnumerator()
     End Function
 
@@ -320,7 +320,7 @@ Friend Class ElementSelection
         For Each elementID As Integer In Elements.Keys
             ' EType is used as the node count, and node positions in Nd start at 1.
             For eNode As Integer = 1 To model.element(elementID).EType
-                theNodeSelection.Add(model.element(elementID).Nd(eNode))
+                theNodeSelection.Add(model.element(elementID).Links(eNode))
             Next
         Next
         Return theNodeSelection
@@ -349,7 +349,7 @@ Friend Class ElementSelection
         Return theFaceSelection
     End Function
 
-    Public Function ToElementSelection(ByVal model As ModelData) As Lisa8.ElementSelection
+    Public Function ToElementSelection(ByVal model As ModelData) As Lisa8.ElementSelection Implements INamedSelection.ToElementSelection
         ' Zero offsets keep the same IDs. This call also replaces the copy that CopyOfMe returns.
         Return CType(Me.DeepCopy(0, 0), ElementSelection)
     End Function

@@ -44,7 +44,13 @@ Friend Class ElementWrapper
     ''' <summary>
     ''' LocalNode runs from 1 to EType; the value is what the model's coordinate lookups take.
     ''' </summary>
-    Default Public ReadOnly Property Links(LocalNode As Integer) As Integer
+    Public ReadOnly Property Links(LocalNode As Integer) As Integer
+        Get
+            Return actualElement(LocalNode)
+        End Get
+    End Property
+
+    Default Public ReadOnly Property Item(LocalNode As Integer) As Integer
         Get
             Return actualElement(LocalNode)
         End Get
@@ -80,7 +86,7 @@ Friend Class ElementWrapper
     End Function
 
     Function ElementColor() As System.Drawing.Color
-        Return model.Components.Color(ComponentId)
+        Return model.Components.ElementColor(ComponentId)
     End Function
 
 #End Region
@@ -245,7 +251,7 @@ Friend Class ElementWrapper
     ''' LocalNode is 1-based and goes through the element's links to the model node.
     ''' </summary>
     Function GetX(LocalNode As Integer) As Double
-        Return model.XCoord(actualElement(LocalNode), False)
+        Return model.XGlobal(actualElement(LocalNode), False)
     End Function
 
     Function GetY(LocalNode As Integer) As Double
@@ -3269,6 +3275,13 @@ Friend Class ElementWrapper
     End Sub
 
     ''' <summary>
+    ''' The planar form: same as above with no NT, which planar shapes never write.
+    ''' </summary>
+    Sub ShapeFunctionDerivatives(ByVal R As Double, ByVal S As Double, ByVal T As Double, ByRef NR() As Double, ByRef NS() As Double)
+        ShapeFunctionDerivatives(R, S, T, NR, NS, Nothing)
+    End Sub
+
+    ''' <summary>
     ''' Fills N(1..EType) with the shape function values at (R, S, T); N(0) is not filled and the
     ''' array needs EType + 1 entries. Coordinates use the same ranges as ShapeFunctionDerivatives.
     ''' PYR5 and PYR13 divide by 1 - T and have no branch for the apex T = 1.
@@ -4130,7 +4143,7 @@ Friend Class ElementWrapper
                 ElementMatrices.RobinBoundaryGeneral(Me, faceId, c, xAve * 2 * Math.PI, 0, 0, 0, 0, 0, 0, True, area)
             Else
                 ' Plane edges use the material's FirstGeometric property as the factor.
-                ElementMatrices.RobinBoundaryGeneral(Me, faceId, c, Material.Props(MaterialProp.FirstGeometric), 0, 0, 0, 0, 0, 0, model.Is2D, area)
+                ElementMatrices.RobinBoundaryGeneral(Me, faceId, c, Material.Prop(MaterialProp.FirstGeometric), 0, 0, 0, 0, 0, 0, model.Is2D, area)
             End If
         Else
             ' Volume faces and the whole faces of flat elements pass no factor.
@@ -4148,7 +4161,7 @@ Friend Class ElementWrapper
     ''' the function falls through and returns 0.
     ''' </summary>
     Function RenderedThickness() As Double
-        If model.DisplayInfo.ThickShells And model.DisplayInfo.HiddenLine Then Return Material.Props(MaterialProp.FirstGeometric)
+        If model.DisplayInfo.ThickShells And model.DisplayInfo.HiddenLine Then Return Material.Prop(MaterialProp.FirstGeometric)
     End Function
 
 #End Region

@@ -85,24 +85,24 @@ Public Class EquationsEigenvalue
     ''' Scalars are passed ByRef, so the native side receives pointers. Output arrays must be
     ''' allocated by the caller at the size the routine fills.
     ''' </summary>
-    <DllImport("LSolverB.dll", EntryPoint:="SolveLAPACKReal", CallingConvention:=CallingConvention.Cdecl)> _
     Public Shared Sub SolveLAPACKReal(ByRef n As Integer, <[In]()> ByVal ap() As Double, <[In]()> ByVal bp() As Double, ByRef il As Integer, ByRef iu As Integer, <Out()> ByVal w() As Double, <Out()> ByVal z() As Double, ByRef info As Integer)
+        LSolverB.NativeSolver.SolveLAPACKReal(n, ap, bp, il, iu, w, z, info)
     End Sub
 
-    <DllImport("LSolverB.dll", EntryPoint:="LISAeigencomplex", CallingConvention:=CallingConvention.Cdecl)> _
     Public Shared Sub LISAeigencomplex(ByRef n As Integer, <[In]()> ByVal ap() As MKL_Complex16, <[In]()> ByVal bp() As MKL_Complex16, ByRef il As Integer, ByRef iu As Integer, <Out()> ByVal w() As Double, <Out()> ByVal z() As MKL_Complex16, ByRef info As Integer)
+        LSolverB.NativeSolver.LISAeigencomplex(n, ap, bp, il, iu, w, z, info)
     End Sub
 
-    <DllImport("LSolverB.dll", EntryPoint:="SolveARPACKReal", CallingConvention:=CallingConvention.Cdecl)> _
     Public Shared Sub SolveARPACKReal(ByRef NumEValues As Integer, ByRef n As Integer, <[In]()> ByVal massVal() As Double, <[In]()> ByVal massi() As Integer, <[In]()> ByVal massj() As Integer, <[In]()> ByVal stiffVal() As Double, <[In]()> ByVal stiffi() As Integer, <[In]()> ByVal stiffj() As Integer, ByRef info As Integer, ByRef dsserrorcode As Integer, ByRef ncv As Integer, ByRef sigma As Double, <Out()> ByVal EValues() As Double, <Out()> ByVal EVectors() As Double)
+        LSolverB.NativeSolver.SolveARPACKReal(NumEValues, n, massVal, massi, massj, stiffVal, stiffi, stiffj, info, dsserrorcode, ncv, sigma, EValues, EVectors)
     End Sub
 
-    <DllImport("LSolverB.dll", EntryPoint:="SolveARPACKRealBuckling", CallingConvention:=CallingConvention.Cdecl)> _
     Public Shared Sub SolveARPACKRealBuckling(ByRef NumEValues As Integer, ByRef n As Integer, <[In]()> ByVal massVal() As Double, <[In]()> ByVal massi() As Integer, <[In]()> ByVal massj() As Integer, <[In]()> ByVal stiffVal() As Double, <[In]()> ByVal stiffi() As Integer, <[In]()> ByVal stiffj() As Integer, ByRef info As Integer, ByRef dsserrorcode As Integer, ByRef ncv As Integer, ByRef sigma As Double, <Out()> ByVal EValues() As Double, <Out()> ByVal EVectors() As Double)
+        LSolverB.NativeSolver.SolveARPACKRealBuckling(NumEValues, n, massVal, massi, massj, stiffVal, stiffi, stiffj, info, dsserrorcode, ncv, sigma, EValues, EVectors)
     End Sub
 
-    <DllImport("LSolverB.dll", EntryPoint:="SolveARPACKComplex", CallingConvention:=CallingConvention.Cdecl)> _
     Public Shared Sub SolveARPACKComplex(ByRef NumEValues As Integer, ByRef n As Integer, <[In]()> ByVal massVal() As MKL_Complex16, <[In]()> ByVal massi() As Integer, <[In]()> ByVal massj() As Integer, <[In]()> ByVal stiffVal() As MKL_Complex16, <[In]()> ByVal stiffi() As Integer, <[In]()> ByVal stiffj() As Integer, ByRef info As Integer, ByRef dsserrorcode As Integer, ByRef ncv As Integer, ByRef sigma As MKL_Complex16, <Out()> ByVal EValues() As Double, <Out()> ByVal EVectors() As MKL_Complex16)
+        LSolverB.NativeSolver.SolveARPACKComplex(NumEValues, n, massVal, massi, massj, stiffVal, stiffi, stiffj, info, dsserrorcode, ncv, sigma.real, EValues, EVectors)
     End Sub
 
 

@@ -30,8 +30,8 @@ Public Class EquationsKuEqualsF
     '---------------------------------------------------------------------
     ' Native solver
     '---------------------------------------------------------------------
-    <DllImport("LSolverB.dll", EntryPoint:="LISApardiso", CallingConvention:=CallingConvention.Cdecl)>
     Public Shared Sub LISApardiso(ByRef n As Integer, <[In]()> ByVal a() As Double, <[In]()> ByVal ia() As Integer, <[In]()> ByVal ja() As Integer, ByRef nrhs As Integer, <[In]()> ByVal b(,) As Double, <Out()> ByVal x(,) As Double, ByRef error1 As Integer)
+        LSolverB.NativeSolver.LISApardiso(n, a, ia, ja, nrhs, b, x, error1)
     End Sub
 
     '---------------------------------------------------------------------

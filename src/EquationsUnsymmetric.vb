@@ -217,7 +217,7 @@ Public Class EquationsUnsymmetric
 
         OOC_MaxCoreSize = 1000
 
-        MKL_PARDISO_OOC_PATH = TempFolder() & "LISA_Solver_OOC"
+        MKL_PARDISO_OOC_PATH = TempFolder & "LISA_Solver_OOC"
         System.Environment.SetEnvironmentVariable("MKL_PARDISO_OOC_PATH", MKL_PARDISO_OOC_PATH)
 
         Do
@@ -254,19 +254,16 @@ Public Class EquationsUnsymmetric
 
     End Function
 
-    <System.Runtime.InteropServices.DllImport("LSolverB.dll", EntryPoint:="SolveGeneralLinear", _
-  CallingConvention:=System.Runtime.InteropServices.CallingConvention.Cdecl)> _
     Public Shared Sub SolveGeneralLinear( _
   ByRef n As Integer, _
   <System.Runtime.InteropServices.In()> ByVal a() As Double, _
   <System.Runtime.InteropServices.In()> ByVal rhs() As Double, _
   <System.Runtime.InteropServices.Out()> ByVal solution() As Double, _
   ByRef error1 As Integer)
+        LSolverB.NativeSolver.SolveGeneralLinear(n, a, rhs, solution, error1)
     End Sub
     'not yet used
 
-    <System.Runtime.InteropServices.DllImport("LSolverB.dll", EntryPoint:="LISApardisoUnsym", _
-  CallingConvention:=System.Runtime.InteropServices.CallingConvention.Cdecl)> _
    Public Shared Sub LISApardisoUnsym( _
  ByRef n As Integer, _
  <System.Runtime.InteropServices.In()> ByVal a() As Double, _
@@ -276,6 +273,7 @@ Public Class EquationsUnsymmetric
  <System.Runtime.InteropServices.Out()> ByVal x() As Double, _
 ByRef error1 As Integer, _
 ByRef refinesteps As Integer)
+        LSolverB.NativeSolver.LISApardisoUnsym(n, a, ia, ja, b, x, error1, refinesteps)
     End Sub
     'From Intels web site
 

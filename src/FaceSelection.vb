@@ -34,7 +34,7 @@ Class FaceSelection
     ''' Only face IDs 1 to 6 are checked. If the new element already has one of the moved face IDs
     ''' in the set, Dictionary.Add throws.
     ''' </summary>
-    Public Sub ChangeEID(ByVal oldElemID As Integer, ByVal newElemID As Integer)
+    Public Sub ChangeEID(ByVal oldElemID As Integer, ByVal newElemID As Integer) Implements INamedSelection.ChangeEID
         For face = 1 To 6
             If ElementFaces.Remove(New AFace(oldElemID, face)) Then
                 ElementFaces.Add(New AFace(newElemID, face), 0)
@@ -42,7 +42,7 @@ Class FaceSelection
         Next
     End Sub
 
-    Private Property NamedSelection_Contains(ByVal nodeID As Integer) As Boolean Implements INamedSelection.Contains
+    Private Property NamedSelection_Contains(ByVal nodeID As Integer) As Boolean Implements INamedSelection.ContainsNode
         Get
             Return False
         End Get
@@ -55,7 +55,7 @@ Class FaceSelection
     ''' Setting either value is idempotent. The dictionary values are never read, so ElementFaces
     ''' acts as a set.
     ''' </summary>
-    Property ContainsFace(ByVal theFace As AFace) As Boolean
+    Property ContainsFace(ByVal theFace As AFace) As Boolean Implements INamedSelection.ContainsFace
         Get
             Return ElementFaces.ContainsKey(theFace)
         End Get
@@ -70,7 +70,7 @@ Class FaceSelection
         End Set
     End Property
 
-    Property ContainsElement(ByVal elemID As Integer) As Boolean
+    Property ContainsElement(ByVal elemID As Integer) As Boolean Implements INamedSelection.ContainsElement
         Get
             Return False
         End Get
@@ -85,7 +85,7 @@ Class FaceSelection
     End Property
 
 #Region "IEnumerable implementation"
-    Public Function GetEnumerator() As System.Collections.IEnumerator
+    Public Function GetEnumerator() As System.Collections.IEnumerator Implements INamedSelection.GetEnumerator
         Dim FaceEnumerator As System.Collections.IEnumerator = Me.ElementFaces.Keys.GetEnumerator
         Return FaceEnumerator
     End Function
@@ -153,7 +153,7 @@ Class FaceSelection
         End If
     End Function
 
-    Sub Render(ByVal xnaDevice As Microsoft.Xna.Framework.Graphics.GraphicsDevice, ByRef effect As Microsoft.Xna.Framework.Graphics.BasicEffect, ByVal model As ModelData, ByVal editingStyle As Boolean)
+    Sub Render(ByVal xnaDevice As Microsoft.Xna.Framework.Graphics.GraphicsDevice, ByRef effect As Microsoft.Xna.Framework.Graphics.BasicEffect, ByVal model As ModelData, ByVal editingStyle As Boolean) Implements INamedSelection.Render
         ' Clockwise culling applies only to this draw. Resetting it to None afterwards keeps other
         ' drawing unculled.
         xnaDevice.RenderState.CullMode = Microsoft.Xna.Framework.Graphics.CullMode.CullClockwiseFace
@@ -164,7 +164,7 @@ Class FaceSelection
 #End Region
 
 #Region "Picking functions"
-    Function ClickOnPoint(ByVal model As ModelData, ByVal X As Single, ByVal Y As Single) As String
+    Function ClickOnPoint(ByVal model As ModelData, ByVal X As Single, ByVal Y As Single) As String Implements INamedSelection.ClickOnPoint
         Dim returnString As String
         Dim SelectedAFace As AFace
         ' Pick a face in the xy plane at the current level
@@ -184,7 +184,7 @@ Class FaceSelection
     ''' If the clicked face is already selected, the whole set is kept so the menu acts on it.
     ''' Otherwise the set becomes just that face. Clicking empty space clears the set.
     ''' </summary>
-    Public Sub PickByPointForContextMenu(ByVal model As ModelData, ByVal X As Single, ByVal Y As Single)
+    Public Sub PickByPointForContextMenu(ByVal model As ModelData, ByVal X As Single, ByVal Y As Single) Implements INamedSelection.PickByPointForContextMenu
         Dim SelectedAFace As AFace
         ' Pick a face in the xy plane at the current level
         SelectedAFace = model.PickFaceByPoint(X, Y)
@@ -199,14 +199,14 @@ Class FaceSelection
     End Sub
 
     Sub PickByRectangle(ByVal model As ModelData, ByVal display As ViewSettings, ByVal X1 As Single, ByVal Y1 As Single,
-                        ByVal X2 As Single, ByVal Y2 As Single)
+                        ByVal X2 As Single, ByVal Y2 As Single) Implements INamedSelection.PickByRectangle
         ' Faces are toggled, not added, so dragging over selected faces deselects them.
         For Each aFace In model.PickFacesByShape(X1, Y1, X2, Y2, False)
             ContainsFace(aFace) = Not ContainsFace(aFace)
         Next
     End Sub
 
-    Sub PickByCircle(ByVal model As ModelData, ByVal display As ViewSettings, ByVal X As Single, ByVal Y As Single, ByVal radius As Single)
+    Sub PickByCircle(ByVal model As ModelData, ByVal display As ViewSettings, ByVal X As Single, ByVal Y As Single, ByVal radius As Single) Implements INamedSelection.PickByCircle
         ' This uses the same picker as the rectangle, called with the centre, the radius, 0 and
         ' True.
         For Each aFace In model.PickFacesByShape(X, Y, radius, 0, True)
@@ -214,7 +214,7 @@ Class FaceSelection
         Next
     End Sub
 
-    Public Function ContextMenu(ByVal model As ModelData) As ContextMenuStrip
+    Public Function ContextMenu(ByVal model As ModelData) As ContextMenuStrip Implements INamedSelection.ContextMenu
         ' An empty selection gives no menu, and callers receive Nothing.
         If ElementFaces.Count > 0 Then
             ContextMenu = New ContextMenuStrip
@@ -240,22 +240,22 @@ Class FaceSelection
 #End Region
 
 #Region "Operations"
-    Public Sub Clear()
+    Public Sub Clear() Implements INamedSelection.Clear
         ElementFaces.Clear()
     End Sub
-    Public Sub Add(ByVal newItem As Object)
+    Public Sub Add(ByVal newItem As Object) Implements INamedSelection.Add
         ' Assigning through the indexer overwrites a duplicate instead of throwing. DirectCast
         ' throws if newItem is not an AFace.
         ElementFaces(DirectCast(newItem, AFace)) = Nothing
     End Sub
-    Public Sub Remove(ByVal item As Object)
+    Public Sub Remove(ByVal item As Object) Implements INamedSelection.Remove
         ' Removing a face that is not in the set does nothing.
         ElementFaces.Remove(DirectCast(item, AFace))
     End Sub
 #End Region
 
 #Region "Reading and writing"
-    Sub WriteLimlFile(ByRef Writer As System.Xml.XmlWriter)
+    Sub WriteLimlFile(ByRef Writer As System.Xml.XmlWriter) Implements INamedSelection.WriteLimlFile
         Writer.WriteStartElement("faceselection")
         Writer.WriteAttributeString("name", Me.Name)
         ' The geometry link is written only when it is positive. ManagerTreeNode treats any
@@ -277,7 +277,7 @@ Class FaceSelection
     ''' The name is not read here. Faces are added to any already present, and the cursor returns to
     ''' the faceselection element after reading the face children.
     ''' </summary>
-    Sub ReadLimlFile(ByVal xpiter As System.Xml.XPath.XPathNodeIterator)
+    Sub ReadLimlFile(ByVal xpiter As System.Xml.XPath.XPathNodeIterator) Implements INamedSelection.ReadLimlFile
         LinkedGeomId = valint(xpiter.Current.GetAttribute("geomid", ""))
         LinkedSurfaceId = valint(xpiter.Current.GetAttribute("geomsurfaceid", ""))
         If xpiter.Current.MoveToChild("face", "") Then
@@ -309,7 +309,7 @@ Class FaceSelection
 #End Region
 
 #Region "Conversions"
-    Function ToNodeSelection(ByVal model As ModelData) As NodeSelection
+    Function ToNodeSelection(ByVal model As ModelData) As NodeSelection Implements INamedSelection.ToNodeSelection
         Dim returnSelection As New NodeSelection
         Dim Element As ElementWrapper
         For Each aFace In ElementFaces.Keys
@@ -322,10 +322,10 @@ Class FaceSelection
         Next
         Return returnSelection
     End Function
-    Function ToFaceSelection(ByVal model As ModelData) As FaceSelection
+    Function ToFaceSelection(ByVal model As ModelData) As FaceSelection Implements INamedSelection.ToFaceSelection
         ToFaceSelection = DeepCopy(0, 0)
     End Function
-    Function ToElementSelection(ByVal model As ModelData) As ElementSelection
+    Function ToElementSelection(ByVal model As ModelData) As ElementSelection Implements INamedSelection.ToElementSelection
         Dim returnSelection As New ElementSelection
         For Each aFace In ElementFaces.Keys
             ' An element with several selected faces is added once for each of those faces.
@@ -334,7 +334,7 @@ Class FaceSelection
         Return (returnSelection)
     End Function
 
-    Sub Invert(ByVal model As ModelData)
+    Sub Invert(ByVal model As ModelData) Implements INamedSelection.Invert
         ' Keeps a snapshot of the current faces, because Clear empties ElementFaces before the new
         ' set is built.
         Dim existingFaces As New Dictionary(Of AFace, Integer)
@@ -359,7 +359,7 @@ Class FaceSelection
     ''' ElementFaces while its Keys are being enumerated would throw InvalidOperationException. Only
     ''' face 5 of flat elements is used, and only neighbours on other elements are taken.
     ''' </summary>
-    Sub CopyFaceSelectionsFromPlaneToVolume(ByVal Model As ModelData)
+    Sub CopyFaceSelectionsFromPlaneToVolume(ByVal Model As ModelData) Implements INamedSelection.CopyFaceSelectionsFromPlaneToVolume
         Dim elfaces(20) As Integer
         Dim newsurface As New List(Of AFace)
         Dim lastElement As ElementWrapper

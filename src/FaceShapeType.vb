@@ -3,6 +3,7 @@
 ''' mapping, not a cast.
 ''' </summary>
 Friend Enum FaceShapeType
+    Empty = 0
     Point = 1
     Line2
     Line3

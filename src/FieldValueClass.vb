@@ -35,7 +35,7 @@ Class FieldValueClass
     Default Property NodeValue(ByVal NodeID As Integer) As Double
         Get
             If Not NodeValues Is Nothing Then
-                Return NodeValues.Item(NodeID)
+                Return NodeValues.Value(NodeID)
             Else
                 ' This fixed large number is the "no value" marker. The averaging and the
                 ' tables treat it as absent, so keep it identical everywhere.
@@ -48,13 +48,13 @@ Class FieldValueClass
             If NodeValues Is Nothing Then
                 NodeValues = New NodeFieldValue()
             End If
-            NodeValues.Item(NodeID) = value
+            NodeValues.Value(NodeID) = value
         End Set
     End Property
     Public Property ElementValue(ByVal elemID As Integer, ByVal localNode As Integer) As Double
         Get
             If Not ElementValues Is Nothing Then
-                Return ElementValues.Item(elemID, localNode)
+                Return ElementValues.Value(elemID, localNode)
             Else
                 Return 1.0633823966279327E+37
             End If
@@ -63,13 +63,13 @@ Class FieldValueClass
             If ElementValues Is Nothing Then
                 ElementValues = New ElementFieldValue()
             End If
-            ElementValues.Item(elemID, localNode) = value
+            ElementValues.Value(elemID, localNode) = value
         End Set
     End Property
     Public Property GaussPointValue(ByVal elemID As Integer, ByVal gpNo As Integer) As Double
         Get
             If Not GaussPointValues Is Nothing Then
-                Return GaussPointValues.Item(elemID, gpNo)
+                Return GaussPointValues.Value(elemID, gpNo)
             Else
                 Return 1.0633823966279327E+37
             End If
@@ -78,7 +78,7 @@ Class FieldValueClass
             If GaussPointValues Is Nothing Then
                 GaussPointValues = New GaussPointFieldValue()
             End If
-            GaussPointValues.Item(elemID, gpNo) = value
+            GaussPointValues.Value(elemID, gpNo) = value
         End Set
     End Property
     Private _ActiveThing As Integer = 0
@@ -143,7 +143,7 @@ Class FieldValueClass
                 ' does not pull the nodal average down. Nodes with no contributions keep
                 ' whatever node value they already had.
                 If Me.ElementValue(iElem, ilNode) <> 1.0633823966279327E+37 Then
-                    avStress(model.Element(iElem).Node(ilNode)).Add(Me.ElementValue(iElem, ilNode))
+                    avStress(model.Element(iElem).Links(ilNode)).Add(Me.ElementValue(iElem, ilNode))
                 End If
             Next
         Next
@@ -170,11 +170,11 @@ Class FieldValueClass
                         ' In node view the element's local node is mapped to its global node
                         ' number. In Gauss point view there is no per-node value, so the
                         ' marker is returned.
-                        Return NodeValues(model.Element(elemID).Node(localNode))
+                        Return NodeValues(model.Element(elemID).Links(localNode))
                     End If
                 Case FieldValueThingActive.ActiveElement
                     If Not ElementValues Is Nothing Then
-                        Return ElementValues.Item(elemID, localNode)
+                        Return ElementValues.Value(elemID, localNode)
                     End If
             End Select
             Return 1.0633823966279327E+37
@@ -249,8 +249,8 @@ Class FieldValueClass
         If Not NodeValues Is Nothing Then
             ' Both extremes are written in turn through the same indexed setter, max first and
             ' then min.
-            fieldValuesSummary.Item(theFieldValue, FieldValueThingActive.ActiveNode) = NodeValues.MaxAndMin.AutoMax
-            fieldValuesSummary.Item(theFieldValue, FieldValueThingActive.ActiveNode) = NodeValues.MaxAndMin.AutoMin
+            fieldValuesSummary.NodeValue(theFieldValue, FieldValueThingActive.ActiveNode) = NodeValues.MaxAndMin.AutoMax
+            fieldValuesSummary.NodeValue(theFieldValue, FieldValueThingActive.ActiveNode) = NodeValues.MaxAndMin.AutoMin
         End If
         If Not ElementValues Is Nothing Then
             fieldValuesSummary.ElementValue(theFieldValue, FieldValueThingActive.ActiveElement, 1) = ElementValues.MaxAndMin.AutoMax

@@ -274,13 +274,13 @@ Partial Class FieldValueCollection
                 ' 2D elements lie in z = 0.
                 SetGaussPointCoordinates(IELE, KK, QR2X2, QY, 0.0#)
 
-                set_GaussPointValue(FieldValueType.StressXX, IELE, KK, S1)
-                set_GaussPointValue(FieldValueType.StressYY, IELE, KK, S2)
-                set_GaussPointValue(FieldValueType.StressXY, IELE, KK, S3)
-                set_GaussPointValue(FieldValueType.StressTresca, IELE, KK, TQ)
-                set_GaussPointValue(FieldValueType.StressVonMises, IELE, KK, VMQ)
-                set_GaussPointValue(FieldValueType.StressPrincipal1, IELE, KK, PRODF(2))
-                set_GaussPointValue(FieldValueType.StressPrincipal2, IELE, KK, PRODF(3))
+                GaussPointValue(FieldValueType.StressXX, IELE, KK) = S1
+                GaussPointValue(FieldValueType.StressYY, IELE, KK) = S2
+                GaussPointValue(FieldValueType.StressXY, IELE, KK) = S3
+                GaussPointValue(FieldValueType.StressTresca, IELE, KK) = TQ
+                GaussPointValue(FieldValueType.StressVonMises, IELE, KK) = VMQ
+                GaussPointValue(FieldValueType.StressPrincipal1, IELE, KK) = PRODF(2)
+                GaussPointValue(FieldValueType.StressPrincipal2, IELE, KK) = PRODF(3)
             Else
                 ' Axisymmetric points store the hoop stress as StressZZ and an angle, but no
                 ' Tresca value.
@@ -288,16 +288,16 @@ Partial Class FieldValueCollection
 
                 SetGaussPointCoordinates(IELE, KK, QR2X2, QY, 0.0#)
 
-                set_GaussPointValue(FieldValueType.StressXX, IELE, KK, GAUSSPOINT(1, KK))
-                set_GaussPointValue(FieldValueType.StressYY, IELE, KK, GAUSSPOINT(2, KK))
-                set_GaussPointValue(FieldValueType.StressXY, IELE, KK, GAUSSPOINT(3, KK))
-                set_GaussPointValue(FieldValueType.StressZZ, IELE, KK, GAUSSPOINT(4, KK))
+                GaussPointValue(FieldValueType.StressXX, IELE, KK) = GAUSSPOINT(1, KK)
+                GaussPointValue(FieldValueType.StressYY, IELE, KK) = GAUSSPOINT(2, KK)
+                GaussPointValue(FieldValueType.StressXY, IELE, KK) = GAUSSPOINT(3, KK)
+                GaussPointValue(FieldValueType.StressZZ, IELE, KK) = GAUSSPOINT(4, KK)
 
-                set_GaussPointValue(FieldValueType.Angle, IELE, KK, ANGL)
+                GaussPointValue(FieldValueType.Angle, IELE, KK) = ANGL
 
-                set_GaussPointValue(FieldValueType.StressVonMises, IELE, KK, VMQ)
-                set_GaussPointValue(FieldValueType.StressPrincipal1, IELE, KK, PRODF(2))
-                set_GaussPointValue(FieldValueType.StressPrincipal2, IELE, KK, PRODF(3))
+                GaussPointValue(FieldValueType.StressVonMises, IELE, KK) = VMQ
+                GaussPointValue(FieldValueType.StressPrincipal1, IELE, KK) = PRODF(2)
+                GaussPointValue(FieldValueType.StressPrincipal2, IELE, KK) = PRODF(3)
             End If
         Next
     End Sub
@@ -664,19 +664,19 @@ Partial Class FieldValueCollection
 
             SetGaussPointCoordinates(IELE, JT, X2X, Y2Y, Z2Z)
 
-            set_GaussPointValue(FieldValueType.StressXX, IELE, JT, SXC)
-            set_GaussPointValue(FieldValueType.StressYY, IELE, JT, SYC)
-            set_GaussPointValue(FieldValueType.StressZZ, IELE, JT, SZC)
+            GaussPointValue(FieldValueType.StressXX, IELE, JT) = SXC
+            GaussPointValue(FieldValueType.StressYY, IELE, JT) = SYC
+            GaussPointValue(FieldValueType.StressZZ, IELE, JT) = SZC
 
-            set_GaussPointValue(FieldValueType.StressXY, IELE, JT, SXY)
-            set_GaussPointValue(FieldValueType.StressYZ, IELE, JT, SYZ)
-            set_GaussPointValue(FieldValueType.StressZX, IELE, JT, SZX)
+            GaussPointValue(FieldValueType.StressXY, IELE, JT) = SXY
+            GaussPointValue(FieldValueType.StressYZ, IELE, JT) = SYZ
+            GaussPointValue(FieldValueType.StressZX, IELE, JT) = SZX
 
-            set_GaussPointValue(FieldValueType.StressVonMises, IELE, JT, VMQ)
+            GaussPointValue(FieldValueType.StressVonMises, IELE, JT) = VMQ
 
-            set_GaussPointValue(FieldValueType.StressPrincipal1, IELE, JT, S1)
-            set_GaussPointValue(FieldValueType.StressPrincipal2, IELE, JT, S2)
-            set_GaussPointValue(FieldValueType.StressPrincipal3, IELE, JT, S3)
+            GaussPointValue(FieldValueType.StressPrincipal1, IELE, JT) = S1
+            GaussPointValue(FieldValueType.StressPrincipal2, IELE, JT) = S2
+            GaussPointValue(FieldValueType.StressPrincipal3, IELE, JT) = S3
 
 
         Next

@@ -640,7 +640,7 @@ Partial Friend Class FieldValueCollection
     End Sub
 
 
-    Public Sub GenerateNodalAveragedFieldValues(ByVal model As ModelData) Implements IFieldValueGroup.GenerateNodalAveragedFieldValues
+    Public Sub GenerateNodalAveragedFieldValues(ByVal model As ModelData)
 
 
         'loop through each field value class defined in this collection,

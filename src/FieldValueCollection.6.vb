@@ -164,7 +164,7 @@ Partial Friend Class FieldValueCollection
         End Select
     End Function
 
-    Public Property ActiveFieldValue As FieldValueType Implements IFieldValueGroup.ActiveFieldValue
+    Public Property ActiveFieldValue As FieldValueType
         Get
             ' Nothing here is the enum's zero value, so an unset result counts as zero. The first
             ' read picks a default: DisplacementMag, then Temperature, then the first key in the
@@ -205,13 +205,13 @@ Partial Friend Class FieldValueCollection
             Items(ActiveFieldValue).ActiveThing = sourceFieldValues.Items(ActiveFieldValue).ActiveThing
         End If
     End Sub
-    Public Sub UpdateSummary(ByVal fieldValuesSummary As FieldValueCollection) Implements IFieldValueGroup.UpdateSummary
+    Public Sub UpdateSummary(ByVal fieldValuesSummary As FieldValueCollection)
         ' Every type listed by FieldValueTypes() must be a key in Items, or the lookup throws.
         For Each FieldValue In FieldValueTypes()
             Items(FieldValue).UpdateSummary(fieldValuesSummary, FieldValue)
         Next
     End Sub
-    Public Function CompareSolution(ByVal trialFieldValues As FieldValueCollection, ByVal leadingText As String, ByVal isModeShape As Boolean) As String
+    Public Function CompareSolution(ByVal trialFieldValues As FieldValueCollection, ByVal leadingText As String, Optional ByVal isModeShape As Boolean = False) As String
         Dim CompareString As String
         Dim maxValue As Double
         Dim PadText As String
@@ -236,7 +236,7 @@ Partial Friend Class FieldValueCollection
         Next
         Return CompareString
     End Function
-    Public Function DoesItNeedToRenderGraphics() As Boolean Implements IFieldValueGroup.DoesItNeedToRenderGraphics
+    Public Function DoesItNeedToRenderGraphics() As Boolean
         ' Reading ActiveFieldValue can set LightGraphics, so this read must come before the flag
         ' is returned below.
         If Items.ContainsKey(ActiveFieldValue) Then
@@ -250,7 +250,7 @@ Partial Friend Class FieldValueCollection
     ''' Lets the active result clear its own pending state without drawing, then clears this
     ''' collection's flag.
     ''' </summary>
-    Public Sub RenderGraphicsFake() Implements IFieldValueGroup.RenderGraphicsFake
+    Public Sub RenderGraphicsFake()
         If Items.ContainsKey(ActiveFieldValue) Then
             Items(ActiveFieldValue).RenderGraphicsFake()
         End If
@@ -259,7 +259,7 @@ Partial Friend Class FieldValueCollection
     ''' <summary>
     ''' Nothing as the range source means this collection's own range is used.
     ''' </summary>
-    Public Overloads Sub RenderGraphics(ByVal model As ModelData, ByVal xnaDevice As Graphics.GraphicsDevice, ByRef effect As Graphics.BasicEffect, ByVal forceTextureRebuild As Boolean)
+    Public Overloads Sub RenderGraphics(ByVal model As ModelData, ByVal xnaDevice As Graphics.GraphicsDevice, ByRef effect As Graphics.BasicEffect, ByVal forceTextureRebuild As Boolean) Implements IFieldValueGroup.RenderGraphics
         RenderGraphics(model, xnaDevice, effect, forceTextureRebuild, Nothing)
     End Sub
     Public Overloads Sub RenderGraphics(ByVal model As ModelData, ByVal xnaDevice As Graphics.GraphicsDevice, ByRef effect As Graphics.BasicEffect, ByVal forceTextureRebuild As Boolean, Optional ByVal sourceOfMinAndMax As FieldValueCollection = Nothing)

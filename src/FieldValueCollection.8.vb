@@ -623,7 +623,7 @@ Partial Friend Class FieldValueCollection : Implements IFieldValueGroup
 
     End Sub
 
-    Public Function IsEmpty() As Boolean Implements IFieldValueGroup.IsEmpty
+    Public Function IsEmpty() As Boolean
 
         ' later it may have other properties
 
@@ -686,7 +686,7 @@ Partial Friend Class FieldValueCollection : Implements IFieldValueGroup
     ''' </summary>
     Public Function MaximumDisplacement(ByVal XFieldValue As FieldValueType,
                                         ByVal YFieldValue As FieldValueType,
-                                        ByVal ZFieldValue As FieldValueType) As Double
+                                        ByVal ZFieldValue As FieldValueType) As Double Implements IFieldValueGroup.MaximumDisplacement
 
         Dim value = 0.0
         If Items.ContainsKey(XFieldValue) Then value = Math.Max(Items(XFieldValue).MaxAbsoluteValue(), value)

@@ -44,7 +44,7 @@ Partial Friend Class FieldValueCollection
     ''' A field type with no stored values returns the sentinel rather than throwing. Values for a
     ''' node the type lacks are left to FieldValueClass.
     ''' </summary>
-    Default Public Property NodeValue(ByVal fieldValue As FieldValueType, ByVal NodeID As Integer) As Double Implements IFieldValueGroup.NodeValue
+    Default Public Property NodeValue(ByVal fieldValue As FieldValueType, ByVal NodeID As Integer) As Double
         Get
             If Items.ContainsKey(fieldValue) Then
                 Return Items(fieldValue)(NodeID)
@@ -73,7 +73,7 @@ Partial Friend Class FieldValueCollection
         Return ElementValue(fieldValue, elemId, localNode)
     End Function
 
-    Public Property ElementValue(ByVal fieldValue As FieldValueType, ByVal elemID As Integer, ByVal localNode As Integer) As Double Implements IFieldValueGroup.ElementValue
+    Public Property ElementValue(ByVal fieldValue As FieldValueType, ByVal elemID As Integer, ByVal localNode As Integer) As Double
         Get
             If Items.ContainsKey(fieldValue) Then
                 Return Items(fieldValue).ElementValue(elemID, localNode)
@@ -90,7 +90,7 @@ Partial Friend Class FieldValueCollection
         End Set
     End Property
 
-    Public Property GaussPointValue(ByVal fieldValue As FieldValueType, ByVal elemID As Integer, ByVal gpNo As Integer) As Double Implements IFieldValueGroup.GaussPointValue
+    Public Property GaussPointValue(ByVal fieldValue As FieldValueType, ByVal elemID As Integer, ByVal gpNo As Integer) As Double
         Get
             If Items.ContainsKey(fieldValue) Then
                 Return Items(fieldValue).GaussPointValue(elemID, gpNo)
@@ -112,7 +112,7 @@ Partial Friend Class FieldValueCollection
     ''' The default indexer of GaussPointInfoOneElement holds x, and Y and Z hold the other
     ''' coordinates. Entries are created per element on first use.
     ''' </summary>
-    Public Sub SetGaussPointCoordinates(ByVal elemID As Integer, ByVal gpNo As Integer, ByVal x As Double, ByVal y As Double, ByVal z As Double) Implements IFieldValueGroup.SetGaussPointCoordinates
+    Public Sub SetGaussPointCoordinates(ByVal elemID As Integer, ByVal gpNo As Integer, ByVal x As Double, ByVal y As Double, ByVal z As Double)
         If Not GaussPointInfo.ContainsKey(elemID) Then
             GaussPointInfo.Add(elemID, New GaussPointInfoOneElement)
         End If
@@ -127,12 +127,12 @@ Partial Friend Class FieldValueCollection
     End Function
 
 
-    Public Function DoesItNeedToRefreshManager() As Boolean Implements IFieldValueGroup.DoesItNeedToRefreshManager
+    Public Function DoesItNeedToRefreshManager() As Boolean
         Return ViewChanges.Manager
     End Function
 
 
-    Public Function ManagerTreeNodes(Optional ByVal model As ModelData = Nothing) As List(Of TreeNode) Implements IFieldValueGroup.ManagerTreeNodes
+    Public Function ManagerTreeNodes(Optional ByVal model As ModelData = Nothing) As List(Of TreeNode)
         Dim fieldValue As FieldValueType
         Dim returnValue As New List(Of TreeNode)
 
@@ -171,7 +171,7 @@ Partial Friend Class FieldValueCollection
     ''' <summary>
     ''' Nothing is written when no field types are stored.
     ''' </summary>
-    Public Sub WriteLimlFile(ByRef Writer As System.Xml.XmlWriter, ByVal model As ModelData, ByVal convertTemperatures As Boolean)
+    Public Sub WriteLimlFile(ByRef Writer As System.Xml.XmlWriter, ByVal model As ModelData, Optional ByVal convertTemperatures As Boolean = False)
         Dim nodeId, elemId, localNode, gpId As Integer
         Dim oneFieldValue As FieldValueType
 
@@ -238,7 +238,7 @@ Partial Friend Class FieldValueCollection
     ''' convertTemperatures must match the setting used when the file was written, or temperatures
     ''' shift by 273.15.
     ''' </summary>
-    Public Sub ReadLimlFile(ByVal xpiter As Xml.XPath.XPathNodeIterator, ByVal convertTemperatures As Boolean, ByVal swapVelXY As Boolean)
+    Public Sub ReadLimlFile(ByVal xpiter As Xml.XPath.XPathNodeIterator, Optional ByVal convertTemperatures As Boolean = False, Optional ByVal swapVelXY As Boolean = False)
         Dim nodeId, elemId, localNode, gpId As Integer
         Dim oneFieldValueType As FieldValueType
         Dim value As Double

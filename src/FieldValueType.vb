@@ -124,4 +124,8 @@ Public Enum FieldValueType
     ShearUW = 113
     ShearVW = 114
     DynamicPressure = 115
+    ' 0 is no field value; the last value also ends the range of every field value.
+    None = 0
+    NotSet = 0
+    ModeNormalStrainXY = NumberOfTypes
 End Enum

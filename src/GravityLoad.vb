@@ -29,7 +29,7 @@ Partial Class GravityLoad
         ' Fields come back in the order given, so result(0), result(1) and result(2) are X, Y and
         ' Z.
         Dim result As String() = CustomInputBox("Gravity", Nothing, _
-          {"X", ForcePerMassX, _
+          New String() {"X", ForcePerMassX, _
            "Y", ForcePerMassY, _
            "Z", ForcePerMassZ})
 

@@ -24,11 +24,6 @@ Friend Interface ISelectionProperty : Inherits ISelectable
     ''' Callers poll this to decide whether the manager tree must be rebuilt for this property.
     ''' </summary>
     Function DoesItNeedToRefreshManager() As Boolean
-    ''' <summary>
-    ''' angles is indexed by node number and by axis number 1 to 3; the cyclic symmetry
-    ''' implementation writes radians into its own axis column only.
-    ''' </summary>
-    Sub NodeTransformAngles(ByVal angles(,) As Double, ByVal model As ModelData)
     Sub StoreExpandedState(ByVal isExpanded As Boolean)
     Sub WriteLimlFile(ByVal Writer As System.Xml.XmlWriter, ByVal fileFormatVersion As LimlFormatVersion)
 End Interface

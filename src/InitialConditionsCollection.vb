@@ -72,7 +72,7 @@ Friend Class InitialConditionsCollection
     ''' </summary>
     Default Public WriteOnly Property NodePropertyValue(ByVal NID As Integer, ByVal Type As PointLoadType) As Double
         Set(ByVal value As Double)
-            NodeProperties.Item(NID, Type) = value
+            NodeProperties.Value(NID, Type) = value
         End Set
     End Property
 
@@ -109,7 +109,7 @@ Friend Class InitialConditionsCollection
                                 ' Adds 273.15 to convert Celsius to Kelvin.
                                 If convertTemperatures Then temp += 273.15
 
-                                NodeProperties.Item(tnid, PointLoadType.Temperature) = temp
+                                NodeProperties.Value(tnid, PointLoadType.Temperature) = temp
                                 nodeDone(tnid) = True
                             Loop While xpiter.Current.MoveToNext("temperature", "")
                             xpiter.Current.MoveToParent()
@@ -131,7 +131,7 @@ Friend Class InitialConditionsCollection
                 If tempSelectionToDo Then
                     Dim tSel As INamedSelection = namedSelections.AddNodeSelection("")
                     For i As Integer = 1 To numberOfNodes
-                        If Not nodeDone(i) Then tSel.Item(i) = True
+                        If Not nodeDone(i) Then tSel.ContainsNode(i) = True
                     Next
                     SelectionProperties.Add(New spTemperature(273.15, tSel))
                 End If

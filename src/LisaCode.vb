@@ -2,7 +2,6 @@ Option Strict On
 
 
 <System.Runtime.InteropServices.ComVisible(True), _
- Microsoft.VisualBasic.ComClass(), _
  System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class LisaCode
 
@@ -226,10 +225,10 @@ Public Class LisaCode
     End Function
     Public Property X(ByVal NodeID As Integer) As Double
         Get
-            X = Project.MDLmodel.XCoordinate(NodeID)
+            X = Project.MDLmodel.XGlobal(NodeID)
         End Get
         Set(ByVal value As Double)
-            Project.MDLmodel.XCoordinate(NodeID) = value
+            Project.MDLmodel.XGlobal(NodeID) = value
         End Set
     End Property
     Public Property Y(ByVal NodeID As Integer) As Double
@@ -253,7 +252,7 @@ Public Class LisaCode
     End Function
     Public Property ElementNode(ByVal ElemID As Integer, ByVal LocalNode As Integer) As Integer
         Get
-            ElementNode = Project.MDLmodel.Element(ElemID).Node(LocalNode)
+            ElementNode = Project.MDLmodel.Element(ElemID).Links(LocalNode)
         End Get
         Set(ByVal value As Integer)
             Project.MDLmodel.ElementNode(ElemID, LocalNode) = value

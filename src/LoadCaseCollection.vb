@@ -237,7 +237,7 @@ Friend Class LoadCaseCollection
     End If
   End Sub
 
-  Public Function DoesItNeedToRefreshManager(ByVal isSolution As Boolean) As Boolean Implements IFieldValueGroup.DoesItNeedToRefreshManager
+  Public Function DoesItNeedToRefreshManager(ByVal isSolution As Boolean) As Boolean
     Dim doRefresh As Boolean
 
     For Each LC As LoadCase In Items.Values
@@ -318,7 +318,7 @@ Friend Class LoadCaseCollection
     Next
   End Sub
 
-  Public Property NodeFieldValue(ByVal LCname As String, ByVal fieldValue As FieldValueType, ByVal NodeID As Integer) As Double Implements IFieldValueGroup.NodeFieldValue
+  Public Property NodeFieldValue(ByVal LCname As String, ByVal fieldValue As FieldValueType, ByVal NodeID As Integer) As Double
     Get
       If Items.ContainsKey(LCname) Then
         Return Items(LCname)(fieldValue, NodeID)
@@ -336,7 +336,7 @@ Friend Class LoadCaseCollection
   End Property
 
 
-  Public Property ElementFieldValue(ByVal LCname As String, ByVal fieldValue As FieldValueType, ByVal elemID As Integer, ByVal localNode As Integer) As Double Implements IFieldValueGroup.ElementFieldValue
+  Public Property ElementFieldValue(ByVal LCname As String, ByVal fieldValue As FieldValueType, ByVal elemID As Integer, ByVal localNode As Integer) As Double
     Get
       If Items.ContainsKey(LCname) Then
         Return Items(LCname).ElementFieldValue(fieldValue, elemID, localNode)
@@ -353,7 +353,7 @@ Friend Class LoadCaseCollection
     End Set
   End Property
 
-  Public Property GaussPointFieldValue(ByVal LCname As String, ByVal fieldValue As FieldValueType, ByVal elemID As Integer, ByVal gpNo As Integer) As Double Implements IFieldValueGroup.GaussPointFieldValue
+  Public Property GaussPointFieldValue(ByVal LCname As String, ByVal fieldValue As FieldValueType, ByVal elemID As Integer, ByVal gpNo As Integer) As Double
     Get
       If Items.ContainsKey(LCname) Then
         Return Items(LCname).GaussPointFieldValue(fieldValue, elemID, gpNo)
@@ -378,7 +378,7 @@ Friend Class LoadCaseCollection
     End If
   End Sub
 
-  Public Property ReactionForce(ByVal LCname As String, ByVal nodeID As Integer, ByVal Type As PointLoadType) As Double Implements IFieldValueGroup.ReactionForce
+  Public Property ReactionForce(ByVal LCname As String, ByVal nodeID As Integer, ByVal Type As PointLoadType) As Double
     Get
       Return Items(LCname).ReactionForce(nodeID, Type)
     End Get
@@ -440,7 +440,7 @@ Friend Class LoadCaseCollection
     Next
   End Sub
 
-  Public Function FieldValueTypes() As System.Collections.Generic.IEnumerable(Of FieldValueType)
+  Public Function FieldValueTypes() As System.Collections.Generic.IEnumerable(Of FieldValueType) Implements IFieldValueGroup.FieldValueTypes
     ' The dictionary is used as a set to remove duplicate types across cases. The stored 0 is
     ' never read.
     Dim fieldTypes As New Dictionary(Of FieldValueType, Integer)
@@ -486,7 +486,7 @@ Friend Class LoadCaseCollection
     Next
   End Sub
 
-  Public Function FillTable(ByVal table As TableData, ByVal columnOffset As Integer) As Integer
+  Public Function FillTable(ByVal table As TableData, ByVal columnOffset As Integer) As Integer Implements IFieldValueGroup.FillTable
     table(1) = "Load case"
     For Each lcName As String In table.Options.GetLoadCases()
       If Items.ContainsKey(lcName) Then

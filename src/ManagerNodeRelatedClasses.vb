@@ -58,6 +58,16 @@ Partial Class CadGeometryOperations
 
     End Sub
 
+    Public Function GetMenu() As System.Windows.Forms.ContextMenuStrip Implements Lisa8.IManagerNodeOperations.GetMenu
+        Dim ctxMenu As New ContextMenuStrip
+        ctxMenu.Items.Add("Mesh", Nothing, AddressOf CadGeometry.Mesh_Click)
+        ManagerCustomTreeNode.SetLastMenuItemToDefault(ctxMenu)
+        ctxMenu.Items.Add("Mesher options", Nothing, AddressOf CadGeometry.EditUI_Click)
+        ctxMenu.Items.Add("New local refinement", Nothing, AddressOf NewRefinement_Click)
+        ctxMenu.Items.Add("Delete", My.Resources.DeleteIcon, AddressOf Delete_Click)
+        Return ctxMenu
+    End Function
+
     Private Sub Delete_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Project.SaveForUndo()
@@ -286,10 +296,17 @@ Class MaterialCollectionOperations
     End Sub
 
     Function GetMenu() As System.Windows.Forms.ContextMenuStrip Implements Lisa8.IManagerNodeOperations.GetMenu
-        ' The materials node has no context menu.
-        Return Nothing
+        Dim ctxMenu As New ContextMenuStrip
+        ctxMenu.Items.Add("New material", Nothing, AddressOf NewMaterial_Click)
+        Return ctxMenu
 
     End Function
+
+    Private Sub NewMaterial_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Project.SaveForUndo()
+        Model.AddMaterial()
+        WindowView.RefreshAll()
+    End Sub
 
     Sub Activate() Implements IManagerNodeOperations.Activate
         _Project.IsPostPro = Model.IsSolution

@@ -681,9 +681,7 @@ Friend Class MaterialProperties
         Dim Temp, Value As Double
         If xpiter.Current.MoveToChild("geometric", "") Then
             _GeometricType = TypeFromNameGeo(xpiter.Current.GetAttribute("type", ""))
-            ' The loop starts past FirstGeometric, so that entry is never read by name. Only the
-            ' v7 cases below set it.
-            For PropId = CInt(MaterialProp.FirstGeometric) + 1 To CInt(MaterialProp.LastGeometric)
+            For PropId = CInt(MaterialProp.FirstGeometric) To CInt(MaterialProp.LastGeometric)
                 If xpiter.Current.GetAttribute(PropName(CType(PropId, MaterialProp)), "") <> "" Then
                     Properties(PropId).Value = valdbl(xpiter.Current.GetAttribute(PropName(CType(PropId, MaterialProp)), ""))
                     ' In v7 files cd takes the value of cc.
@@ -1105,8 +1103,7 @@ Friend Class MaterialProperties
             Writer.WriteStartElement("geometric")
             ct = GetTypeNameGeo()
             Writer.WriteAttributeString("type", "", ct)
-            ' FirstGeometric is skipped here as well, the same as in the reader.
-            For i = CInt(MaterialProp.FirstGeometric) + 1 To CInt(MaterialProp.LastGeometric)
+            For i = CInt(MaterialProp.FirstGeometric) To CInt(MaterialProp.LastGeometric)
                 If HasProp(CType(i, MaterialProp)) Then
                     Writer.WriteAttributeString(PropName(CType(i, MaterialProp)), "", Prop(CType(i, MaterialProp)))
                 End If
@@ -1509,7 +1506,6 @@ Friend Class MaterialProperties
         Select Case PropertyID
             ' Geometric
             Case MaterialProp.FirstGeometric
-                ' FirstGeometric; the generic geometric read and write loops skip it.
                 Return "thickness"
             Case MaterialProp.Ca
                 Return "ca"

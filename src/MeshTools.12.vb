@@ -131,13 +131,13 @@ Partial Friend Class MeshTools
                 End If
                 ' A node shared by several faces gets a single entry. Quadratic becomes True if
                 ' any face using the node has midside nodes, and it is never reset to False.
-                If originatingNodes.Item(model.element(elemid).n(gnodeid)) Is Nothing Then
+                If originatingNodes.Item(model.element(elemid).Links(gnodeid)) Is Nothing Then
                     currentprop = New OrigNodeProps
                     currentprop.Quadratic = usequadratic
-                    originatingNodes.Add(model.element(elemid).n(gnodeid), currentprop)
+                    originatingNodes.Add(model.element(elemid).Links(gnodeid), currentprop)
                 Else
                     If usequadratic Then
-                        CType(originatingNodes.Item(model.element(elemid).n(gnodeid)), OrigNodeProps).Quadratic = True
+                        CType(originatingNodes.Item(model.element(elemid).Links(gnodeid)), OrigNodeProps).Quadratic = True
                     End If
                 End If
             Next
@@ -149,12 +149,12 @@ Partial Friend Class MeshTools
                 ' also reads at most four.
                 If mcount < 5 Then
                     gnodeid = model.element(elemid).FaceMidsideNode(mcount, face.FaceID)
-                    If originatingNodes.Item(model.element(elemid).n(gnodeid)) Is Nothing Then
+                    If originatingNodes.Item(model.element(elemid).Links(gnodeid)) Is Nothing Then
                         currentprop = New OrigNodeProps
                         ' A midside node needs only one new node per layer. If it is already
                         ' present as a corner of another face, its entry is left as is.
                         currentprop.Quadratic = False
-                        originatingNodes.Add(model.element(elemid).n(gnodeid), currentprop)
+                        originatingNodes.Add(model.element(elemid).Links(gnodeid), currentprop)
                     End If
                 End If
             Next
@@ -215,14 +215,14 @@ Partial Friend Class MeshTools
                 ' for arbitrary faces, find the side with the longest edge and compare the normals
                 maxdistance = 0
                 For count = 1 To model.element(elemid).NumFaceCornerNodes(face.FaceID)
-                    currentnode = model.element(elemid).n(model.element(elemid).FaceCornerNode(count, face.FaceID))
+                    currentnode = model.element(elemid).Links(model.element(elemid).FaceCornerNode(count, face.FaceID))
                     icount = originatingNodes.Item(currentnode).firstnewnode
                     ' This reads the coordinates of the first new node, so the new nodes must
                     ' already be positioned. Nodes still at the origin from ExtrudeCreateNodes
                     ' give a wrong direction.
-                    distance = Math.Sqrt((model.x(icount) - model.x(currentnode)) ^ 2 + (model.YGlobal(icount) - model.YGlobal(currentnode)) ^ 2 + (model.ZGlobal(icount) - model.ZGlobal(currentnode)) ^ 2)
+                    distance = Math.Sqrt((model.XGlobal(icount) - model.XGlobal(currentnode)) ^ 2 + (model.YGlobal(icount) - model.YGlobal(currentnode)) ^ 2 + (model.ZGlobal(icount) - model.ZGlobal(currentnode)) ^ 2)
                     If distance > maxdistance Then
-                        xdir = model.x(icount) - model.x(currentnode)
+                        xdir = model.XGlobal(icount) - model.XGlobal(currentnode)
                         ydir = model.YGlobal(icount) - model.YGlobal(currentnode)
                         zdir = model.ZGlobal(icount) - model.ZGlobal(currentnode)
                         maxdistance = distance
@@ -277,10 +277,10 @@ Partial Friend Class MeshTools
                 If count = 1 Then
                     ' first new volume element
                     For ncount = 1 To model.element(elemid).NumFaceCornerNodes(face.FaceID)
-                        originalCornerN(ncount) = model.element(elemid).n(model.element(elemid).FaceCornerNode(ncount, face.FaceID))
+                        originalCornerN(ncount) = model.element(elemid).Links(model.element(elemid).FaceCornerNode(ncount, face.FaceID))
                     Next
                     For mcount = 1 To model.element(elemid).NumFaceMidNodes(face.FaceID)
-                        originalMidsideN(mcount) = model.element(elemid).n(model.element(elemid).FaceMidsideNode(mcount, face.FaceID))
+                        originalMidsideN(mcount) = model.element(elemid).Links(model.element(elemid).FaceMidsideNode(mcount, face.FaceID))
                     Next
                     ' create numbers for the new node
                     ' calculate the basecase for new nodes
@@ -304,7 +304,7 @@ Partial Friend Class MeshTools
                 Else
                     ' all other volume elements
                     For ncount = 1 To model.element(elemid).NumFaceCornerNodes(face.FaceID)
-                        originalCornerN(ncount) = model.element(elemid).n(model.element(elemid).FaceCornerNode(ncount, face.FaceID))
+                        originalCornerN(ncount) = model.element(elemid).Links(model.element(elemid).FaceCornerNode(ncount, face.FaceID))
                         If originatingNodes.Item(originalCornerN(ncount)).quadratic Then
                             ' On later layers a quadratic node moves two numbers per layer and a
                             ' linear one moves one. With FirstNewNode 101 and count 2, the
@@ -315,7 +315,7 @@ Partial Friend Class MeshTools
                         End If
                     Next
                     For mcount = 1 To Math.Min(model.element(elemid).NumFaceMidNodes(face.FaceID), 4)
-                        originalMidsideN(mcount) = model.element(elemid).n(model.element(elemid).FaceMidsideNode(mcount, face.FaceID))
+                        originalMidsideN(mcount) = model.element(elemid).Links(model.element(elemid).FaceMidsideNode(mcount, face.FaceID))
                         If originatingNodes.Item(originalMidsideN(mcount)).quadratic Then
                             originalMidsideN(mcount) = originatingNodes.Item(originalMidsideN(mcount)).firstnewnode + count * 2 - 3
                         Else
@@ -324,7 +324,7 @@ Partial Friend Class MeshTools
                     Next
                     ' calculate basecase and get nodes for everything that's been done
                     For ncount = 1 To model.element(elemid).NumFaceCornerNodes(face.FaceID)
-                        If originatingNodes.Item(model.element(elemid).n(model.element(elemid).FaceCornerNode(ncount, face.FaceID))).quadratic Then
+                        If originatingNodes.Item(model.element(elemid).Links(model.element(elemid).FaceCornerNode(ncount, face.FaceID))).quadratic Then
                             ' The top of each layer is one or two numbers past its base. For a
                             ' quadratic corner with FirstNewNode 101, layer 1 uses 101 as the
                             ' midside node along the extrusion and 102 as the top, and layer 2
@@ -335,7 +335,7 @@ Partial Friend Class MeshTools
                         End If
                     Next
                     For mcount = 1 To Math.Min(model.element(elemid).NumFaceMidNodes(face.FaceID), 4)
-                        If originatingNodes.Item(model.element(elemid).n(model.element(elemid).FaceMidsideNode(mcount, face.FaceID))).quadratic Then
+                        If originatingNodes.Item(model.element(elemid).Links(model.element(elemid).FaceMidsideNode(mcount, face.FaceID))).quadratic Then
                             newM(mcount) = originalMidsideN(mcount) + 2
                         Else
                             newM(mcount) = originalMidsideN(mcount) + 1

@@ -34,10 +34,10 @@ Partial Friend Class MeshTools
                     ' The value from FaceAnyNode indexes the element's Node list, and Node maps it
                     ' to the model node number. A node shared by several selected faces collects
                     ' each face's normal once per face.
-                    faceAverageNormal_X(model.element(F.ElemID).Node(globalnode)) += faceNormals_X.Item(F)
-                    faceAverageNormal_Y(model.element(F.ElemID).Node(globalnode)) += faceNormals_Y.Item(F)
-                    faceAverageNormal_Z(model.element(F.ElemID).Node(globalnode)) += faceNormals_Z.Item(F)
-                    nodeCount(model.element(F.ElemID).Node(globalnode)) += 1
+                    faceAverageNormal_X(model.element(F.ElemID).Links(globalnode)) += faceNormals_X.Item(F)
+                    faceAverageNormal_Y(model.element(F.ElemID).Links(globalnode)) += faceNormals_Y.Item(F)
+                    faceAverageNormal_Z(model.element(F.ElemID).Links(globalnode)) += faceNormals_Z.Item(F)
+                    nodeCount(model.element(F.ElemID).Links(globalnode)) += 1
                 Next
             Next
             For n = 1 To model.NNGESGlobal

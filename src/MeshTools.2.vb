@@ -34,38 +34,38 @@ Partial Friend Class MeshTools
         ' are deleted at the end if nothing else uses them.
         Select Case Model.Element(ElemID).Shape
             Case ShapeType.LINE2
-                N(0, 0, 0) = Model.Element(ElemID).Node(1)
-                N(2 * NR, 0, 0) = Model.Element(ElemID).Node(2)
+                N(0, 0, 0) = Model.Element(ElemID).Links(1)
+                N(2 * NR, 0, 0) = Model.Element(ElemID).Links(2)
             Case ShapeType.LINE3
-                N(0, 0, 0) = Model.Element(ElemID).Node(1)
-                N(2 * NR, 0, 0) = Model.Element(ElemID).Node(3)
+                N(0, 0, 0) = Model.Element(ElemID).Links(1)
+                N(2 * NR, 0, 0) = Model.Element(ElemID).Links(3)
             Case ShapeType.QUAD4
-                N(0, 0, 0) = Model.Element(ElemID).Node(1)
-                N(2 * NR, 0, 0) = Model.Element(ElemID).Node(2)
-                N(2 * NR, 2 * NS, 0) = Model.Element(ElemID).Node(3)
-                N(0, 2 * NS, 0) = Model.Element(ElemID).Node(4)
+                N(0, 0, 0) = Model.Element(ElemID).Links(1)
+                N(2 * NR, 0, 0) = Model.Element(ElemID).Links(2)
+                N(2 * NR, 2 * NS, 0) = Model.Element(ElemID).Links(3)
+                N(0, 2 * NS, 0) = Model.Element(ElemID).Links(4)
             Case ShapeType.QUAD8
-                N(0, 0, 0) = Model.Element(ElemID).Node(1)
-                N(2 * NR, 0, 0) = Model.Element(ElemID).Node(3)
-                N(2 * NR, 2 * NS, 0) = Model.Element(ElemID).Node(5)
-                N(0, 2 * NS, 0) = Model.Element(ElemID).Node(7)
+                N(0, 0, 0) = Model.Element(ElemID).Links(1)
+                N(2 * NR, 0, 0) = Model.Element(ElemID).Links(3)
+                N(2 * NR, 2 * NS, 0) = Model.Element(ElemID).Links(5)
+                N(0, 2 * NS, 0) = Model.Element(ElemID).Links(7)
             ' With NR = NS = 1 the triangle corners sit at (0,0), (2,0) and (0,2).
             Case ShapeType.WEDGE6, ShapeType.WEDGE15
-                N(0, 0, 0) = Model.Element(ElemID).Node(1)
-                N(2 * NR, 0, 0) = Model.Element(ElemID).Node(2)
-                N(0, 2 * NS, 0) = Model.Element(ElemID).Node(3)
-                N(0, 0, 2 * NT) = Model.Element(ElemID).Node(4)
-                N(2 * NR, 0, 2 * NT) = Model.Element(ElemID).Node(5)
-                N(0, 2 * NS, 2 * NT) = Model.Element(ElemID).Node(6)
+                N(0, 0, 0) = Model.Element(ElemID).Links(1)
+                N(2 * NR, 0, 0) = Model.Element(ElemID).Links(2)
+                N(0, 2 * NS, 0) = Model.Element(ElemID).Links(3)
+                N(0, 0, 2 * NT) = Model.Element(ElemID).Links(4)
+                N(2 * NR, 0, 2 * NT) = Model.Element(ElemID).Links(5)
+                N(0, 2 * NS, 2 * NT) = Model.Element(ElemID).Links(6)
             Case ShapeType.HEX8, ShapeType.MaxShape
-                N(0, 0, 0) = Model.Element(ElemID).Node(1)
-                N(2 * NR, 0, 0) = Model.Element(ElemID).Node(2)
-                N(2 * NR, 2 * NS, 0) = Model.Element(ElemID).Node(3)
-                N(0, 2 * NS, 0) = Model.Element(ElemID).Node(4)
-                N(0, 0, 2 * NT) = Model.Element(ElemID).Node(5)
-                N(2 * NR, 0, 2 * NT) = Model.Element(ElemID).Node(6)
-                N(2 * NR, 2 * NS, 2 * NT) = Model.Element(ElemID).Node(7)
-                N(0, 2 * NS, 2 * NT) = Model.Element(ElemID).Node(8)
+                N(0, 0, 0) = Model.Element(ElemID).Links(1)
+                N(2 * NR, 0, 0) = Model.Element(ElemID).Links(2)
+                N(2 * NR, 2 * NS, 0) = Model.Element(ElemID).Links(3)
+                N(0, 2 * NS, 0) = Model.Element(ElemID).Links(4)
+                N(0, 0, 2 * NT) = Model.Element(ElemID).Links(5)
+                N(2 * NR, 0, 2 * NT) = Model.Element(ElemID).Links(6)
+                N(2 * NR, 2 * NS, 2 * NT) = Model.Element(ElemID).Links(7)
+                N(0, 2 * NS, 2 * NT) = Model.Element(ElemID).Links(8)
         End Select
 
         ' Mark the grid positions where the shape has no node, so that the next loop creates nodes
@@ -309,7 +309,7 @@ Partial Friend Class MeshTools
                 ' which hold only corner nodes and new mid-side nodes.
                 If (r <> ElemID) Then
                     For i = 1 To Model.Element(r).EType
-                        UsedElsewhere(Model.Element(r).Node(i)) = True
+                        UsedElsewhere(Model.Element(r).Links(i)) = True
                     Next i
                 End If
             Next r
@@ -318,18 +318,18 @@ Partial Friend Class MeshTools
                 Case ShapeType.LINE3
                     ' Only the original mid-side nodes are candidates; the corner nodes are reused
                     ' by the sub-elements and are not deleted here.
-                    NodesToDelete(Model.Element(ElemID).Node(2)) = Model.Element(ElemID).Node(2)
+                    NodesToDelete(Model.Element(ElemID).Links(2)) = Model.Element(ElemID).Links(2)
                 Case ShapeType.QUAD8
                     For edge = 2 To 8 Step 2
-                        NodesToDelete(Model.Element(ElemID).Node(edge)) = Model.Element(ElemID).Node(edge)
+                        NodesToDelete(Model.Element(ElemID).Links(edge)) = Model.Element(ElemID).Links(edge)
                     Next edge
                 Case ShapeType.WEDGE15
                     For edge = 7 To 15
-                        NodesToDelete(Model.Element(ElemID).Node(edge)) = Model.Element(ElemID).Node(edge)
+                        NodesToDelete(Model.Element(ElemID).Links(edge)) = Model.Element(ElemID).Links(edge)
                     Next edge
                 Case ShapeType.MaxShape
                     For edge = 9 To 20
-                        NodesToDelete(Model.Element(ElemID).Node(edge)) = Model.Element(ElemID).Node(edge)
+                        NodesToDelete(Model.Element(ElemID).Links(edge)) = Model.Element(ElemID).Links(edge)
                     Next edge
             End Select
         End If

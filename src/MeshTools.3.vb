@@ -89,7 +89,7 @@ Partial Friend Class MeshTools
         ' AddNode appends, so NNGESGlobal is the new node from here on.
         Model.AddNode(0, 0, 0)
 
-        Model.X0(Model.NNGESGlobal) = Model.X0(nod)
+        Model.XGlobal(Model.NNGESGlobal) = Model.XGlobal(nod)
 		Model.YGlobal(Model.NNGESGlobal) = Model.YGlobal(nod)
 		Model.ZGlobal(Model.NNGESGlobal) = Model.ZGlobal(nod)
 
@@ -175,7 +175,7 @@ Partial Friend Class MeshTools
                 Else
                     ' Rounding maps the bounding box onto cells 0 to NumsX - 1, so nodes on xmin
                     ' or xmax fall into the first or last cell.
-                    i = CInt(Math.Round(CDbl(NumsX - 1) * (Model.X0(node) - xmin) / (xmax - xmin)))
+                    i = CInt(Math.Round(CDbl(NumsX - 1) * (Model.XGlobal(node) - xmin) / (xmax - xmin)))
                 End If
 
                 If NumsY = 1 Then
@@ -208,7 +208,7 @@ Partial Friend Class MeshTools
 						If NumsX = 1 Then
 							i = 0
 						Else
-							i = CInt(Math.Round(CDbl(NumsX - 1) * (Model.X0(Num) - xmin) / (xmax - xmin)))
+							i = CInt(Math.Round(CDbl(NumsX - 1) * (Model.XGlobal(Num) - xmin) / (xmax - xmin)))
 						End If
 						If NumsY = 1 Then
 							j = 0
@@ -245,7 +245,7 @@ Partial Friend Class MeshTools
 													If ii >= 0 And ii < NumsX Then
 														For Each Num2 As Integer In FromNodes(ii, jj, kk)
 															If (NewNodeToNode(Num2) = 0 And Num2 <> Num1) Then
-																Dim Dist As Double = (Model.X0(Num2) - Model.X0(Num1)) ^ 2 + _
+																Dim Dist As Double = (Model.XGlobal(Num2) - Model.XGlobal(Num1)) ^ 2 + _
 																(Model.YGlobal(Num2) - Model.YGlobal(Num1)) ^ 2 + _
 																(Model.ZGlobal(Num2) - Model.ZGlobal(Num1)) ^ 2
 																' Squared distances are compared to avoid a square
@@ -278,7 +278,7 @@ Partial Friend Class MeshTools
 				For Num = 1 To Model.NNGESGlobal
 					Dim SaveNum As Integer = NewNodeToNode(Num)
 					If (SaveNum > 0) Then
-						xnew(SaveNum) += Model.X0(Num)
+						xnew(SaveNum) += Model.XGlobal(Num)
 						ynew(SaveNum) += Model.YGlobal(Num)
 						znew(SaveNum) += Model.ZGlobal(Num)
 						NumFaces(SaveNum) = NumFaces(SaveNum) + 1
@@ -286,7 +286,7 @@ Partial Friend Class MeshTools
 				Next Num
 				For Num = 1 To Model.NNGESGlobal
 					If (NumFaces(Num) > 0) Then
-						Model.X0(Num) = (xnew(Num) + Model.X0(Num)) / (NumFaces(Num) + 1)
+						Model.XGlobal(Num) = (xnew(Num) + Model.XGlobal(Num)) / (NumFaces(Num) + 1)
 						Model.YGlobal(Num) = (ynew(Num) + Model.YGlobal(Num)) / (NumFaces(Num) + 1)
 						Model.ZGlobal(Num) = (znew(Num) + Model.ZGlobal(Num)) / (NumFaces(Num) + 1)
 					End If
@@ -339,7 +339,7 @@ Partial Friend Class MeshTools
             'Nodes kopieren
             nodStart = existingModel.NNGESGlobal
             For i = 1 To .NNGESGlobal
-                existingModel.AddNode(.X0(i), .YGlobal(i), .ZGlobal(i))
+                existingModel.AddNode(.XGlobal(i), .YGlobal(i), .ZGlobal(i))
             Next i
 
             'Elemente kopieren
@@ -394,12 +394,12 @@ Partial Friend Class MeshTools
             ' sphere; case 5 onto a cylinder along Y, case 6 along X. Other values leave the node
             ' unchanged.
             Case 1
-                Dim z As Double = (model.X0(NodeID) - centerX) ^ 2 + (model.YGlobal(NodeID) - centerY) ^ 2
+                Dim z As Double = (model.XGlobal(NodeID) - centerX) ^ 2 + (model.YGlobal(NodeID) - centerY) ^ 2
                 If z <= Radus ^ 2 Then
                     model.ZGlobal(NodeID) = centerZ + Math.Sqrt(Radus ^ 2 - z)
                 End If
             Case 5
-                Z1 = (model.X0(NodeID) - centerX) ^ 2
+                Z1 = (model.XGlobal(NodeID) - centerX) ^ 2
                 If Z1 <= Radus ^ 2 Then
                     model.ZGlobal(NodeID) = centerZ + Math.Sqrt(Math.Abs(Radus ^ 2 - Z1))
                 End If
@@ -411,7 +411,7 @@ Partial Friend Class MeshTools
             Case 7
                 ' Case 7 treats Radus as a cone half-angle in degrees: at 45 degrees a node 2 from
                 ' the axis gets Z = centerZ + 2.
-                Z1 = (model.X0(NodeID) - centerX) ^ 2 + (model.YGlobal(NodeID) - centerY) ^ 2
+                Z1 = (model.XGlobal(NodeID) - centerX) ^ 2 + (model.YGlobal(NodeID) - centerY) ^ 2
                 model.ZGlobal(NodeID) = centerZ + Math.Sqrt(Z1) / Math.Tan(Radus * Math.PI / 180)
         End Select
     End Sub
@@ -425,7 +425,7 @@ Partial Friend Class MeshTools
 		Dim Z0 As Double = 0
 		Dim count As Integer = 0
 		For Each Num As Integer In nodes
-			X0 += model.X0(Num)
+			X0 += model.XGlobal(Num)
 			Y0 += model.YGlobal(Num)
 			Z0 += model.ZGlobal(Num)
 			count += 1
@@ -459,17 +459,17 @@ Partial Friend Class MeshTools
         End If
 
         If Axis = 2 Then
-            z = Math.Sqrt((model.X0(NodeID) - OriginX) ^ 2 + (model.ZGlobal(NodeID) - OriginZ) ^ 2)
+            z = Math.Sqrt((model.XGlobal(NodeID) - OriginX) ^ 2 + (model.ZGlobal(NodeID) - OriginZ) ^ 2)
             If z > 0 Then
-                model.X0(NodeID) = (model.X0(NodeID) - OriginX) * Radus / z + OriginX
+                model.XGlobal(NodeID) = (model.XGlobal(NodeID) - OriginX) * Radus / z + OriginX
                 model.ZGlobal(NodeID) = (model.ZGlobal(NodeID) - OriginZ) * Radus / z + OriginZ
             End If
         End If
 
         If Axis = 3 Then
-            z = Math.Sqrt((model.X0(NodeID) - OriginX) ^ 2 + (model.YGlobal(NodeID) - OriginY) ^ 2)
+            z = Math.Sqrt((model.XGlobal(NodeID) - OriginX) ^ 2 + (model.YGlobal(NodeID) - OriginY) ^ 2)
             If z > 0 Then
-                model.X0(NodeID) = (model.X0(NodeID) - OriginX) * Radus / z + OriginX
+                model.XGlobal(NodeID) = (model.XGlobal(NodeID) - OriginX) * Radus / z + OriginX
                 model.YGlobal(NodeID) = (model.YGlobal(NodeID) - OriginY) * Radus / z + OriginY
             End If
         End If
@@ -484,7 +484,7 @@ Partial Friend Class MeshTools
 
         If radius = 0 Then Exit Sub
 
-        distance = Math.Sqrt((model.X0(nodeID) - originX) ^ 2 + (model.YGlobal(nodeID) - originY) ^ 2 + (model.ZGlobal(nodeID) - originZ) ^ 2)
+        distance = Math.Sqrt((model.XGlobal(nodeID) - originX) ^ 2 + (model.YGlobal(nodeID) - originY) ^ 2 + (model.ZGlobal(nodeID) - originZ) ^ 2)
         If CommonCode.NonZero(distance) Then
 
             ' The node keeps its direction from the origin and only its distance becomes radius,
@@ -495,9 +495,9 @@ Partial Friend Class MeshTools
             'Atan2, as do most languages that implement atan2, takes the y coordinate as the first argument and the x as the second, 
             'and correctly handles all four quadrants and horizontal vertical arguments!
             'See comments also at http://de.wikipedia.org/wiki/Kugelkoordinatentransformation
-            phi = Math.Atan2(model.YGlobal(nodeID) - originY, model.X0(nodeID) - originX)   'y, x
+            phi = Math.Atan2(model.YGlobal(nodeID) - originY, model.XGlobal(nodeID) - originX)   'y, x
 
-            model.X0(nodeID) = originX + radius * Math.Sin(theta) * Math.Cos(phi)
+            model.XGlobal(nodeID) = originX + radius * Math.Sin(theta) * Math.Cos(phi)
             model.YGlobal(nodeID) = originY + radius * Math.Sin(theta) * Math.Sin(phi)
             model.ZGlobal(nodeID) = originZ + radius * Math.Cos(theta)
         End If

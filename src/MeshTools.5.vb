@@ -44,12 +44,12 @@ Partial Friend Class MeshTools
             ' -90 gives 1 shift, -180 gives 2 and -270 gives 3.
             For InED = 1 To Model.NEGESGlobal
                 '---Stores the first node of the element in TempNode----
-                TempNode = Model.Element(InED).Node(1)
+                TempNode = Model.Element(InED).Links(1)
 
                 '---Swaps the nodes of the Element to rotate the element---
                 For InEND = 1 To Model.Element(InED).EType - 1
                     ' EType is the node count, so nodes 1,2,3,4 become 2,3,4,1.
-                    Model.ElementNode(InED, InEND) = Model.Element(InED).Node(InEND + 1)
+                    Model.ElementNode(InED, InEND) = Model.Element(InED).Links(InEND + 1)
                 Next
 
                 '---Connects the first and the last point of the element---

@@ -9,8 +9,8 @@ Friend Partial Class MeshTools
     Private Shared Function AddBetween(ByVal model As ModelData, ByVal OrigEl As Integer, ByVal L1 As Integer, ByVal L2 As Integer, ByRef MidNodes As EquationsKuEqualsF, Optional ByVal ForceNID As Integer = Nothing) As Integer
 
         ' To ensure the link to the nodes is clear
-        Dim n1 = model.GetElement(OrigEl).Nodes(L1)
-        Dim n2 = model.GetElement(OrigEl).Nodes(L2)
+        Dim n1 = model.GetElement(OrigEl).Links(L1)
+        Dim n2 = model.GetElement(OrigEl).Links(L2)
         Dim mid As Integer
 
         ' An entry still at its default value means this edge has no mid-side node yet. Node ID 0
@@ -54,9 +54,9 @@ Friend Partial Class MeshTools
     Private Shared Sub SetLinks(ByVal model As ModelData, ByRef MidNodes As EquationsKuEqualsF, ByVal NewEID As Integer, ByVal LocalNode As Integer, ByVal EID As Integer, ByVal L1 As Integer, Optional ByVal L2 As Integer = Nothing)
         ' L2 defaults to 0, so local node 0 can never serve as the second end of an edge here.
         If L2 = Nothing Then
-            model.ElementNode(NewEID, LocalNode) = model.GetElement(EID).Nodes(L1)
+            model.ElementNode(NewEID, LocalNode) = model.GetElement(EID).Links(L1)
         Else
-            model.ElementNode(NewEID, LocalNode) = MidNodes(model.GetElement(EID).Nodes(L1), model.GetElement(EID).Nodes(L2))
+            model.ElementNode(NewEID, LocalNode) = MidNodes(model.GetElement(EID).Links(L1), model.GetElement(EID).Links(L2))
         End If
     End Sub
 

@@ -272,7 +272,7 @@ Friend Class ModeCollection
         End If
         Return False
     End Function
-    Public Sub RenderGraphics(ByVal model As ModelData, ByVal xnaDevice As GraphicsDevice, ByRef effect As BasicEffect, ByVal forceTextureRebuild As Boolean)
+    Public Sub RenderGraphics(ByVal model As ModelData, ByVal xnaDevice As GraphicsDevice, ByRef effect As BasicEffect, ByVal forceTextureRebuild As Boolean) Implements IFieldValueGroup.RenderGraphics
         If Me.Items.ContainsKey(Me._ActiveModeNo) Then
             ' A pending Graphics flag forces one texture rebuild for the active mode.
             Me.Items(Me._ActiveModeNo).RenderGraphics(model, xnaDevice, effect, forceTextureRebuild Or Me.ViewChanges.Graphics)
@@ -359,7 +359,7 @@ Friend Class ModeCollection
         Return 3
     End Function
 
-    Public Function MaximumDisplacement(ByVal XFieldValue As FieldValueType, ByVal YFieldValue As FieldValueType, ByVal ZFieldValue As FieldValueType) As Double
+    Public Function MaximumDisplacement(ByVal XFieldValue As FieldValueType, ByVal YFieldValue As FieldValueType, ByVal ZFieldValue As FieldValueType) As Double Implements IFieldValueGroup.MaximumDisplacement
         If Me.Items.ContainsKey(Me._ActiveModeNo) Then
             Return Me.Items(Me._ActiveModeNo).MaximumDisplacement(XFieldValue, YFieldValue, ZFieldValue)
         Else
@@ -368,7 +368,7 @@ Friend Class ModeCollection
         End If
     End Function
 
-    Public Function ActiveFieldValueType() As FieldValueType
+    Public Function ActiveFieldValueType() As FieldValueType Implements IFieldValueGroup.ActiveFieldValueType
         If Me.Items.ContainsKey(Me._ActiveModeNo) Then
             Return Me.Items(Me._ActiveModeNo).ActiveFieldValueType()
         Else

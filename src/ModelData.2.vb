@@ -34,7 +34,7 @@ Partial Friend Class ModelData
         End If
     End Sub
 
-    Default Public ReadOnly Property CyclicSymmetryNodes(ByVal MS As Integer, ByVal PairNo As Integer) As Integer
+    Public ReadOnly Property CyclicSymmetryNodes(ByVal MS As Integer, ByVal PairNo As Integer) As Integer
         Get
             Return CyclicSymmetryObject(MS, PairNo)
         End Get

@@ -222,7 +222,7 @@ Partial Friend Class ModelData
                 Writer.WriteStartElement("node")
                 Writer.WriteAttributeString("nid", "", i)
                 Writer.WriteAttributeString("x", "", YGlobal(i))
-                Writer.WriteAttributeString("y", "", X(i))
+                Writer.WriteAttributeString("y", "", XGlobal(i))
                 Writer.WriteAttributeString("z", "", ZGlobal(i))
                 Writer.WriteEndElement()
             Next i
@@ -230,7 +230,7 @@ Partial Friend Class ModelData
             For i = 1 To NNGESGlobal
                 Writer.WriteStartElement("node")
                 Writer.WriteAttributeString("nid", "", i)
-                Writer.WriteAttributeString("x", "", X(i))
+                Writer.WriteAttributeString("x", "", XGlobal(i))
                 Writer.WriteAttributeString("y", "", YGlobal(i))
                 Writer.WriteAttributeString("z", "", ZGlobal(i))
                 Writer.WriteEndElement()
@@ -347,13 +347,13 @@ Partial Friend Class ModelData
             AddNode(0, 0, 0)
             ' Offsets 0 to 11 hold the facet normal, which is ignored. Orientation comes from the
             ' vertex order alone. The three vertices follow at offsets 12, 24 and 36.
-            X(NNGESGlobal - 2) = BitConverter.ToSingle(AllTheBytes, p + 12)
+            XGlobal(NNGESGlobal - 2) = BitConverter.ToSingle(AllTheBytes, p + 12)
             YGlobal(NNGESGlobal - 2) = BitConverter.ToSingle(AllTheBytes, p + 16)
             ZGlobal(NNGESGlobal - 2) = BitConverter.ToSingle(AllTheBytes, p + 20)
-            X(NNGESGlobal - 1) = BitConverter.ToSingle(AllTheBytes, p + 24)
+            XGlobal(NNGESGlobal - 1) = BitConverter.ToSingle(AllTheBytes, p + 24)
             YGlobal(NNGESGlobal - 1) = BitConverter.ToSingle(AllTheBytes, p + 28)
             ZGlobal(NNGESGlobal - 1) = BitConverter.ToSingle(AllTheBytes, p + 32)
-            X(NNGESGlobal - 0) = BitConverter.ToSingle(AllTheBytes, p + 36)
+            XGlobal(NNGESGlobal - 0) = BitConverter.ToSingle(AllTheBytes, p + 36)
             YGlobal(NNGESGlobal - 0) = BitConverter.ToSingle(AllTheBytes, p + 40)
             ZGlobal(NNGESGlobal - 0) = BitConverter.ToSingle(AllTheBytes, p + 44)
             AddElement()

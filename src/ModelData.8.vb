@@ -285,10 +285,10 @@ Partial Class ModelData
             ' mat holds the material shared by the elements seen so far. IsNot compares
             ' references, so two separate material objects with equal values count as different.
             If mat Is Nothing Then
-                If Not get_element(ElemID).Material.IsNothing Then
-                    mat = get_element(ElemID).Material.ActualMaterial
+                If Not element(ElemID).Material.IsNothing Then
+                    mat = element(ElemID).Material.ActualMaterial
                 End If
-            ElseIf mat IsNot get_element(ElemID).Material.ActualMaterial Then
+            ElseIf mat IsNot element(ElemID).Material.ActualMaterial Then
                 'multiple materials
                 mat = Nothing
             End If
@@ -325,7 +325,7 @@ Partial Class ModelData
                 If _DOFsPerNode < 0 Then
                     _DOFsPerNode = 3
                     For i As Integer = 1 To NEGESGlobal
-                        If Not get_element(i).IsVolume Then _DOFsPerNode = 6
+                        If Not element(i).IsVolume Then _DOFsPerNode = 6
                     Next
                 End If
                 Return _DOFsPerNode
@@ -402,78 +402,78 @@ Partial Class ModelData
         ' For line elements the result is a raw coordinate difference, so its length equals the
         ' edge or chord length rather than 1. A FaceID or shape without a matching branch leaves
         ' Nx, Ny, Nz as the caller passed them.
-        Select Case get_element(ElemID).Shape
+        Select Case element(ElemID).Shape
             Case ShapeType.LINE2
                 ' Face 1 is the in-plane perpendicular of the edge from node 1 to node 2 in the XY
                 ' plane, (dy, -dx, 0), with Me(n) used as the X coordinate. Example: node 1 at (0,
                 ' 0) and node 2 at (1, 0) give (0, -1, 0).
                 If FaceID = 1 Then
-                    Ny = -(Me(get_element(ElemID)(2)) - Me(get_element(ElemID)(1)))
-                    Nx = get_YGlobal(get_element(ElemID)(2)) - get_YGlobal(get_element(ElemID)(1))
+                    Ny = -(Me(element(ElemID)(2)) - Me(element(ElemID)(1)))
+                    Nx = YGlobal(element(ElemID)(2)) - YGlobal(element(ElemID)(1))
                     Nz = 0
                 ElseIf FaceID = 2 Then
                     ' Faces 2 and 3 are the element ends and point along the axis away from the
                     ' element. Face 2 points from node 2 toward node 1 and face 3 from node 1
                     ' toward node 2. Example: nodes at (0, 0, 0) and (2, 0, 0) give (-2, 0, 0) and
                     ' (2, 0, 0).
-                    Nx = Me(get_element(ElemID)(1)) - Me(get_element(ElemID)(2))
-                    Ny = get_YGlobal(get_element(ElemID)(1)) - get_YGlobal(get_element(ElemID)(2))
-                    Nz = get_ZGlobal(get_element(ElemID)(1)) - get_ZGlobal(get_element(ElemID)(2))
+                    Nx = Me(element(ElemID)(1)) - Me(element(ElemID)(2))
+                    Ny = YGlobal(element(ElemID)(1)) - YGlobal(element(ElemID)(2))
+                    Nz = ZGlobal(element(ElemID)(1)) - ZGlobal(element(ElemID)(2))
                 ElseIf FaceID = 3 Then
-                    Nx = Me(get_element(ElemID)(2)) - Me(get_element(ElemID)(1))
-                    Ny = get_YGlobal(get_element(ElemID)(2)) - get_YGlobal(get_element(ElemID)(1))
-                    Nz = get_ZGlobal(get_element(ElemID)(2)) - get_ZGlobal(get_element(ElemID)(1))
+                    Nx = Me(element(ElemID)(2)) - Me(element(ElemID)(1))
+                    Ny = YGlobal(element(ElemID)(2)) - YGlobal(element(ElemID)(1))
+                    Nz = ZGlobal(element(ElemID)(2)) - ZGlobal(element(ElemID)(1))
                 End If
 
             Case ShapeType.LINE3
                 If FaceID = 1 Then
                     ' Face 1 of LINE3 uses the chord from node 1 to node 3.
-                    Ny = -(Me(get_element(ElemID)(3)) - Me(get_element(ElemID)(1)))
-                    Nx = get_YGlobal(get_element(ElemID)(3)) - get_YGlobal(get_element(ElemID)(1))
+                    Ny = -(Me(element(ElemID)(3)) - Me(element(ElemID)(1)))
+                    Nx = YGlobal(element(ElemID)(3)) - YGlobal(element(ElemID)(1))
                     Nz = 0
                 ElseIf FaceID = 2 Then
-                    Nx = Me(get_element(ElemID)(1)) - Me(get_element(ElemID)(2))
-                    Ny = get_YGlobal(get_element(ElemID)(1)) - get_YGlobal(get_element(ElemID)(2))
-                    Nz = get_ZGlobal(get_element(ElemID)(1)) - get_ZGlobal(get_element(ElemID)(2))
+                    Nx = Me(element(ElemID)(1)) - Me(element(ElemID)(2))
+                    Ny = YGlobal(element(ElemID)(1)) - YGlobal(element(ElemID)(2))
+                    Nz = ZGlobal(element(ElemID)(1)) - ZGlobal(element(ElemID)(2))
                 ElseIf FaceID = 3 Then
-                    Nx = Me(get_element(ElemID)(3)) - Me(get_element(ElemID)(2))
-                    Ny = get_YGlobal(get_element(ElemID)(3)) - get_YGlobal(get_element(ElemID)(2))
-                    Nz = get_ZGlobal(get_element(ElemID)(3)) - get_ZGlobal(get_element(ElemID)(2))
+                    Nx = Me(element(ElemID)(3)) - Me(element(ElemID)(2))
+                    Ny = YGlobal(element(ElemID)(3)) - YGlobal(element(ElemID)(2))
+                    Nz = ZGlobal(element(ElemID)(3)) - ZGlobal(element(ElemID)(2))
                 End If
 
             Case ShapeType.TRI3
                 ' Uses the two edges from node 1. The result does not depend on FaceID, and for
                 ' flat elements the step below may replace it.
-                CrossProductNodes(get_element(ElemID)(1), get_element(ElemID)(2), get_element(ElemID)(1), get_element(ElemID)(3), Nx, Ny, Nz)
+                CrossProductNodes(element(ElemID)(1), element(ElemID)(2), element(ElemID)(1), element(ElemID)(3), Nx, Ny, Nz)
 
             Case ShapeType.TRI6
                 ' Uses nodes 1, 3 and 5, the same odd-numbered pattern as the QUAD8 and QUAD9
                 ' diagonals 1–5 and 3–7 below.
-                CrossProductNodes(get_element(ElemID)(1), get_element(ElemID)(3), get_element(ElemID)(1), get_element(ElemID)(5), Nx, Ny, Nz)
+                CrossProductNodes(element(ElemID)(1), element(ElemID)(3), element(ElemID)(1), element(ElemID)(5), Nx, Ny, Nz)
 
             Case ShapeType.QUAD4
                 ' Quad normals cross the two diagonals, 1–3 and 2–4, which gives a single normal
                 ' even when the four corners are not coplanar.
-                CrossProductNodes(get_element(ElemID)(1), get_element(ElemID)(3), get_element(ElemID)(2), get_element(ElemID)(4), Nx, Ny, Nz)
+                CrossProductNodes(element(ElemID)(1), element(ElemID)(3), element(ElemID)(2), element(ElemID)(4), Nx, Ny, Nz)
 
             Case ShapeType.QUAD8
-                CrossProductNodes(get_element(ElemID)(1), get_element(ElemID)(5), get_element(ElemID)(3), get_element(ElemID)(7), Nx, Ny, Nz)
+                CrossProductNodes(element(ElemID)(1), element(ElemID)(5), element(ElemID)(3), element(ElemID)(7), Nx, Ny, Nz)
 
             Case ShapeType.QUAD9
-                CrossProductNodes(get_element(ElemID)(1), get_element(ElemID)(5), get_element(ElemID)(3), get_element(ElemID)(7), Nx, Ny, Nz)
+                CrossProductNodes(element(ElemID)(1), element(ElemID)(5), element(ElemID)(3), element(ElemID)(7), Nx, Ny, Nz)
 
             Case ShapeType.TET4, ShapeType.TET10
                 ' FaceCornerNode(k, FaceID) gives a position within the element, which
-                ' get_element(ElemID)(...) turns into a node ID.
-                CrossProductNodes(get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(2, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(3, FaceID)), Nx, Ny, Nz)
+                ' element(ElemID)(...) turns into a node ID.
+                CrossProductNodes(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(3, FaceID)), Nx, Ny, Nz)
 
             Case ShapeType.PYR5, ShapeType.PYR13
                 ' Pyramid faces 1 to 4 are handled as triangles using two edges from corner 1. Any
                 ' other face is handled as a quad through its diagonals 1–3 and 2–4.
                 If FaceID = 1 Or FaceID = 2 Or FaceID = 3 Or FaceID = 4 Then
-                    CrossProductNodes(get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(2, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(3, FaceID)), Nx, Ny, Nz)
+                    CrossProductNodes(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(3, FaceID)), Nx, Ny, Nz)
                 Else
-                    CrossProductNodes(get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(3, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(2, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(4, FaceID)), Nx, Ny, Nz)
+                    CrossProductNodes(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(3, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(4, FaceID)), Nx, Ny, Nz)
                 End If
 
             Case ShapeType.WEDGE6, ShapeType.WEDGE15
@@ -481,13 +481,13 @@ Partial Class ModelData
                 ' Wedge faces 1 and 2 are handled as triangles and the rest as quads through their
                 ' diagonals.
                 If FaceID = 1 Or FaceID = 2 Then
-                    CrossProductNodes(get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(2, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(3, FaceID)), Nx, Ny, Nz)
+                    CrossProductNodes(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(3, FaceID)), Nx, Ny, Nz)
                 Else
-                    CrossProductNodes(get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(3, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(2, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(4, FaceID)), Nx, Ny, Nz)
+                    CrossProductNodes(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(3, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(4, FaceID)), Nx, Ny, Nz)
                 End If
 
             Case ShapeType.HEX8, ShapeType.MaxShape
-                CrossProductNodes(get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(3, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(2, FaceID)), get_element(ElemID)(get_element(ElemID).FaceCornerNode(4, FaceID)), Nx, Ny, Nz)
+                CrossProductNodes(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(3, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(4, FaceID)), Nx, Ny, Nz)
 
         End Select
 
@@ -496,12 +496,12 @@ Partial Class ModelData
         ' 4 are edges: the edge vector from corner 1 to corner 2 is crossed with the plane normal
         ' to give an in-plane perpendicular. Face 5 and any other FaceID keep the plane normal,
         ' and face 6 gets its reverse.
-        If get_element(ElemID).IsFlat Then
+        If element(ElemID).IsFlat Then
             Select Case FaceID
                 Case 1, 2, 3, 4
                     ' Nx, Ny, Nz are passed both as the second input vector, holding the plane
                     ' normal from above, and as the result.
-                    CrossProduct(Me(get_element(ElemID)(get_element(ElemID).FaceCornerNode(2, FaceID))) - Me(get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID))), get_YGlobal(get_element(ElemID)(get_element(ElemID).FaceCornerNode(2, FaceID))) - get_YGlobal(get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID))), get_ZGlobal(get_element(ElemID)(get_element(ElemID).FaceCornerNode(2, FaceID))) - get_ZGlobal(get_element(ElemID)(get_element(ElemID).FaceCornerNode(1, FaceID))), Nx, Ny, Nz, Nx, Ny, Nz)
+                    CrossProduct(Me(element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID))) - Me(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID))), YGlobal(element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID))) - YGlobal(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID))), ZGlobal(element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID))) - ZGlobal(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID))), Nx, Ny, Nz, Nx, Ny, Nz)
                 ' Example: if the plane normal is (0, 0, 2), face 5 returns (0, 0, 2) and face 6
                 ' returns (0, 0, -2).
                 Case 6

@@ -40,6 +40,7 @@ Friend MustInherit Class ModelDataBase
     Public Enum AnalysisTypeType                               ' Type of analysis to be done
         ' MaxCode needs to be set to the maximum value in the enumeration
         MaxCode = 62
+        ANALYSIS_UNKNOWN = 0
         Static2D = 1
         StaticAxi = 3
         Static3D = 4

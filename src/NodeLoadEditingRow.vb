@@ -8,13 +8,13 @@ Friend Class NodeLoadEditingRow
 
     Private Container As NodePropertyCollection
     Private nodeID As Integer
-    Private loadType As NodePropertyCollection.APointLoad.PointLoadType
+    Private loadType As PointLoadType
     ''' <summary>
     ''' This is what the row displays. It follows the container only through ChangeValue.
     ''' </summary>
     Private valueCopy As Double
 
-    Sub New(ByVal theContainer As NodePropertyCollection, ByVal theNodeID As Integer, ByVal theType As NodePropertyCollection.APointLoad.PointLoadType, ByVal value As Double)
+    Sub New(ByVal theContainer As NodePropertyCollection, ByVal theNodeID As Integer, ByVal theType As PointLoadType, ByVal value As Double)
         Container = theContainer
         nodeID = theNodeID
         loadType = theType
@@ -46,7 +46,7 @@ Friend Class NodeLoadEditingRow
         Container.Delete(nodeID, loadType)
     End Sub
 
-    Public Sub ChangeValue(ByVal newValue As Double)
+    Public Sub ChangeValue(ByVal newValue As Double) Implements IEditListRow.ChangeValue
         ' The container is written first, so if that assignment throws, the row keeps showing
         ' the old value.
         Container(nodeID, loadType) = newValue

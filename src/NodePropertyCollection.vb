@@ -441,7 +441,7 @@ Friend Class NodePropertyCollection
     ''' methods must change together. Reactions are written only when allowForReactions is True.
     ''' </summary>
     Sub WriteLimlFile(ByRef Writer As XmlWriter, ByVal allowForReactions As Boolean,
-                      ByVal fileFormatVersion As LimlFormatVersion, ByVal mightHaveThermalStrain As Boolean, ByVal convertTemperatures As Boolean, ByVal swapVelXY As Boolean)
+                      ByVal fileFormatVersion As LimlFormatVersion, ByVal mightHaveThermalStrain As Boolean, ByVal convertTemperatures As Boolean, Optional ByVal swapVelXY As Boolean = False)
         Dim CurProp As APointLoad
         Dim name As String
         Dim value As Double
@@ -532,7 +532,7 @@ Friend Class NodePropertyCollection
                 Do While CurProp.Type <> PointLoadType.Invalid
                     ' Only visible nodes get a temperature label.
                     If CurProp.Type = PointLoadType.Temperature And model.NodeVisible(CurProp.Node) Then
-                        NodeList.Add(New Vector3(model.X(CurProp.Node, False), model.YGlobal(CurProp.Node, False), model.ZGlobal(CurProp.Node, False)))
+                        NodeList.Add(New Vector3(model.XGlobal(CurProp.Node, False), model.YGlobal(CurProp.Node, False), model.ZGlobal(CurProp.Node, False)))
                         ValueList.Add(CurProp.Value)
                     End If
 
@@ -688,7 +688,7 @@ Friend Class NodePropertyCollection
 
                     'Translate vertices to the node
                     For a = VertexIndex - AddedVertices To VertexIndex - 1
-                        Vertices(a).position.X = Vertices(a).position.X + Model.X(aLoad.Node, False)
+                        Vertices(a).position.X = Vertices(a).position.X + Model.XGlobal(aLoad.Node, False)
                         Vertices(a).position.Y = Vertices(a).position.Y + Model.YGlobal(aLoad.Node, False)
                         Vertices(a).position.Z = Vertices(a).position.Z + Model.ZGlobal(aLoad.Node, False)
                     Next a
@@ -741,7 +741,7 @@ Friend Class NodePropertyCollection
                     Next a
 
                     For a = VertexIndex - AddedVertices To VertexIndex - 1
-                        Vertices(a).position.X = Vertices(a).position.X + Model.X(aLoad.Node, False)
+                        Vertices(a).position.X = Vertices(a).position.X + Model.XGlobal(aLoad.Node, False)
                         Vertices(a).position.Y = Vertices(a).position.Y + Model.YGlobal(aLoad.Node, False)
                         Vertices(a).position.Z = Vertices(a).position.Z + Model.ZGlobal(aLoad.Node, False)
                         Vertices(a).color.PackedValue = &HFFFF6600UI
@@ -794,7 +794,7 @@ Friend Class NodePropertyCollection
                     Next a
 
                     For a = VertexIndex - AddedVertices To VertexIndex - 1
-                        Vertices(a).position.X = Vertices(a).position.X + Model.X(aLoad.Node, False)
+                        Vertices(a).position.X = Vertices(a).position.X + Model.XGlobal(aLoad.Node, False)
                         Vertices(a).position.Y = Vertices(a).position.Y + Model.YGlobal(aLoad.Node, False)
                         Vertices(a).position.Z = Vertices(a).position.Z + Model.ZGlobal(aLoad.Node, False)
                         Vertices(a).color.PackedValue = &HFFFF6600UI
@@ -847,7 +847,7 @@ Friend Class NodePropertyCollection
                     Next a
 
                     For a = VertexIndex - AddedVertices To VertexIndex - 1
-                        Vertices(a).position.X = Vertices(a).position.X + Model.X(aLoad.Node, False)
+                        Vertices(a).position.X = Vertices(a).position.X + Model.XGlobal(aLoad.Node, False)
                         Vertices(a).position.Y = Vertices(a).position.Y + Model.YGlobal(aLoad.Node, False)
                         Vertices(a).position.Z = Vertices(a).position.Z + Model.ZGlobal(aLoad.Node, False)
                         Vertices(a).color.PackedValue = &HFFFF6600UI
@@ -916,7 +916,7 @@ Friend Class NodePropertyCollection
 
                     'Translate
                     For a = VertexIndex - AddedVertices To VertexIndex - 1
-                        Vertices(a).position.X = Vertices(a).position.X + Model.X(aLoad.Node, False)
+                        Vertices(a).position.X = Vertices(a).position.X + Model.XGlobal(aLoad.Node, False)
                         Vertices(a).position.Y = Vertices(a).position.Y + Model.YGlobal(aLoad.Node, False)
                         Vertices(a).position.Z = Vertices(a).position.Z + Model.ZGlobal(aLoad.Node, False)
                     Next a
@@ -1006,7 +1006,7 @@ Friend Class NodePropertyCollection
 
                 'Translate the symbol to the node
                 For VertexNumber = VertexIndex - NumLinesTemp To VertexIndex - 1
-                    Vertices(VertexNumber).Position.X = Vertices(VertexNumber).Position.X + Model.X(CurLine.Node, False)
+                    Vertices(VertexNumber).Position.X = Vertices(VertexNumber).Position.X + Model.XGlobal(CurLine.Node, False)
                     Vertices(VertexNumber).Position.Y = Vertices(VertexNumber).Position.Y + Model.YGlobal(CurLine.Node, False)
                     Vertices(VertexNumber).Position.Z = Vertices(VertexNumber).Position.Z + Model.ZGlobal(CurLine.Node, False)
                     Vertices(VertexNumber).Color = Color.DarkRed
@@ -1068,7 +1068,7 @@ Friend Class NodePropertyCollection
 
                 'Translate the arrow line to the node
                 For VertexNumber = VertexIndex - NumLinesTemp To VertexIndex - 1
-                    Vertices(VertexNumber).Position.X = Vertices(VertexNumber).Position.X + Model.X(node, False)
+                    Vertices(VertexNumber).Position.X = Vertices(VertexNumber).Position.X + Model.XGlobal(node, False)
                     Vertices(VertexNumber).Position.Y = Vertices(VertexNumber).Position.Y + Model.YGlobal(node, False)
                     Vertices(VertexNumber).Position.Z = Vertices(VertexNumber).Position.Z + Model.ZGlobal(node, False)
                     Vertices(VertexNumber).Color.PackedValue = &HFFFF6600UI
@@ -1107,7 +1107,7 @@ Friend Class NodePropertyCollection
 
                 'Translate the symbol to the node
                 For VertexNumber = VertexIndex - NumLinesTemp To VertexIndex - 1
-                    Vertices(VertexNumber).Position.X = Vertices(VertexNumber).Position.X + Model.X(CurLine.Node, False)
+                    Vertices(VertexNumber).Position.X = Vertices(VertexNumber).Position.X + Model.XGlobal(CurLine.Node, False)
                     Vertices(VertexNumber).Position.Y = Vertices(VertexNumber).Position.Y + Model.YGlobal(CurLine.Node, False)
                     Vertices(VertexNumber).Position.Z = Vertices(VertexNumber).Position.Z + Model.ZGlobal(CurLine.Node, False)
                     Vertices(VertexNumber).Color = Color.Blue

@@ -42,7 +42,7 @@ Partial Friend Class NodeSelection
 
 #Region "IEnumerable implementation"
 
-    Public Function GetEnumerator() As System.Collections.IEnumerator
+    Public Function GetEnumerator() As System.Collections.IEnumerator Implements INamedSelection.GetEnumerator
         Return Nodes.Keys.GetEnumerator
     End Function
 
@@ -97,6 +97,48 @@ Partial Friend Class NodeSelection
         End Set
     End Property
 
+    ''' <summary>
+    ''' Two triangles per visible selected node: a square NodeDotPixels wide on screen, centred on
+    ''' the node and facing the viewer, with texture coordinates 0 to 1 for the node dot texture.
+    ''' The corners are placed in screen space and unprojected, as Direct3D.MakeAText does, so the
+    ''' buffer has to be rebuilt when the view changes. Returns Nothing when no node is drawn.
+    ''' editingStyle is not used here; Render picks the texture from it.
+    ''' </summary>
+    Private Function VertexBuffer(ByVal model As ModelData, ByVal xnaDevice As Microsoft.Xna.Framework.Graphics.GraphicsDevice, ByVal editingStyle As Boolean) As Microsoft.Xna.Framework.Graphics.VertexBuffer
+        Const NodeDotPixels As Single = 12
+        Dim h As Single = NodeDotPixels / 2
+        Dim vertices(6 * Nodes.Count - 1) As VertexPositionNormalColorTexture
+        Dim count As Integer = 0
+        Dim centre, topLeft, topRight, bottomLeft, bottomRight, normal As Microsoft.Xna.Framework.Vector3
+        For Each nodeID As Integer In Nodes.Keys
+            If model.NodeVisible(nodeID) Then
+                model.DisplayInfo.ProjectPoint(New Microsoft.Xna.Framework.Vector3(model.XGlobal(nodeID, False), model.YGlobal(nodeID, False), model.ZGlobal(nodeID, False)), centre)
+                ' Screen Y grows downwards, so "top" has the smaller Y.
+                model.DisplayInfo.UnProject(centre.X - h, centre.Y - h, centre.Z, topLeft)
+                model.DisplayInfo.UnProject(centre.X + h, centre.Y - h, centre.Z, topRight)
+                model.DisplayInfo.UnProject(centre.X - h, centre.Y + h, centre.Z, bottomLeft)
+                model.DisplayInfo.UnProject(centre.X + h, centre.Y + h, centre.Z, bottomRight)
+                ' Top left, bottom left, bottom right runs counter-clockwise as seen, so this
+                ' normal points at the viewer.
+                normal = Microsoft.Xna.Framework.Vector3.Normalize(Microsoft.Xna.Framework.Vector3.Cross(bottomLeft - topLeft, bottomRight - topLeft))
+                Dim corners() As Microsoft.Xna.Framework.Vector3 = {topLeft, bottomLeft, bottomRight, topLeft, bottomRight, topRight}
+                Dim us() As Single = {0, 0, 1, 0, 1, 1}
+                Dim vs() As Single = {0, 1, 1, 0, 1, 0}
+                For i As Integer = 0 To 5
+                    vertices(count).position = corners(i)
+                    vertices(count).normal = normal
+                    vertices(count).tu = us(i)
+                    vertices(count).tv = vs(i)
+                    count += 1
+                Next
+            End If
+        Next
+        If count = 0 Then Return Nothing
+        ReDim Preserve vertices(count - 1)
+        VertexBuffer = New Microsoft.Xna.Framework.Graphics.VertexBuffer(xnaDevice, GetType(VertexPositionNormalColorTexture), count, BufferUsage.None)
+        VertexBuffer.SetData(vertices)
+    End Function
+
     Public Sub Render(ByVal xnaDevice As Microsoft.Xna.Framework.Graphics.GraphicsDevice, ByRef effect As Microsoft.Xna.Framework.Graphics.BasicEffect, ByVal model As ModelData, ByVal editingStyle As Boolean) Implements INamedSelection.Render
         ' When no buffer comes back, nothing is drawn and the effect is left untouched.
         Dim theBuffer As VertexBuffer = Me.VertexBuffer(model, xnaDevice, editingStyle)
@@ -128,7 +170,7 @@ Partial Friend Class NodeSelection
         If NodeID > 0 Then
             ' A click toggles membership, so clicking a selected node removes it.
             ContainsNode(NodeID) = Not ContainsNode(NodeID)
-            Dim show_string = "Node  " & NodeID & vbCrLf & "X  " & model.Node(NodeID, False) & vbCrLf & "Y  " & model.YGlobal(NodeID, False) & vbCrLf & "Z  " & model.ZGlobal(NodeID, False) & vbCrLf
+            Dim show_string = "Node  " & NodeID & vbCrLf & "X  " & model.XGlobal(NodeID, False) & vbCrLf & "Y  " & model.YGlobal(NodeID, False) & vbCrLf & "Z  " & model.ZGlobal(NodeID, False) & vbCrLf
             If model.ActiveFieldValueType > 0 Then
                 Dim FieldValue As Double
                 FieldValue = model.ActiveNodeFieldValue(model.ActiveFieldValueType, NodeID)
@@ -179,7 +221,7 @@ Partial Friend Class NodeSelection
         Dim PointVec As Microsoft.Xna.Framework.Vector3
         For N1 = 1 To model.NNGESGlobal
             If model.NodeVisible(N1) Then
-                display.ProjectPoint(model.Node(N1, True), model.YGlobal(N1, True), model.ZGlobal(N1, True), PointVec.X, PointVec.Y, PointVec.Z)
+                display.ProjectPoint(model.XGlobal(N1, True), model.YGlobal(N1, True), model.ZGlobal(N1, True), PointVec.X, PointVec.Y, PointVec.Z)
                 ' The bounds are inclusive and assume X1 <= X2 and Y1 <= Y2; otherwise no node
                 ' passes. Each hit toggles, so dragging over the same area again deselects.
                 If PointVec.X <= X2 And PointVec.X >= X1 And PointVec.Y <= Y2 And PointVec.Y >= Y1 Then
@@ -196,7 +238,7 @@ Partial Friend Class NodeSelection
         Dim PointVec As Microsoft.Xna.Framework.Vector3
         For N1 = 1 To model.NNGESGlobal
             If model.NodeVisible(N1) Then
-                display.ProjectPoint(model.Node(N1, True), model.YGlobal(N1, True), model.ZGlobal(N1, True), PointVec.X, PointVec.Y, PointVec.Z)
+                display.ProjectPoint(model.XGlobal(N1, True), model.YGlobal(N1, True), model.ZGlobal(N1, True), PointVec.X, PointVec.Y, PointVec.Z)
                 ' The distance is measured in projected screen coordinates and is inclusive. A
                 ' point at (3,4) from the centre is picked with radius 5.
                 If Math.Sqrt((PointVec.X - X) ^ 2 + (PointVec.Y - Y) ^ 2) <= radius Then

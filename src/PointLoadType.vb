@@ -51,4 +51,6 @@ Public Enum PointLoadType
     RotationalInertiaY = 44
     RotationalInertiaZ = 45
     ThermalStrainRefTemperature = 46
+    ' The last type, which ends the range of every node load and constraint.
+    DeformationCouple_z = MaxTypes
 End Enum

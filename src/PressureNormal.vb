@@ -67,9 +67,9 @@ Friend Class PressureNormal
                 ' The load vector holds three entries per node, 1-based: node n uses 3n-2,
                 ' 3n-1 and 3n for X, Y and Z. Node 2 therefore takes entries 4, 5 and 6.
                 For node = 1 To .EType
-                    equations.ApplyLoad(.NI(node), PointLoadType.ForceX, localLoadVector((node - 1) * 3 + 1), loadCaseId)
-                    equations.ApplyLoad(.NI(node), PointLoadType.ForceY, localLoadVector((node - 1) * 3 + 2), loadCaseId)
-                    equations.ApplyLoad(.NI(node), PointLoadType.ForceZ, localLoadVector((node - 1) * 3 + 3), loadCaseId)
+                    equations.ApplyLoad(.Links(node), PointLoadType.ForceX, localLoadVector((node - 1) * 3 + 1), loadCaseId)
+                    equations.ApplyLoad(.Links(node), PointLoadType.ForceY, localLoadVector((node - 1) * 3 + 2), loadCaseId)
+                    equations.ApplyLoad(.Links(node), PointLoadType.ForceZ, localLoadVector((node - 1) * 3 + 3), loadCaseId)
                 Next
             End With
         Next

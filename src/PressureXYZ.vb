@@ -74,9 +74,9 @@ Friend Class PressureXYZ
 
             ' Three entries per node, 1-based: node n uses 3n-2, 3n-1 and 3n for X, Y and Z.
             For node = 1 To elem.EType
-                equations.ApplyLoad(elem.NI(node), PointLoadType.ForceX, localLoadVector((node - 1) * 3 + 1), loadCaseId)
-                equations.ApplyLoad(elem.NI(node), PointLoadType.ForceY, localLoadVector((node - 1) * 3 + 2), loadCaseId)
-                equations.ApplyLoad(elem.NI(node), PointLoadType.ForceZ, localLoadVector((node - 1) * 3 + 3), loadCaseId)
+                equations.ApplyLoad(elem.Links(node), PointLoadType.ForceX, localLoadVector((node - 1) * 3 + 1), loadCaseId)
+                equations.ApplyLoad(elem.Links(node), PointLoadType.ForceY, localLoadVector((node - 1) * 3 + 2), loadCaseId)
+                equations.ApplyLoad(elem.Links(node), PointLoadType.ForceZ, localLoadVector((node - 1) * 3 + 3), loadCaseId)
             Next
         Next
     End Sub

@@ -169,7 +169,7 @@ Friend Class ProjectClass
             writer.Close()
         End Using
     End Sub
-    Public Sub SaveToFile(ByVal FileName As String, ByVal stlAscii As Boolean, ByVal fileFormatVersion As LimlFormatVersion)
+    Public Sub SaveToFile(ByVal FileName As String, Optional ByVal stlAscii As Boolean = True, Optional ByVal fileFormatVersion As LimlFormatVersion = LimlFormatVersion.v8)
         ' The node limit is checked on the model before any format is written. LIML saves also
         ' check the solution below.
         If MDLmodel.NNGESGlobal > NodeLimit() Then

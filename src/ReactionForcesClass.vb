@@ -34,7 +34,7 @@ Friend Class ReactionForcesClass
     Public Function IsEmpty() As Boolean
         Return ReactionForces.Count() = 0
     End Function
-    Public Function ManagerTreeNode() As Windows.Forms.TreeNode Implements Lisa8.IManagerNodeOperations.ManagerTreeNode
+    Public Function ManagerTreeNode() As Windows.Forms.TreeNode
         Dim RefCoordNode As New ManagerCustomTreeNode("Reaction Forces", Me)
         RefCoordNode.ImageIndex = 4
         RefCoordNode.SelectedImageIndex = 4

@@ -116,7 +116,7 @@ Friend Class SelectionPropertyCollection
         Return returnValue Or ViewChanges.Manager
     End Function
 
-    Public Function ManagerTreeNodes(ByVal model As ModelData, ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection, ByVal isInitialConditions As Boolean, Optional ByVal namedSelection As INamedSelection = Nothing) As List(Of Windows.Forms.TreeNode)
+    Public Function ManagerTreeNodes(ByVal model As ModelData, ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection, Optional ByVal isInitialConditions As Boolean = False, Optional ByVal namedSelection As INamedSelection = Nothing) As List(Of Windows.Forms.TreeNode)
         Dim arrayList As New List(Of Windows.Forms.TreeNode)
         For Each selectionProperty As ISelectionProperty In Items
             If (namedSelection Is Nothing) Or selectionProperty.HasNamedSelection(namedSelection) Then
@@ -1278,7 +1278,7 @@ Friend Class SelectionPropertyCollection
         Next
     End Sub
 
-    Public Sub ApplyLoads(ByVal model As ModelData, ByVal equations As ISolvable, ByVal loadCaseId As Integer, ByVal nodalTemperatures As Double())
+    Public Sub ApplyLoads(ByVal model As ModelData, ByVal equations As ISolvable, ByVal loadCaseId As Integer, Optional ByVal nodalTemperatures As Double() = Nothing)
         For Each selectionProperty In Items
             selectionProperty.ApplyLoads(model, equations, loadCaseId, nodalTemperatures)
         Next

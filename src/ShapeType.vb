@@ -19,4 +19,11 @@ Friend Enum ShapeType
     HEX8 = 14
     HEX20 = 15
     QUAD12 = 16
+    ' Other names that callers use for the shapes above.
+    None = 0
+    SolidQuadrilateral = QUAD4
+    shell = QUAD4
+    Cube_8Nodes = HEX8
+    SPLINE3 = LINE3
+    RectHex = LINE2
 End Enum

@@ -740,7 +740,7 @@ Friend Class SolvableLoadCollection
             loadsToWrite = Loads
         End If
         ' Master-slave links are never written from here.
-        loadsToWrite.WriteLimlFile(Writer, ActiveMode:=True, WriteVersion:=LimlFormatVersion.v7, MightHaveThermalStrain:=Me.MightHaveThermalStrain, convertTemperatures:=convertTemperatures, WriteMasterSlaves:=False)
+        loadsToWrite.WriteLimlFile(Writer, allowForReactions:=True, fileFormatVersion:=LimlFormatVersion.v7, MightHaveThermalStrain:=Me.MightHaveThermalStrain, convertTemperatures:=convertTemperatures)
 
     End Sub
 

@@ -126,13 +126,13 @@ Friend Class TimeStepCollection : Implements IFieldValueGroup
 #End Region 'ReadLimlFile
 
 
-    Public Function DoesItNeedToRefreshManager() As Boolean Implements IFieldValueGroup.DoesItNeedToRefreshManager
+    Public Function DoesItNeedToRefreshManager() As Boolean
 
         Return FieldValuesSummary.DoesItNeedToRefreshManager
 
     End Function
 
-    Public Function ManagerTreeNodes(model As ModelData) As Collections.Generic.List(Of TreeNode) Implements IFieldValueGroup.ManagerTreeNodes
+    Public Function ManagerTreeNodes(model As ModelData) As Collections.Generic.List(Of TreeNode)
 
         Return (FieldValuesSummary.ManagerTreeNodes(model))
 
@@ -342,7 +342,7 @@ Friend Class TimeStepCollection : Implements IFieldValueGroup
     ''' <summary>
     ''' Returns False when no flag is set.
     ''' </summary>
-    Function DoesItNeedToRenderGraphics() As Boolean Implements IFieldValueGroup.DoesItNeedToRenderGraphics
+    Function DoesItNeedToRenderGraphics() As Boolean
 
         If ViewChanges.Graphics = True Or ViewChanges.Mesh = True _
         Or FieldValuesSummary.DoesItNeedToRenderGraphics = True Then Return True
@@ -396,8 +396,8 @@ Friend Class TimeStepCollection : Implements IFieldValueGroup
 
 #Region "RenderColorKey"
 
-    Public Sub RenderColorKey(ByRef Display As ViewSettings, ByVal xnaDevice As GraphicsDevice, ByRef effect As BasicEffect) _
-        Implements IFieldValueGroup.RenderColorKey
+    Public Sub RenderColorKey(ByRef Display As ViewSettings, ByVal xnaDevice As GraphicsDevice, ByRef effect As BasicEffect)
+
 
         Dim discreteTimeValue As Double = ActiveTimeValueDiscrete()
         ' The constant is the value ActiveTimeValueDiscrete returns when no step is active; the
@@ -570,7 +570,7 @@ Friend Class TimeStepCollection : Implements IFieldValueGroup
 
     Private AnimationPreviousRealTime As Date
 
-    Private _AnimationDuration As TimeSpan
+    Private _AnimationDuration As TimeSpan = TimeSpan.FromSeconds(5)
 
     Public Sub AnimationToggle()
 
@@ -641,7 +641,7 @@ Friend Class TimeStepCollection : Implements IFieldValueGroup
 #Region "CompareSolution"
     Public Function CompareSolution _
         (ByVal trialTimeSteps As TimeStepCollection, ByVal numberOfNodes As Integer, ByVal leadingText As String) _
-         As String Implements IFieldValueGroup.CompareSolution
+         As String
 
         Dim message As New Text.StringBuilder
 
@@ -690,7 +690,7 @@ Friend Class TimeStepCollection : Implements IFieldValueGroup
 
 #Region "ShowTimeGraph"
 
-    Public Sub ShowTimeGraph(nodeId As Integer) Implements IFieldValueGroup.ShowTimeGraph
+    Public Sub ShowTimeGraph(nodeId As Integer)
         Dim timeGraphData As New ZedGraph.PointPairList
         If FieldValuesSummary.ActiveFieldValue <> Nothing Then
             For Each currentStep In Items.Values
@@ -731,8 +731,8 @@ Friend Class TimeStepCollection : Implements IFieldValueGroup
     Implements IFieldValueGroup.FillTable
 
         'fill in the titles of the data columns
-        table.Value(1) = "Time step"
-        table.Value(2) = "Time"
+        table.HeaderName(1) = "Time step"
+        table.HeaderName(2) = "Time"
 
         'fill in the values of the data
         For Each timeStepNo In Items.Keys

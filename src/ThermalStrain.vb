@@ -57,7 +57,7 @@ Friend Class ThermalStrain
     ''' Does nothing until a reference temperature is set. Otherwise, for each load case, it adds x,
     ''' y and z forces at every node of every element.
     ''' </summary>
-    Public Sub Apply(ByRef Model As ModelData, ByVal equations As ISolvable) Implements ISolvable.Apply
+    Public Sub Apply(ByRef Model As ModelData, ByVal equations As ISolvable)
         Dim AUe As Double ' Area of element
         Dim PR As Double ' Poisson's ratio
         Dim EXPANX As Double, EXPANY As Double, EXPANZ As Double ' Expansion coefficients

@@ -328,7 +328,7 @@ Partial Friend Class ModelData
             nodeWarning = False
             For w = 1 To Me.element(ElemOther).EType
                 For m = w + 1 To Me.element(ElemOther).EType
-                    If Me.element(ElemOther).N(w) = Me.element(ElemOther).N(m) Then
+                    If Me.element(ElemOther).Links(w) = Me.element(ElemOther).Links(m) Then
                         nodeWarning = True
                     End If
                 Next m
@@ -361,7 +361,7 @@ Partial Friend Class ModelData
                         For w = 1 To Me.element(ElemDep).EType
                             AddedFlag = False
                             For jw = 1 To Me.element(ElemDep).EType
-                                If Me.element(ElemDep).N(w) = Me.element(ElemOther).N(jw) Then
+                                If Me.element(ElemDep).Links(w) = Me.element(ElemOther).Links(jw) Then
                                     AddedFlag = True
                                     Exit For
                                 End If

@@ -47,37 +47,37 @@ Friend Class frmComp
 			If Me.Chk090DEG.CheckState = System.Windows.Forms.CheckState.Checked Then
 				' The quadrant number goes on as the last comma-separated value. For example,
 				' "0,0,0,0" becomes "0,0,0,0,1" for 0-90 degrees.
-				vModel = SingleComps_F(modID, Trim(Me.txtParam.Text & ",1"))
-				MergeMesh(Project.MDLmodel, vModel, Nothing)
+				vModel = MeshTools.SingleComps_F(modID, Trim(Me.txtParam.Text & ",1"))
+				MeshTools.MergeMesh(Project.MDLmodel, vModel, Nothing)
 				iCount = iCount + 1
 			End If
 			
 			If Me.Chk90180DEG.CheckState = System.Windows.Forms.CheckState.Checked Then
-				vModel = SingleComps_F(modID, Trim(Me.txtParam.Text & ",2"))
-				MergeMesh(Project.MDLmodel, vModel, Nothing)
+				vModel = MeshTools.SingleComps_F(modID, Trim(Me.txtParam.Text & ",2"))
+				MeshTools.MergeMesh(Project.MDLmodel, vModel, Nothing)
 				iCount = iCount + 1
 			End If
 			
 			If Me.Chk180270DEG.CheckState = System.Windows.Forms.CheckState.Checked Then
-				vModel = SingleComps_F(modID, Trim(Me.txtParam.Text & ",3"))
-				MergeMesh(Project.MDLmodel, vModel, Nothing)
+				vModel = MeshTools.SingleComps_F(modID, Trim(Me.txtParam.Text & ",3"))
+				MeshTools.MergeMesh(Project.MDLmodel, vModel, Nothing)
 				iCount = iCount + 1
 			End If
 			
 			If Me.Chk270360DEG.CheckState = System.Windows.Forms.CheckState.Checked Then
-				vModel = SingleComps_F(modID, Trim(Me.txtParam.Text & ",4"))
-				MergeMesh(Project.MDLmodel, vModel, Nothing)
+				vModel = MeshTools.SingleComps_F(modID, Trim(Me.txtParam.Text & ",4"))
+				MeshTools.MergeMesh(Project.MDLmodel, vModel, Nothing)
 				iCount = iCount + 1
 			End If
 		Else
-			vModel = SingleComps_F(modID, Trim(Me.txtParam.Text))
-			MergeMesh(Project.MDLmodel, vModel, Nothing)
+			vModel = MeshTools.SingleComps_F(modID, Trim(Me.txtParam.Text))
+			MeshTools.MergeMesh(Project.MDLmodel, vModel, Nothing)
 		End If
 		
 		' Runs only if some nodes were added, so an empty result leaves the selection and views as
 		' they are.
 		If Project.MDLmodel.NNGESGlobal > LastNodeOld Then
-			MergeByElements(Project.MDLmodel, New List(Of Integer), LastElementOld)
+			MeshTools.MergeByElements(Project.MDLmodel, New List(Of Integer), LastElementOld)
 			Project.MDLmodel.ClearSelection()
 			Project.MDLmodel.NamedSelections.CurrentType(Project.MDLmodel) = SelectionType.Elements
 			' Elements numbered above LastElementOld are the ones just merged.

@@ -33,20 +33,20 @@ Friend Class frmCyNoz
         Project.MDLmodel.SelectionProperties.Add(New spPressure(pressure, nst))
 
         ' buiding mesh nozzle
-        If Check2.CheckState = CheckState.Checked Then Nozzle(Project.MDLmodel, Dnozzle, Dshell, -1, heightNozzle, thicknessNozzle, nst)
+        If Check2.CheckState = CheckState.Checked Then MeshTools.Nozzle(Project.MDLmodel, Dnozzle, Dshell, -1, heightNozzle, thicknessNozzle, nst)
 
         ' buiding flange part
-        If Check3.CheckState = CheckState.Checked Then Flange(Project.MDLmodel, Dnozzle, FlangeD, Dshell / 2 + heightNozzle, Flange_Thickness)
+        If Check3.CheckState = CheckState.Checked Then MeshTools.Flange(Project.MDLmodel, Dnozzle, FlangeD, Dshell / 2 + heightNozzle, Flange_Thickness)
 
 
         'buiding Pad
-        If Check4.CheckState = CheckState.Checked Then Pad(Project.MDLmodel, PadNozzle, Dnozzle, Dshell, -1, PadThickness + ShellThic, nst)
+        If Check4.CheckState = CheckState.Checked Then MeshTools.Pad(Project.MDLmodel, PadNozzle, Dnozzle, Dshell, -1, PadThickness + ShellThic, nst)
 
         ' buiding cylindrical shell with hole
-        If Check5.CheckState = CheckState.Checked Then CylinderWithHole(Project.MDLmodel, PadNozzle, Dshell, D_external, D_external / 2, ShellThic, nst)
+        If Check5.CheckState = CheckState.Checked Then MeshTools.CylinderWithHole(Project.MDLmodel, PadNozzle, Dshell, D_external, D_external / 2, ShellThic, nst)
 
         ' merging the mesh
-        MergeByElements(Project.MDLmodel, New List(Of Integer), Group)
+        MeshTools.MergeByElements(Project.MDLmodel, New List(Of Integer), Group)
 
         Project.MDLmodel.FindFittedSize()
 

@@ -65,7 +65,7 @@ Public Class frmDeformed
         Dim maxz As Double
         Dim factor As Double
         Dim MaxDisp As Double
-        Dim DGroup As FieldValueGroup
+        Dim DGroup As IFieldValueGroup
 
         Data = Project.GPHModel
         DGroup = Data.ActiveFieldValueGroup

@@ -45,9 +45,9 @@ Friend Class frmElementList
             End If
             ' EType is used as the count of connected nodes. For example, 4 nodes give
             ' "12,13,17,16".
-            str = Elem.Connection(1)
+            str = Elem.Links(1)
             For j = 2 To Elem.EType
-                str = str & "," & Elem.Connection(j)
+                str = str & "," & Elem.Links(j)
             Next
             listitem.SubItems.Add(str)
             List1.Items.Add(listitem)
@@ -60,7 +60,7 @@ Friend Class frmElementList
         LstNodes.Items.Clear()
         For i = 1 To nnodes
             listitem = New ListViewItem(CStr(i))
-            listitem.SubItems.Add(CStr(model.X(i, False)))
+            listitem.SubItems.Add(CStr(model.XGlobal(i, False)))
             listitem.SubItems.Add(CStr(model.YGlobal(i, False)))
             listitem.SubItems.Add(CStr(model.ZGlobal(i, False)))
             LstNodes.Items.Add(listitem)

@@ -22,7 +22,7 @@ Public Class frmExtrude
 			If optYNeg.Checked Then Dir = -2
 			If optZNeg.Checked Then Dir = -3
             If optNNeg.Checked Then Dir = -4
-			Call Extrude(Project.MDLmodel, FaceList, Dir, valdbl(txtThickness.Text), valint(txtNumberOfElements.Text))
+			Call MeshTools.Extrude(Project.MDLmodel, FaceList, Dir, valdbl(txtThickness.Text), valint(txtNumberOfElements.Text))
 		End If
 		' Reached even with a non-positive count; the dialog then closes without extruding.
 		WindowView.RefreshAll()

@@ -74,6 +74,15 @@ Friend Class ComponentCollectionOperations
         _Project.IsPostPro = Model.IsSolution
     End Sub
 
+    Public Function GetMenu() As ContextMenuStrip Implements IManagerNodeOperations.GetMenu
+        Dim ContextMenuStrip = New ContextMenuStrip()
+        If Not Model.IsSolution Then
+            ContextMenuStrip.Items.Add("Add selected elements to new component", My.Resources.JigsawPiece, AddressOf Model.AddSelectedElementsToNewComponent_Click)
+            If Model.SelectedElements(False, False).Count = 0 Then ContextMenuStrip.Items(0).Enabled = False
+        End If
+        Return ContextMenuStrip
+    End Function
+
     Public Sub StoreExpandedState(ByVal isExpanded As Boolean) Implements IManagerNodeOperations.StoreExpandedState
         Components.StoreExpandedState(isExpanded)
     End Sub

@@ -24,7 +24,7 @@ Public Class frmRevolve
             If optYNeg.Checked Then Dir = -2
             If optZNeg.Checked Then Dir = -3
 
-            Revolve(Project.MDLmodel, FaceList, Dir, valdbl(txtThickness.Text), valint(txtNumberOfElements.Text))
+            MeshTools.Revolve(Project.MDLmodel, FaceList, Dir, valdbl(txtThickness.Text), valint(txtNumberOfElements.Text))
 
         End If
         WindowView.RefreshAll()

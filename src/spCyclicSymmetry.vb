@@ -532,7 +532,7 @@ line2:
     ''' Same polar angle as in GenerateCyclicSymmetryConstraints but in radians, for example 3*PI/2
     ''' instead of 270. A node in both selections is written twice with the same value.
     ''' </summary>
-    Public Sub NodeTransformAngles(ByVal angles(,) As Double, ByVal model As ModelData) Implements ISelectionProperty.NodeTransformAngles
+    Public Sub NodeTransformAngles(ByVal angles(,) As Double, ByVal model As ModelData)
         Dim nodeList As New List(Of Integer)
         nodeList.AddRange(Masters)
         nodeList.AddRange(Slaves)

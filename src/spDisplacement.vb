@@ -161,7 +161,7 @@ Friend Class spDisplacement
 		Return (vNode)
 	End Function
 
-	Public ReadOnly Property NsName() As String Implements ISelectionProperty.NsName
+	Public ReadOnly Property NsName() As String
 		Get
 			If NamedSelection Is Nothing Then Return ("")
 			Return (NamedSelection.Name)
@@ -318,7 +318,7 @@ Friend Class spDisplacement
             For j = vsCur - arrows To vsCur - 1
                 ' Translation comes last, so the scaling and rotation above act about the arrow's
                 ' own origin instead of the model origin.
-                vertices(j).position.X = vertices(j).position.X + Model.X(i)
+                vertices(j).position.X = vertices(j).position.X + Model.XGlobal(i)
                 vertices(j).position.Y = vertices(j).position.Y + Model.YGlobal(i)
                 vertices(j).position.Z = vertices(j).position.Z + Model.ZGlobal(i)
             Next

@@ -91,7 +91,7 @@ Friend Class spFixed
 		End If
 	End Sub
 
-	ReadOnly Property NsName() As String Implements ISelectionProperty.NsName
+	ReadOnly Property NsName() As String
 		Get
 			If NamedSelection Is Nothing Then Return ("")
 			Return (NamedSelection.Name)
@@ -274,7 +274,7 @@ Friend Class spFixed
                 ' offset is added.
                 For i = 0 To triCyl - 1
                     vsVertices(nTarget) = vertices(i)
-                    vsVertices(nTarget).position.X = vsVertices(nTarget).position.X + Model.X(node)
+                    vsVertices(nTarget).position.X = vsVertices(nTarget).position.X + Model.XGlobal(node)
                     vsVertices(nTarget).position.Y = vsVertices(nTarget).position.Y + Model.YGlobal(node)
                     vsVertices(nTarget).position.Z = vsVertices(nTarget).position.Z + Model.ZGlobal(node)
                     nTarget += 1

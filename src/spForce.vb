@@ -135,7 +135,7 @@ Friend Class spForce
         End If
     End Sub
 
-    ReadOnly Property NsName As String Implements ISelectionProperty.NsName
+    ReadOnly Property NsName As String
         Get
             If mNamedSelection Is Nothing Then Return ""
             Return mNamedSelection.Name

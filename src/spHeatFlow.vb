@@ -174,7 +174,7 @@ Friend Class spHeatFlow
         Return node
     End Function
 
-    ReadOnly Property NsName As String Implements ISelectionProperty.NsName
+    ReadOnly Property NsName As String
         Get
             If mNamedSelection Is Nothing Then Return ""
             Return mNamedSelection.Name

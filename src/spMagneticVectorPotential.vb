@@ -112,7 +112,7 @@ Friend Class spMagneticVectorPotential
         Me.ViewChanges.Manager = False
         Return nameNode
     End Function
-    Public ReadOnly Property NsName() As String Implements ISelectionProperty.NsName
+    Public ReadOnly Property NsName() As String
         Get
             If NamedSelection Is Nothing Then Return "" Else Return NamedSelection.Name
         End Get

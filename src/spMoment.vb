@@ -116,7 +116,7 @@ Friend Class spMoment
         Moment.WriteLimlFile(Writer)
         Writer.WriteEndElement()
     End Sub
-    Public ReadOnly Property NsName() As String Implements ISelectionProperty.NsName
+    Public ReadOnly Property NsName() As String
         Get
             If NamedSelection Is Nothing Then Return "" Else Return NamedSelection.Name
         End Get

@@ -189,7 +189,7 @@ Class spRadiation
         Return ViewChanges.Manager
     End Function
 
-    ReadOnly Property NsName() As String Implements ISelectionProperty.NsName
+    ReadOnly Property NsName() As String
         Get
             If NamedSelection Is Nothing Then Return ""
             Return NamedSelection.Name

@@ -164,7 +164,7 @@ Class spRobin
         Return ViewChanges.Manager
     End Function
 
-    ReadOnly Property NsName() As String Implements ISelectionProperty.NsName
+    ReadOnly Property NsName() As String
         Get
             If NamedSelection Is Nothing Then Return ""
             Return NamedSelection.Name
