@@ -700,14 +700,14 @@ Module CommonCode
             LSolverB.NativeSolver.matrixmatrix(transa, transb, m, n, k, alpha, a, b, c)
         End Sub
         'a is mxk, or kxm, b is kxn or nxk.  transa is no if a is mxk. transb is no if b is kxn
-        'c = alpha*op(a)*op(b), 
+        'c = c + alpha*op(a)*op(b), 
         'op(a) means that either a or the transpose of a is used.
         'arguments: (transa, transb, #rows a, #cols b, #cols a, alpha, a, b, c)
 
 
         Public Sub MatrixMatrixMultiply(ByVal left As LittleMatrix, ByVal right As LittleMatrix, ByVal factor As Double, ByVal transLeft As Boolean, ByVal transRight As Boolean)
             ' Me must already have the size of the result. m and n come from Me's rows and
-            ' columns, and k comes from right.NumRows. The product replaces Me's contents.
+            ' columns, and k comes from right.NumRows. The product is added to Me's contents.
             Dim mr, mc, ic As Integer
             mc = (UBound(Matrix1D) + 1) \ NumRows
             mr = NumRows

@@ -79,7 +79,7 @@ Partial Class frmGlobalProperties
         Me.cboAnalysisType.FormattingEnabled = True
         Me.cboAnalysisType.Location = New System.Drawing.Point(220, 12)
         Me.cboAnalysisType.Name = "cboAnalysisType"
-        Me.cboAnalysisType.Size = New System.Drawing.Size(340, 23)
+        Me.cboAnalysisType.Size = New System.Drawing.Size(296, 23)
         Me.cboAnalysisType.TabIndex = 0
         '
         'lblNumberOfModes

@@ -12,25 +12,18 @@ Public Module NativeSolver
     Private Const DssZeroPivot As Integer = -1
 
     ''' <summary>
-    ''' BLAS dgemm with beta 0: c = alpha * op(a) * op(b), every matrix column by column. a is m x k
+    ''' BLAS dgemm with beta 1: c = c + alpha * op(a) * op(b), every matrix column by column. a is m x k
     ''' (k x m when transa is 1), b is k x n (n x k when transb is 1) and c is m x n.
     ''' </summary>
     Public Sub matrixmatrix(ByRef transa As Integer, ByRef transb As Integer, ByRef m As Integer, ByRef n As Integer, ByRef k As Integer, ByRef alpha As Double, ByVal a As Double(), ByVal b As Double(), ByVal c As Double())
         Dim am, bm, cm As MathNet.Numerics.LinearAlgebra.Double.DenseMatrix
         If transa = 0 Then am = New MathNet.Numerics.LinearAlgebra.Double.DenseMatrix(m, k, a) Else am = New MathNet.Numerics.LinearAlgebra.Double.DenseMatrix(k, m, a)
         If transb = 0 Then bm = New MathNet.Numerics.LinearAlgebra.Double.DenseMatrix(k, n, b) Else bm = New MathNet.Numerics.LinearAlgebra.Double.DenseMatrix(n, k, b)
-        ' Bound to c, so the product lands in the caller's array.
+        ' Bound to c, so the product is added to what the caller's array holds.
         cm = New MathNet.Numerics.LinearAlgebra.Double.DenseMatrix(m, n, c)
-        If transa = 0 And transb = 0 Then
-            am.Multiply(bm, cm)
-        ElseIf transb = 0 Then
-            am.TransposeThisAndMultiply(bm, cm)
-        ElseIf transa = 0 Then
-            am.TransposeAndMultiply(bm, cm)
-        Else
-            am.Transpose().TransposeAndMultiply(bm, cm)
-        End If
-        cm.Multiply(alpha, cm)
+        If transa <> 0 Then am = am.Transpose()
+        If transb <> 0 Then bm = bm.Transpose()
+        cm.Add(am.Multiply(bm).Multiply(alpha), cm)
     End Sub
 
     ''' <summary>
@@ -108,6 +101,7 @@ Public Module NativeSolver
     ''' w and their b-normalised vectors, n long each, one after another to z.
     ''' </summary>
     Public Sub SolveLAPACKReal(ByRef n As Integer, ByVal ap() As Double, ByVal bp() As Double, ByRef il As Integer, ByRef iu As Integer, ByVal w() As Double, ByVal z() As Double, ByRef info As Integer)
+        If 3 * iu < n AndAlso FewLowest(n, ap, bp, 1, il, iu, w, z, info) Then Return
         Dim am = MathNet.Numerics.LinearAlgebra.Matrix(Of Double).Build.Dense(n, n)
         Dim bm = MathNet.Numerics.LinearAlgebra.Matrix(Of Double).Build.Dense(n, n)
         For j As Integer = 0 To n - 1
@@ -141,6 +135,11 @@ Public Module NativeSolver
     ''' </summary>
     Public Sub LISAeigencomplex(ByRef n As Integer, ByVal ap As Array, ByVal bp As Array, ByRef il As Integer, ByRef iu As Integer, ByVal w() As Double, ByVal z As Array, ByRef info As Integer)
         Dim ad = ComplexToDoubles(ap), bd = ComplexToDoubles(bp)
+        Dim zd(2 * z.Length - 1) As Double
+        If 3 * iu < n AndAlso FewLowest(n, ad, bd, 2, il, iu, w, zd, info) Then
+            DoublesToComplex(zd, z)
+            Return
+        End If
         Dim am = MathNet.Numerics.LinearAlgebra.Matrix(Of System.Numerics.Complex).Build.Dense(n, n)
         Dim bm = MathNet.Numerics.LinearAlgebra.Matrix(Of System.Numerics.Complex).Build.Dense(n, n)
         For j As Integer = 0 To n - 1
@@ -161,7 +160,6 @@ Public Module NativeSolver
         cm = (cm + cm.ConjugateTranspose()) * 0.5
         Dim evd = cm.Evd(MathNet.Numerics.LinearAlgebra.Symmetricity.Hermitian)
         Dim order = Enumerable.Range(0, n).OrderBy(Function(i) evd.EigenValues(i).Real).ToArray()
-        Dim zd(2 * z.Length - 1) As Double
         For j As Integer = il To iu
             w(j - il) = evd.EigenValues(order(j - 1)).Real
             Dim xv = linv.ConjugateTransposeThisAndMultiply(evd.EigenVectors.Column(order(j - 1)))
@@ -216,6 +214,77 @@ Public Module NativeSolver
     ' ---------------------------------------------------------------------------------------
     ' Helpers
     ' ---------------------------------------------------------------------------------------
+
+    ''' <summary>
+    ''' The lowest few eigenpairs of a dense packed pencil (width 1 real, 2 for (real, imaginary)
+    ''' pairs), found from its nonzero pattern by NearShift: when a - shift b is positive definite
+    ''' for a shift just below the diagonal ratios, no eigenvalue lies below the shift and those
+    ''' nearest it are the lowest. False when b is not definite or the shift does not hold, and
+    ''' the dense route decides.
+    ''' </summary>
+    Private Function FewLowest(ByVal n As Integer, ByVal ad() As Double, ByVal bd() As Double, ByVal width As Integer, ByVal il As Integer, ByVal iu As Integer, ByVal w() As Double, ByVal zd() As Double, ByRef info As Integer) As Boolean
+        Dim av() As Double = Nothing, ai() As Integer = Nothing, aj() As Integer = Nothing
+        Dim bv() As Double = Nothing, bi() As Integer = Nothing, bj() As Integer = Nothing
+        PackedToRows(n, ad, width, av, ai, aj)
+        PackedToRows(n, bd, width, bv, bi, bj)
+        Dim m As Integer = n, nev As Integer = iu
+        If width = 2 Then
+            RealForm(n, av, ai, aj, av, ai, aj)
+            RealForm(n, bv, bi, bj, bv, bi, bj)
+            m = 2 * n : nev = 2 * iu
+        End If
+        Try
+            CSparse.Double.Factorization.SparseCholesky.Create(SymColumns(m, bv, bi, bj, 0, Nothing, Nothing, Nothing), CSparse.ColumnOrdering.MinimumDegreeAtPlusA)
+        Catch ex As Exception
+            Return False
+        End Try
+        Dim lo As Double = Double.MaxValue
+        For i As Integer = 0 To n - 1
+            Dim p As Integer = width * (i + i * (i + 1) \ 2)
+            If bd(p) > 0 Then lo = Math.Min(lo, ad(p) / bd(p))
+        Next
+        If Not lo > 0 Then Return False
+        Dim vals(nev - 1), vecs(m * nev - 1) As Double, dss As Integer
+        NearShift(nev, m, bv, bi, bj, av, ai, aj, False, 0, -0.00000001 * lo, vals, vecs, info, dss, True)
+        If dss <> 0 Then Return False
+        For j As Integer = il To iu
+            ' In the 2n form each eigenvalue comes twice; the first of the pair is taken.
+            Dim q As Integer = width * (j - 1)
+            w(j - il) = vals(q)
+            For i As Integer = 0 To n - 1
+                If width = 1 Then
+                    zd((j - il) * n + i) = vecs(q * m + i)
+                Else
+                    zd(2 * ((j - il) * n + i)) = vecs(q * m + i)
+                    zd(2 * ((j - il) * n + i) + 1) = vecs(q * m + n + i)
+                End If
+            Next
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' 1-based upper compressed rows of a packed upper triangle (width 1 real, 2 for (real,
+    ''' imaginary) pairs), keeping the diagonal and the nonzero entries.
+    ''' </summary>
+    Private Sub PackedToRows(ByVal n As Integer, ByVal d() As Double, ByVal width As Integer, ByRef v() As Double, ByRef ia() As Integer, ByRef ja() As Integer)
+        Dim lv As New List(Of Double), lj As New List(Of Integer)
+        ReDim ia(n)
+        For r As Integer = 0 To n - 1
+            ia(r) = lj.Count + 1
+            For c As Integer = r To n - 1
+                Dim p As Integer = width * (r + c * (c + 1) \ 2)
+                If c = r OrElse d(p) <> 0 OrElse (width = 2 AndAlso d(p + 1) <> 0) Then
+                    lj.Add(c + 1)
+                    For t As Integer = 0 To width - 1
+                        lv.Add(d(p + t))
+                    Next
+                End If
+            Next
+        Next
+        ia(n) = lj.Count + 1
+        v = lv.ToArray() : ja = lj.ToArray()
+    End Sub
 
     ''' <summary>Inverse of a lower triangular matrix by forward substitution, column by column.</summary>
     Private Function LowerInverse(ByVal l As MathNet.Numerics.LinearAlgebra.Matrix(Of Double)) As MathNet.Numerics.LinearAlgebra.Matrix(Of Double)
@@ -306,12 +375,19 @@ Public Module NativeSolver
     ''' theta of OP give lambda = sigma + 1 / theta. The block of two keeps pairs of equal
     ''' eigenvalues, which the complex 2n form always has.
     ''' </summary>
-    Private Sub NearShift(ByVal nev As Integer, ByVal n As Integer, ByVal gv() As Double, ByVal gi() As Integer, ByVal gj() As Integer, ByVal kv() As Double, ByVal ki() As Integer, ByVal kj() As Integer, ByVal buckling As Boolean, ByVal ncv As Integer, ByVal sigma As Double, ByVal EValues() As Double, ByVal EVectors() As Double, ByRef info As Integer, ByRef dsserrorcode As Integer)
+    Private Sub NearShift(ByVal nev As Integer, ByVal n As Integer, ByVal gv() As Double, ByVal gi() As Integer, ByVal gj() As Integer, ByVal kv() As Double, ByVal ki() As Integer, ByVal kj() As Integer, ByVal buckling As Boolean, ByVal ncv As Integer, ByVal sigma As Double, ByVal EValues() As Double, ByVal EVectors() As Double, ByRef info As Integer, ByRef dsserrorcode As Integer, Optional ByVal definite As Boolean = False)
         Const Tol As Double = 0.000000001
         Const MaxRestarts As Integer = 500
-        Dim ldl As CSparse.Double.Factorization.SparseLDL
+        ' k - sigma g; with definite set it must be positive definite, or the zero pivot code
+        ' is returned.
+        Dim ldl As CSparse.Factorization.ISolver(Of Double)
         Try
-            ldl = CSparse.Double.Factorization.SparseLDL.Create(SymColumns(n, kv, ki, kj, -sigma, gv, gi, gj), CSparse.ColumnOrdering.MinimumDegreeAtPlusA)
+            Dim sm = SymColumns(n, kv, ki, kj, -sigma, gv, gi, gj)
+            If definite Then
+                ldl = CSparse.Double.Factorization.SparseCholesky.Create(sm, CSparse.ColumnOrdering.MinimumDegreeAtPlusA)
+            Else
+                ldl = CSparse.Double.Factorization.SparseLDL.Create(sm, CSparse.ColumnOrdering.MinimumDegreeAtPlusA)
+            End If
         Catch ex As Exception
             dsserrorcode = DssZeroPivot
             info = 0
