@@ -2,6 +2,7 @@ Option Strict On
 
 
 <System.Runtime.InteropServices.ComVisible(True), _
+ System.Runtime.InteropServices.Guid("D1EC32C6-8715-4203-AF29-F5FBBBDA9FA4"), _
  System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class LisaCode
 

@@ -1,6 +1,7 @@
 Imports Microsoft.Win32
 Imports System.Runtime.InteropServices
 Imports System.Reflection
+<Assembly: Guid("42FDF99C-381E-4EBC-B1EE-3DF492D82409")>
 Public Class frmComRegistration
 
     Private Sub RefreshForm()
@@ -67,14 +68,13 @@ Public Class frmComRegistration
     End Function
     Private Function TypeLibGUID() As String
         Dim LisaAssembly As Assembly = Assembly.GetExecutingAssembly()
-        Return Marshal.GetTypeLibGuidForAssembly(LisaAssembly).ToString.ToUpper
+        ' The assembly's Guid attribute, which is what the runtime's type library GUID is when set.
+        Return CType(Attribute.GetCustomAttribute(LisaAssembly, GetType(GuidAttribute)), GuidAttribute).Value.ToUpper
     End Function
     Private Function TypeLibVersion() As String
         Dim LisaAssembly As Assembly = Assembly.GetExecutingAssembly()
-        Dim vMaj As Integer
-        Dim vMin As Integer
-        Marshal.GetTypeLibVersionForAssembly(LisaAssembly, vMaj, vMin)
-        Return vMaj.ToString & "." & vMin.ToString
+        ' The assembly version's major.minor, which is the runtime's type library version.
+        Return LisaAssembly.GetName.Version.ToString(2)
     End Function
 
     Private Sub frmComRegistration_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
