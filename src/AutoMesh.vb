@@ -712,7 +712,7 @@ Friend Class AutoMesh
             nm = New Process
             nm.StartInfo.FileName = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) + "\ngmeshb.exe"
 
-            nm.StartInfo.WorkingDirectory = CommonCode.TempFolder
+            nm.StartInfo.WorkingDirectory = CommonCode.TempFolder.Replace("\"c, Path.DirectorySeparatorChar)
             nm.StartInfo.WindowStyle = ProcessWindowStyle.Normal
             ' Both paths are quoted so spaces in the temp folder survive.
             nm.StartInfo.Arguments = Chr(34) & fileName & Chr(34) & " " & Chr(34) & netgenParametersFilepath & Chr(34)

@@ -76,7 +76,7 @@ Module CommonCode
                         Dim name = fi.FullName
                         Console.Out.Write(System.IO.Path.GetFileName(name) & " ...")
                         Project = New ProjectClass(name)
-                        AllNames.Append(name.Substring(name.LastIndexOf("\") + 1, name.Length - name.LastIndexOf("\") - 1))
+                        AllNames.Append(System.IO.Path.GetFileName(name))
                         ' The deep copy keeps the results loaded from the file as the reference.
                         ' The results produced by the solver run below are compared against it.
                         Dim GPH = Project.GPHModel.DeepCopy
@@ -130,7 +130,7 @@ Module CommonCode
                             Project = New ProjectClass(name)
                             ' The quoted file name and the model summary together form one CSV
                             ' line under SummaryHeader.
-                            Print(FN, """" & name.Substring(name.LastIndexOf("\") + 1, name.Length - name.LastIndexOf("\") - 1) & """")
+                            Print(FN, """" & System.IO.Path.GetFileName(name) & """")
                             PrintLine(FN, ", " & Project.MDLmodel.Summary)
                         Catch ex As Exception
                             MsgBox(name & "  " & ex.Message)
@@ -500,7 +500,7 @@ Module CommonCode
     Private FieldValuesFromShortNames As Dictionary(Of String, FieldValueType)
     ''' <summary>
     ''' Reverse lookup of the short names. Matching is exact and case-sensitive, and an unknown name
-    ''' returns StressXX instead of failing. Short names must be unique, or a later type replaces an
+    ''' returns None instead of failing. Short names must be unique, or a later type replaces an
     ''' earlier one in this table.
     ''' </summary>
     Public Function FieldValueFromShortName(ByVal FieldValueName As String) As FieldValueType
@@ -512,7 +512,7 @@ Module CommonCode
                 FieldValuesFromShortNames(FieldValueShortNames(FieldValueID)) = FieldValueID
             Next
         End If
-        If Not FieldValuesFromShortNames.TryGetValue(FieldValueName, RetVal) Then RetVal = FieldValueType.StressXX
+        If Not FieldValuesFromShortNames.TryGetValue(FieldValueName, RetVal) Then RetVal = FieldValueType.None
         Return RetVal
     End Function
 

@@ -95,6 +95,8 @@ Partial Friend Class ModelData
             AnalysisType = AnalysisTypeType.Static3D
         End If
         worker.ReportProgress(0, "Solving static stresses")
+        ' The stress stiffness is built from the stresses at the Gauss points.
+        Out_gp = True
         SolveStatic(Me, worker, "", "")
         Dim succeeded As Boolean = SolverSucceeded
         If succeeded Then GenerateElementResults()

@@ -186,7 +186,8 @@ Partial Friend Class Templates
             {1, 1, NA, NA, NA},
             {5, 5, 5, NA, NA},
             {6, 6, 6, NA, NA}}
-        ' Corners 1 and 2 marked. Seven edge segments cannot close with quads alone, so one child is a TRI3.
+        ' Corners 1 and 2 marked.
+        ' Seven edge segments cannot close with quads alone, so one child is a TRI3.
         TemplateData12 = {
             {5, 4, 4, NA, NA},
             {1, 2, NA, NA, NA},

@@ -290,7 +290,7 @@ Partial Class frmModel
             "Fit to sphere/cylinder/cone"})
         If faces Then names.AddRange(New String() {"Extrude", "Revolve", "Loft"})
         If elements Then names.AddRange(New String() {"Refine", "Refine custom", "Change shapes", "Change shape to", _
-            "Convert volumes to shells", "Disconnect elements", "Fix collapsed elements"})
+            "Convert volumes to shells", "Disconnect elements", "Fix collapsed elements", "Remesh 2-D", "Remesh 3-D"})
         names.AddRange(New String() {"Quick hex", "Quick quad"})
         Dim items As New List(Of ToolStripItem)
         For Each tool As String In names
@@ -305,6 +305,7 @@ Partial Class frmModel
         ' Numbers are asked for first; Nothing (Cancel) leaves the model untouched.
         Dim v As String() = New String() {}
         Dim fit As frmSurfaceFit = Nothing
+        Dim mesher As frmCADmesher = Nothing
         Select Case tool
             Case "Move" : v = CustomInputBox(tool, Nothing, "X", "0", "Y", "0", "Z", "0")
             Case "Scale" : v = CustomInputBox(tool, Nothing, "X factor", "1", "Y factor", "1", "Z factor", "1")
@@ -318,6 +319,11 @@ Partial Class frmModel
             Case "Fit to sphere/cylinder/cone"
                 fit = New frmSurfaceFit
                 If fit.ShowDialog() <> DialogResult.OK Then v = Nothing
+            Case "Remesh 2-D", "Remesh 3-D"
+                ' The mesher options for a 2-D region, or for the closed surface written as STL.
+                mesher = New frmCADmesher
+                mesher.SetValues(IIf(tool = "Remesh 2-D", "2d", ".stl"), New MesherParameters)
+                If mesher.ShowDialog() <> DialogResult.OK Then v = Nothing
         End Select
         If v Is Nothing Then Exit Sub
         Project.SaveForUndo()
@@ -367,6 +373,8 @@ Partial Class frmModel
                 For Each el As Integer In elements
                     MeshTools.FixIfCollapsed(model, el)
                 Next
+            Case "Remesh 2-D" : AutoMesh.Remesh2D(model, elements, mesher.GetValues)
+            Case "Remesh 3-D" : AutoMesh.Remesh3D(model, elements, mesher.GetValues)
             Case "Quick hex" : MeshTools.QuickHex(model)
             Case "Quick quad" : MeshTools.QuickQuad(model)
         End Select
@@ -405,11 +413,17 @@ Partial Class frmModel
 #End Region
 
 #Region "Manager tree"
+    ''' <summary>
+    ''' Clearing the tree for a rebuild collapses and selects the nodes it removes (Mono raises
+    ''' events for that). Those are not the user's, so nothing is activated or stored then.
+    ''' </summary>
     Private Sub tvManager_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvManager.AfterSelect
+        If Project.DoesItNeedToRefreshManager Then Exit Sub
         DirectCast(e.Node, ManagerCustomTreeNode).AfterSelect()
     End Sub
 
     Private Sub tvManager_AfterExpandOrCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvManager.AfterExpand, tvManager.AfterCollapse
+        If Project.DoesItNeedToRefreshManager Then Exit Sub
         DirectCast(e.Node, ManagerCustomTreeNode).StoreExpandedState()
     End Sub
 

@@ -1,0 +1,211 @@
+' The program keeps its state in shared fields (Project, UIState, WindowView) that every test's
+' CommonCode.Init replaces, so test classes must not run side by side.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' The main window as the user drives it: its menu and toolbar items are clicked and its panels
+''' get mouse events, so each job runs through the window's own handlers.
+''' </summary>
+Public Class MainWindowTests
+    Inherits TestBase
+    Implements IDisposable
+
+    Private Const CubeLiml As String =
+        "<liml8><analysis type=""S30"" />" &
+        "<node nid=""1"" x=""0"" y=""0"" z=""0"" /><node nid=""2"" x=""1"" y=""0"" z=""0"" />" &
+        "<node nid=""3"" x=""1"" y=""1"" z=""0"" /><node nid=""4"" x=""0"" y=""1"" z=""0"" />" &
+        "<node nid=""5"" x=""0"" y=""0"" z=""2"" /><node nid=""6"" x=""1"" y=""0"" z=""2"" />" &
+        "<node nid=""7"" x=""1"" y=""1"" z=""2"" /><node nid=""8"" x=""0"" y=""1"" z=""2"" />" &
+        "<elset><elem eid=""1"" shape=""hex8"" nodes=""1 2 3 4 5 6 7 8"" /></elset></liml8>"
+
+    Private ReadOnly Cube As String
+
+    ''' <summary>
+    ''' Starts the window as Main does, on an empty project, and opens the cube in it.
+    ''' </summary>
+    Public Sub New()
+        Cube = WriteFile("cube.liml", CubeLiml)
+        Window.NewProject()
+        Window.Show()
+        Window.OpenFile(Cube)
+    End Sub
+
+    Private ReadOnly Property Window As frmModel
+        Get
+            Return Global.Lisa8.My.MyProject.Forms.frmModel
+        End Get
+    End Property
+
+    Private Sub CloseWindow() Implements IDisposable.Dispose
+        Window.Dispose()
+        MyBase.Dispose()
+    End Sub
+
+    Private Sub Mouse(ByVal kind As String, ByVal button As System.Windows.Forms.MouseButtons, ByVal at As System.Drawing.Point)
+        Dim raise = GetType(System.Windows.Forms.Control).GetMethod("On" & kind, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        raise.Invoke(Window.pnlRender, {New System.Windows.Forms.MouseEventArgs(button, 1, at.X, at.Y, 0)})
+    End Sub
+
+    Private Sub Drag(ByVal from As System.Drawing.Point, ByVal [to] As System.Drawing.Point)
+        Mouse("MouseDown", System.Windows.Forms.MouseButtons.Left, from)
+        Mouse("MouseMove", System.Windows.Forms.MouseButtons.Left, [to])
+        Mouse("MouseUp", System.Windows.Forms.MouseButtons.Left, [to])
+    End Sub
+
+    ''' <summary>
+    ''' Where a node of the cube shows on the render panel.
+    ''' </summary>
+    Private Function OnScreen(ByVal node As Integer) As System.Drawing.Point
+        Dim model = Project.CurrentModel
+        Dim x, y, z As Single
+        Project.CurrentViewSettings.ProjectPoint(model(node), model.YGlobal(node), model.ZGlobal(node), x, y, z)
+        Return New System.Drawing.Point(CInt(x), CInt(y))
+    End Function
+
+    <Fact>
+    Public Sub OpenFileFillsTreeAndStatus()
+        Assert.Equal(Path.GetFullPath(Cube), Project.SaveFileName)
+        Assert.Equal("Analysis <Static 3D>", Window.tvManager.Nodes(0).Text)
+        Assert.Equal("Component <1 elements>", Window.tvManager.Nodes(2).Nodes(0).Text)
+        Assert.StartsWith("Elements:  1 ", Window.Status.Text)
+        Assert.Equal("cube.liml - LISA", Window.Text)
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesFileThatOpensAgain()
+        Project.SaveForUndo()
+        Project.MDLmodel.AddNode(5, 6, 7)
+        Window.Speichern.PerformClick()
+        Assert.False(Project.SaveChanges)
+
+        Window.OpenFile(Cube)
+        Assert.Equal(9, Project.MDLmodel.NNGESGlobal)
+        Assert.Equal(7.0, Project.MDLmodel.ZGlobal(9))
+    End Sub
+
+    <Fact>
+    Public Sub RecentFilesMenuListsLatestFirstAndReopens()
+        Dim other = WriteFile("other.liml", CubeLiml)
+        Window.OpenFile(other)
+        Window.mnuFile.ShowDropDown()
+        Window.mnuFile.HideDropDown()
+        Assert.Equal(Path.GetFullPath(other), Path.GetFullPath(Window.mnuRecent1.Text))
+        Assert.Equal(Path.GetFullPath(Cube), Path.GetFullPath(Window.mnuRecent2.Text))
+        Assert.True(Window.mnuRecent2.Available)
+
+        Window.mnuRecent2.PerformClick()
+        Assert.Equal(Path.GetFullPath(Cube), Project.SaveFileName)
+        Assert.Equal(Path.GetFullPath(Cube), Path.GetFullPath(GetSetting(THISAPP, ThisKey, "RecentFile1", "")))
+    End Sub
+
+    ''' <summary>
+    ''' Choosing what to select converts the selection and starts rectangle picking, unless circle
+    ''' picking is already on.
+    ''' </summary>
+    <Fact>
+    Public Sub SelectionTypeSwitchesConvertAndKeepCirclePicking()
+        Window.PanMouse.PerformClick()
+        Window.btnSelectNodes.PerformClick()
+        Assert.Equal(MouseModeType.SelectRectangle, UIState.MouseMode)
+        Assert.True(Window.mnuSelectNodes.Checked)
+        Drag(New System.Drawing.Point(1, 1), New System.Drawing.Point(Window.pnlRender.Width - 2, Window.pnlRender.Height - 2))
+        Assert.Equal(8, Project.MDLmodel.SelectedNodes(False, False).Count)
+
+        Window.mnuSelectElements.PerformClick()
+        Assert.Equal(SelectionType.Elements, Project.MDLmodel.NamedSelections.CurrentType(Project.MDLmodel))
+        Assert.True(Window.btnSelectElements.Checked)
+        Assert.False(Window.btnSelectNodes.Checked)
+        Assert.Equal(New List(Of Integer) From {1}, Project.MDLmodel.SelectedElements(False, False))
+
+        Window.mnuSelectCircle.PerformClick()
+        Window.btnSelectFaces.PerformClick()
+        Assert.Equal(MouseModeType.SelectCircle, UIState.MouseMode)
+        Assert.Equal(SelectionType.Faces, Project.MDLmodel.NamedSelections.CurrentType(Project.MDLmodel))
+    End Sub
+
+    <Fact>
+    Public Sub PanDragMovesViewAndTapeMeasureGivesDistance()
+        Window.PanMouse.PerformClick()
+        Assert.True(Window.PanMouse.Checked)
+        Dim before = OnScreen(1)
+        Drag(New System.Drawing.Point(100, 100), New System.Drawing.Point(150, 120))
+        Assert.Equal(New System.Drawing.Point(before.X + 50, before.Y + 20), OnScreen(1))
+
+        Window.btnTapeMeasure.PerformClick()
+        Drag(OnScreen(1), OnScreen(7))
+        Assert.Equal(Math.Sqrt(6), UIState.NumberInFront, 5)
+    End Sub
+
+    <Fact>
+    Public Sub ViewItemsEachToggleTheirOwnSetting()
+        ' Hidden line comes before thick shells, which can be toggled only under hidden line.
+        For Each item As System.Windows.Forms.ToolStripItem In {Window.BtnWireFrame, Window.BtnHiddenLine, Window.btnThickShells,
+                Window.BtnShowElementNumbers, Window.btnElementAxes, Window.btnShowLoads, Window.btnDefUnDef, Window.btnVectorArrows}
+            Dim wasChecked As Boolean = CallByName(item, "Checked", CallType.Get)
+            item.PerformClick()
+            Assert.NotEqual(wasChecked, CallByName(item, "Checked", CallType.Get))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub UndoAndRedoSwapTheModel()
+        Project.SaveForUndo()
+        Project.MDLmodel.AddNode(5, 6, 7)
+        Window.Undo.PerformClick()
+        Assert.Equal(8, Project.MDLmodel.NNGESGlobal)
+        Assert.StartsWith("Elements:  1     Nodes: 8", Window.Status.Text)
+        Window.Redo.PerformClick()
+        Assert.Equal(9, Project.MDLmodel.NNGESGlobal)
+    End Sub
+
+    <Fact>
+    Public Sub MeshToolsMenuOffersToolsOfTheSelectionAndRunsThem()
+        Dim names = Window.MeshToolsMenu(False, False, True).ConvertAll(Function(item) item.Text)
+        Assert.Contains("Refine", names)
+        Assert.Contains("Quick hex", names)
+        Assert.DoesNotContain("Move", names)
+        Assert.Contains("Move", Window.MeshToolsMenu(True, False, False).ConvertAll(Function(item) item.Text))
+
+        Window.mnuSelectElements.PerformClick()
+        Drag(New System.Drawing.Point(1, 1), New System.Drawing.Point(Window.pnlRender.Width - 2, Window.pnlRender.Height - 2))
+        Window.MeshToolsMenu(False, False, True).Find(Function(item) item.Text = "Refine").PerformClick()
+        Assert.Equal(8, Project.MDLmodel.NEGESGlobal)
+        Assert.True(Project.SaveChanges)
+    End Sub
+
+    <Fact>
+    Public Sub OpenCracksMenuTogglesAndExitButtonLeaves()
+        Window.OpenCracksToolStripMenuItem.PerformClick()
+        Assert.True(UIState.OpenCracks)
+        Assert.False(Window.Elements.Enabled)
+        Window.cmdExitOpenCracks.PerformClick()
+        Assert.False(UIState.OpenCracks)
+        Assert.True(Window.Elements.Enabled)
+    End Sub
+
+    ''' <summary>
+    ''' Rebuilding the tree after a change must not activate the nodes it clears away: the solution
+    ''' node among them would switch to post-processing, and collapsing would be stored.
+    ''' </summary>
+    <Fact>
+    Public Sub TreeRebuildAfterChangeKeepsModeAndExpandedNodes()
+        Window.tvManager.SelectedNode = Window.tvManager.Nodes(0)
+        Window.mnuSelectElements.PerformClick()
+        Drag(New System.Drawing.Point(1, 1), New System.Drawing.Point(Window.pnlRender.Width - 2, Window.pnlRender.Height - 2))
+        Window.MeshToolsMenu(False, False, True).Find(Function(item) item.Text = "Refine").PerformClick()
+        Assert.False(Project.IsPostPro)
+        Assert.StartsWith("Elements:  8 ", Window.Status.Text)
+        Assert.True(Window.tvManager.Nodes(2).IsExpanded)
+    End Sub
+
+    <Fact>
+    Public Sub AddNodeFormAddsTypedNode()
+        Window.mnuAddNode.PerformClick()
+        Dim form = Global.Lisa8.My.MyProject.Forms.frmSingN
+        form.Text1.Text = "5" : form.Text2.Text = "6" : form.Text3.Text = "7"
+        form.Command1.PerformClick()
+        form.Close()
+        Assert.Equal(9, Project.MDLmodel.NNGESGlobal)
+        Assert.Equal(6.0, Project.MDLmodel.YGlobal(9))
+    End Sub
+End Class

@@ -1,0 +1,149 @@
+''' <summary>
+''' The main window's manager tree as the user reaches it: after the window refreshes, a node by
+''' its text, the menu it shows on a right click, and a click on one of its items.
+''' </summary>
+Friend Module ManagerTree
+    Public Function MainForm() As frmModel
+        Return Global.Lisa8.My.MyProject.Forms.frmModel
+    End Function
+
+    Public Function Node(ByVal text As String) As ManagerCustomTreeNode
+        CommonCode.WindowView.RefreshAll()
+        Return Find(MainForm.tvManager.Nodes, text)
+    End Function
+
+    Private Function Find(ByVal nodes As System.Windows.Forms.TreeNodeCollection, ByVal text As String) As ManagerCustomTreeNode
+        For Each treeNode As ManagerCustomTreeNode In nodes
+            If treeNode.Text = text Then Return treeNode
+            Dim found = Find(treeNode.Nodes, text)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    Public Function Menu(ByVal treeNode As ManagerCustomTreeNode) As System.Windows.Forms.ContextMenuStrip
+        Dim operations = GetType(ManagerCustomTreeNode).GetField("Operations", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(treeNode)
+        Return DirectCast(operations, IManagerNodeOperations).GetMenu()
+    End Function
+
+    Public Function MenuItem(ByVal treeNode As ManagerCustomTreeNode, ByVal text As String) As System.Windows.Forms.ToolStripItem
+        For Each item As System.Windows.Forms.ToolStripItem In Menu(treeNode).Items
+            If item.Text = text Then Return item
+        Next
+        Return Nothing
+    End Function
+
+    Public Sub Click(ByVal treeNode As ManagerCustomTreeNode, ByVal text As String)
+        MenuItem(treeNode, text).PerformClick()
+    End Sub
+End Module
+
+''' <summary>
+''' Issue 6: the manager tree's folders, CAD geometry, the VRML export and the time graph, reached
+''' from the tree and from ProjectClass as the user reaches them.
+''' </summary>
+Public Class ModelTreeTests
+    Inherits TestBase
+
+    Private Shared Function Active(ByVal model As ModelData, ByVal flag As String) As Boolean
+        Return CBool(GetType(ModelData).GetField(flag, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(model))
+    End Function
+
+    <Fact>
+    Public Sub FoldersActivateAndGiveMenus()
+        ' A transient thermal model has an Initial Conditions folder too.
+        CommonCode.Project = New ProjectClass(WriteFile("mixed.liml", RenderingTests.MixedLiml.Replace("S30", "T31")))
+        Dim model = CommonCode.Project.MDLmodel
+        Dim folders = {"Components & Materials", "Named Selections", "Loads & Constraints", "Initial Conditions"}
+        Dim firstItems = {"Add selected elements to new component", "New node selection", "New temperature", "New temperature"}
+        Dim flags = {"ComponentsActive", "", "LoadsActive", "InitialConditionsActive"}
+        For i As Integer = 0 To 3
+            Dim folder = ManagerTree.Node(folders(i))
+            folder.AfterSelect()
+            Assert.Equal(firstItems(i), ManagerTree.Menu(folder).Items(0).Text)
+            For Each flag In {"ComponentsActive", "NamedSelectionsActive", "LoadsActive", "LoadCasesActive", "InitialConditionsActive"}
+                Assert.Equal(flag = flags(i), Active(model, flag))
+            Next
+        Next
+        ' Nothing is selected, so there is nothing to make a component of.
+        Assert.False(ManagerTree.MenuItem(ManagerTree.Node(folders(0)), firstItems(0)).Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub ImportsStepIntoGeometryFolder()
+        CommonCode.Project = New ProjectClass(WriteFile("part.step", "ISO-10303-21;"))
+        Dim cad = ManagerTree.Node("part.step")
+        Assert.Same(ManagerTree.Node("Geometry"), cad.Parent)
+        Dim items As New List(Of String)
+        For Each item As System.Windows.Forms.ToolStripItem In ManagerTree.Menu(cad).Items
+            items.Add(item.Text)
+        Next
+        Assert.Equal({"Mesh", "Mesher options", "New local refinement", "Delete"}, items)
+        Assert.True(ManagerTree.MenuItem(cad, "Mesh").Font.Bold)
+
+        ' Mesh_Click past the mesher: the mesh goes to a component linked to the geometry, and
+        ' meshing again replaces it.
+        Dim mesh = New ProjectClass(WriteFile("mesh.liml", RenderingTests.MixedLiml)).MDLmodel
+        CommonCode.Project.MDLmodel.ImportCad(mesh, 1)
+        CommonCode.Project.MDLmodel.ImportCad(mesh, 1)
+        Assert.Equal(4, CommonCode.Project.MDLmodel.NEGESGlobal)
+        Assert.Equal(12, CommonCode.Project.MDLmodel.NNGESGlobal)
+        Assert.NotNull(ManagerTree.Node("Geometry_1 <4 elements linked>"))
+
+        ManagerTree.Click(cad, "Delete")
+        Assert.Empty(ManagerTree.Node("Geometry").Nodes)
+        Assert.Equal(0, CommonCode.Project.MDLmodel.NEGESGlobal)
+    End Sub
+
+    <Fact>
+    Public Sub SavesVrml()
+        CommonCode.Project = New ProjectClass(WriteFile("mixed.liml", RenderingTests.MixedLiml))
+        Dim fileName = Path.Combine(Folder, "mixed.wrl")
+        CommonCode.Project.SaveToFile(fileName)
+        Dim text = File.ReadAllText(fileName)
+        Assert.StartsWith("#VRML V2.0 utf8", text)
+        ' A face set for each element but the beam, which is drawn as its mesh line only; the
+        ' hexahedron's first face, and the beam's free end at (3, 0, 0).
+        Assert.Equal(3, text.Split({"IndexedFaceSet"}, StringSplitOptions.None).Length - 1)
+        Assert.Contains(" 0, 1, 2, 3, 0, -1", text)
+        Assert.Contains(" 3  0  0", text)
+    End Sub
+
+    <Fact>
+    Public Sub TimeGraphOfClickedNodeAfterTransientSolve()
+        ' A steel cube whose nodes 1 and 2 are held at 100 degrees for four steps of 0.5 s.
+        CommonCode.Project = New ProjectClass(WriteFile("transient.liml",
+            "<liml8><analysis type=""T31"" timesteps=""4"" stepsize=""0.5"" />" &
+            "<mat mid=""1"" name=""Steel""><mechanical type=""Isotropic"" density=""7800"" />" &
+            "<thermal type=""Isotropic"" thermalconductivity=""50"" specificheat=""500"" /></mat>" &
+            "<node nid=""1"" x=""0"" y=""0"" z=""0"" /><node nid=""2"" x=""1"" y=""0"" z=""0"" />" &
+            "<node nid=""3"" x=""1"" y=""1"" z=""0"" /><node nid=""4"" x=""0"" y=""1"" z=""0"" />" &
+            "<node nid=""5"" x=""0"" y=""0"" z=""1"" /><node nid=""6"" x=""1"" y=""0"" z=""1"" />" &
+            "<node nid=""7"" x=""1"" y=""1"" z=""1"" /><node nid=""8"" x=""0"" y=""1"" z=""1"" />" &
+            "<nodetemperature nid=""1"" value=""100"" /><nodetemperature nid=""2"" value=""100"" />" &
+            "<elset name=""Solid"" material=""Steel""><elem eid=""1"" shape=""hex8"" nodes=""1 2 3 4 5 6 7 8"" /></elset></liml8>"))
+        Dim form = ManagerTree.MainForm
+        form.Show()
+        form.NewProject()
+        ' What frmSolver does around its background worker.
+        Dim solution = CommonCode.Project.MDLmodel.DeepCopy
+        solution.CopyTablesFrom(CommonCode.Project.GPHModel)
+        solution.Solve(New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True})
+        Assert.True(CommonCode.SolverSucceeded)
+        CommonCode.Project.InstallSolution(solution)
+        ManagerTree.Node("Solution").AfterSelect()
+
+        ' A click on node 7, as the render panel's MouseUp passes it on.
+        Dim x, y, z As Single
+        solution.DisplayInfo.ProjectPoint(1, 1, 1, x, y, z)
+        solution.NamedSelections.ClickOnPoint(solution, x, y)
+        Dim curve = form.graphTime.GraphPane.CurveList(0)
+        Assert.Equal("Temperature at node 7", curve.Label.Text)
+        Assert.Equal(5, curve.Points.Count)
+        Assert.Equal(2.0, curve.Points(4).X)
+        Assert.True(curve.Points(4).Y > curve.Points(1).Y And curve.Points(1).Y > 0)
+        ' With the node still selected, a result picked in the tree is plotted at it.
+        ManagerTree.Node("Heat Flux X").AfterSelect()
+        Assert.Equal("Heat Flux X at node 7", form.graphTime.GraphPane.CurveList(0).Label.Text)
+    End Sub
+End Class
