@@ -11,11 +11,7 @@ Partial Class frmMaterial
     Public WithEvents txtCd As System.Windows.Forms.TextBox
     Public WithEvents lbld As System.Windows.Forms.Label
 
-    ''' <summary>
-    ''' The signature fits the form's Load event, but this file gives it no Handles clause, so
-    ''' nothing here attaches it to that event. All of its work is done by RefreshForm.
-    ''' </summary>
-    Private Sub frmMaterial_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmMaterial_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         RefreshForm()
     End Sub
 

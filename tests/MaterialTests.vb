@@ -1,0 +1,161 @@
+''' <summary>
+''' Issue 4: the model's materials, reached as the user reaches them, through the manager tree's
+''' Materials folder and material nodes, the component's material list, the .liml file, and the
+''' rules the tree's error checks and the material dialog rest on.
+''' </summary>
+Public Class MaterialTests
+    Inherits TestBase
+
+    ' A hexahedron in component Solid and a flat quadrilateral in component Shell; materials are
+    ' added by each test.
+    Private Const SolidAndShell As String =
+        "<liml8><analysis type=""S30"" />" &
+        "<node nid=""1"" x=""0"" y=""0"" z=""0"" /><node nid=""2"" x=""1"" y=""0"" z=""0"" />" &
+        "<node nid=""3"" x=""1"" y=""1"" z=""0"" /><node nid=""4"" x=""0"" y=""1"" z=""0"" />" &
+        "<node nid=""5"" x=""0"" y=""0"" z=""1"" /><node nid=""6"" x=""1"" y=""0"" z=""1"" />" &
+        "<node nid=""7"" x=""1"" y=""1"" z=""1"" /><node nid=""8"" x=""0"" y=""1"" z=""1"" />" &
+        "<node nid=""9"" x=""2"" y=""0"" z=""0"" /><node nid=""10"" x=""2"" y=""1"" z=""0"" />" &
+        "<elset name=""Solid""><elem eid=""1"" shape=""hex8"" nodes=""1 2 3 4 5 6 7 8"" /></elset>" &
+        "<elset name=""Shell""><elem eid=""2"" shape=""quad4"" nodes=""2 9 10 3"" /></elset></liml8>"
+
+    Private Model As ModelData
+
+    Public Sub New()
+        CommonCode.Project = New ProjectClass(WriteFile("model.liml", SolidAndShell))
+        Model = CommonCode.Project.MDLmodel
+    End Sub
+
+    ''' <summary>
+    ''' The Materials folder's "New material" as often as asked, then the material nodes' names.
+    ''' </summary>
+    Private Function NewMaterials(ByVal count As Integer) As List(Of String)
+        For i As Integer = 1 To count
+            ManagerTree.Click(ManagerTree.Node("Materials"), "New material")
+        Next
+        Dim names As New List(Of String)
+        For Each materialNode As System.Windows.Forms.TreeNode In ManagerTree.Node("Materials").Nodes
+            names.Add(materialNode.Text)
+        Next
+        Return names
+    End Function
+
+    Private Function MaterialNode(ByVal name As String) As ManagerCustomTreeNode
+        For Each treeNode As ManagerCustomTreeNode In ManagerTree.Node("Materials").Nodes
+            If treeNode.Text = name Then Return treeNode
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub NewMaterialFromTheMaterialsFolder()
+        Assert.Equal({"Material", "Material(2)"}, NewMaterials(2))
+        Assert.True(CommonCode.Project.SaveChanges)
+    End Sub
+
+    <Fact>
+    Public Sub EditsMaterialInItsDialog()
+        NewMaterials(1)
+        Dim material = Model.Materials.GetByName("Material")
+        material.MechanicalType = MechanicalPropertiesType.Isotropic
+        Model.Components.Material(0) = material
+        Dim dialog As New frmMaterial With {.Material = material, .MaterialName = material.Name}
+        dialog.Show()
+        ' The dialog opens on the material's type and offers only what a hexahedron can use.
+        Assert.True(dialog.rdoIsotropic.Checked)
+        Assert.False(dialog.rdoRectBar.Enabled)
+        dialog.txtYoungsModulus.Text = "7e10"
+        dialog.cmdClose.PerformClick()
+        Assert.Equal(70000000000.0, material(MaterialProp.FirstMechanical))
+    End Sub
+
+    <Fact>
+    Public Sub AssignsMaterialToComponent()
+        NewMaterials(2)
+        ' What ChangeMaterialUI does around its dialog: the list opens on the component's current
+        ' material and the user's pick becomes the component's material.
+        Model.Components.Material(0) = Model.Materials.GetByName("Material")
+        Dim list As New System.Windows.Forms.ListBox
+        Model.Materials.PopulateListBox(list, Model.Element(1).Material.ActualMaterial)
+        Assert.Equal(0, list.SelectedIndex)
+        list.SelectedIndex = 1
+        Model.Components.Material(0) = CType(list.SelectedItem, MaterialWrapper).ActualMaterial
+        Assert.Equal("Material(2)", Model.Element(1).Material.ActualMaterial.Name)
+        Assert.Equal("Material(2)", ManagerTree.Node("Solid <1 elements>").Nodes(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub RenamesDuplicatesAndDeletes()
+        NewMaterials(1)
+        Model.Components.Material(0) = Model.Materials.GetByName("Material")
+        ' Rename_Click asks for the name in an InputBox and passes it on.
+        Model.Materials.GetByName("Material").Rename("Steel", Model.Materials)
+        ' Selecting the component's node selects its elements; a new component made of them gets
+        ' a copy of their material.
+        ManagerTree.Node("Solid <1 elements>").AfterSelect()
+        ManagerTree.Click(ManagerTree.Node("Components & Materials"), "Add selected elements to new component")
+        Assert.Equal({"Steel", "Steel(2)"}, NewMaterials(0))
+        Dim copy = Model.Element(1).Material.ActualMaterial
+        Assert.Equal("Steel(2)", copy.Name)
+        Assert.NotSame(Model.Materials.GetByName("Steel"), copy)
+        Assert.Equal(MechanicalPropertiesType.NoType, copy.MechanicalType)
+
+        ManagerTree.Click(MaterialNode("Steel(2)"), "Delete")
+        Assert.Equal({"Steel"}, NewMaterials(0))
+        Assert.True(Model.Element(1).Material.IsNothing)
+    End Sub
+
+    <Fact>
+    Public Sub SavesAndReopensMaterials()
+        NewMaterials(2)
+        Dim steel = Model.Materials.GetByName("Material")
+        steel.Rename("Steel", Model.Materials)
+        steel.MechanicalType = MechanicalPropertiesType.Isotropic
+        steel(MaterialProp.FirstMechanical) = 200000000000.0
+        steel(MaterialProp.PoissonRatio) = 0.3
+        Dim sheet = Model.Materials.GetByName("Material(2)")
+        sheet.GeometricType = GeometricPropertiesType.Plate
+        sheet(MaterialProp.FirstGeometric) = 0.05
+        Model.Components.Material(0) = steel
+        Model.Components.Material(1) = sheet
+        Dim fileName = Path.Combine(Folder, "saved.liml")
+        CommonCode.Project.SaveToFile(fileName)
+
+        Dim reopened = New ProjectClass(fileName).MDLmodel
+        Dim solid = reopened.Element(1).Material
+        Assert.Equal("Steel", solid.ActualMaterial.Name)
+        Assert.Equal(MechanicalPropertiesType.Isotropic, solid.MechanicalType)
+        Assert.Equal(200000000000.0, solid(MaterialProp.FirstMechanical))
+        Assert.Equal(0.3, solid(MaterialProp.PoissonRatio))
+        Dim shell = reopened.Element(2).Material
+        Assert.Equal(GeometricPropertiesType.Plate, shell.GeometricType)
+        Assert.Equal(0.05, shell(MaterialProp.FirstGeometric))
+    End Sub
+
+    <Fact>
+    Public Sub ErrorNodeForTypeNotAllowed()
+        NewMaterials(2)
+        Dim plate = Model.Materials.GetByName("Material")
+        plate.GeometricType = GeometricPropertiesType.Plate
+        plate(MaterialProp.FirstGeometric) = 0.1
+        Model.Materials.GetByName("Material(2)").GeometricType = GeometricPropertiesType.Plate
+        Model.Components.Material(0) = plate
+        Model.Components.Material(1) = Model.Materials.GetByName("Material(2)")
+        ' A plate on the hexahedron is an error; the same type on the shell is not.
+        Assert.Equal(System.Drawing.Color.Red, MaterialNode("Material").ForeColor)
+        Assert.NotEqual(System.Drawing.Color.Red, MaterialNode("Material(2)").ForeColor)
+    End Sub
+
+    <Fact>
+    Public Sub ValidityRules()
+        Dim static3D = ModelDataBase.AnalysisTypeType.Static3D
+        Assert.Equal(VALID.NOTALLOWED, MaterialCollection.ValidityGeometricType(static3D, ShapeType.HEX8, GeometricPropertiesType.RectangularBar))
+        Assert.Equal(VALID.USEFUL, MaterialCollection.ValidityGeometricType(static3D, ShapeType.HEX8, GeometricPropertiesType.NoType))
+        Assert.Equal(VALID.USEFUL, MaterialCollection.ValidityGeometricType(static3D, ShapeType.LINE2, GeometricPropertiesType.ISection))
+        Assert.Equal(VALID.NOTALLOWED, MaterialCollection.ValidityGeometricType(static3D, ShapeType.LINE2, GeometricPropertiesType.Plate))
+        Assert.Equal(VALID.USEFUL, MaterialCollection.ValidityGeometricType(static3D, ShapeType.QUAD8, GeometricPropertiesType.Plate))
+        Assert.Equal(VALID.USEFUL, MaterialCollection.ValidityMechType(static3D, ShapeType.TET10, MechanicalPropertiesType.Isotropic))
+        Assert.Equal(VALID.NOTALLOWED, MaterialCollection.ValidityMechType(static3D, ShapeType.HEX8, MechanicalPropertiesType.Laminate))
+        Assert.Equal(VALID.IGNORED, MaterialCollection.ValidityThermalType(static3D, ShapeType.HEX8, ThermalPropertiesType.Isotropic))
+        Assert.Equal(VALID.NOTALLOWED, MaterialCollection.ValidityThermalType(ModelDataBase.AnalysisTypeType.ThermalSteady3D, ShapeType.LINE2, ThermalPropertiesType.OrthotropicLocal))
+    End Sub
+End Class
