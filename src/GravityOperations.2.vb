@@ -26,7 +26,7 @@ Friend Class GravityOperations
     End Function
 
 
-    Private Sub Delete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Friend Sub Delete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' The snapshot must come before the deletion, or undo would bring back the state without
         ' the load.
         Project.SaveForUndo()

@@ -25,6 +25,7 @@ Partial Class GravityLoad
             ctxMenu.Items.Add("Edit", Nothing, AddressOf Edit_Click)
             ' Set right after Edit is added, so Edit is the default item.
             ManagerCustomTreeNode.SetLastMenuItemToDefault(ctxMenu)
+            ctxMenu.Items.Add("Delete", My.Resources.DeleteIcon, AddressOf New Lisa8.GravityOperations(Gravity, Model).Delete_Click)
 
             Return ctxMenu
 

@@ -146,4 +146,13 @@ Public Class ModelTreeTests
         ManagerTree.Node("Heat Flux X").AfterSelect()
         Assert.Equal("Heat Flux X at node 7", form.graphTime.GraphPane.CurveList(0).Label.Text)
     End Sub
+
+    <Fact>
+    Public Sub GravityNodeDeletesTheLoad()
+        CommonCode.Project = New ProjectClass(WriteFile("mixed.liml", RenderingTests.MixedLiml))
+        CommonCode.Project.MDLmodel.NewGravity()
+        ManagerTree.Click(ManagerTree.Node("Gravity"), "Delete")
+        Assert.Null(CommonCode.Project.MDLmodel.Gravity)
+        Assert.Null(ManagerTree.Node("Gravity"))
+    End Sub
 End Class
