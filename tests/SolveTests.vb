@@ -190,6 +190,15 @@ Public Class SolveTests
     End Sub
 
     <Fact>
+    Public Sub SingularStiffnessFailsTheSolve()
+        ' Without its support the bar is free to move, and its stiffness matrix is singular.
+        Dim log = SolveFromTree(WriteFile("free.liml", Bar(2, False, "S30", Steel, TipDown.Replace(Fixed, ""))))
+        Assert.Contains("Error in matrix solver", log)
+        Assert.EndsWith("Failed" & vbCrLf, log)
+        Assert.False(SolverSucceeded)
+    End Sub
+
+    <Fact>
     Public Sub ComponentWithoutMaterialIsReportedInTheTree()
         Lisa8.My.MyProject.Forms.frmModel.OpenFile(WriteFile("bare.liml", Bar(1, False, "S30", Steel, TipDown).Replace(" material=""m""", "")))
         Assert.Equal(System.Drawing.Color.Red, FindNode("bar <1 elements>").ForeColor)

@@ -55,6 +55,19 @@ Public Module NativeSolver
             error1 = PardisoZeroPivot
             Return
         End Try
+        ' A pivot that is zero but for rounding, next to its own diagonal entry, is a zero pivot as
+        ' well: a structure free to move leaves such pivots.
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim d = CType(ldl.GetType().GetField("D", flags).GetValue(ldl), Double())
+        Dim pinv As Integer() = ldl.GetType().GetField("S", flags).GetValue(ldl).pinv
+        For row As Integer = 0 To n - 1
+            For p As Integer = ia(row) - 1 To ia(row + 1) - 2
+                If ja(p) - 1 = row AndAlso Math.Abs(d(If(pinv Is Nothing, row, pinv(row)))) <= Math.Abs(a(p)) * 0.000000000001 Then
+                    error1 = PardisoZeroPivot
+                    Return
+                End If
+            Next
+        Next
         Dim rhs(n - 1), sol(n - 1) As Double
         For lc As Integer = 0 To nrhs - 1
             For i As Integer = 0 To n - 1
