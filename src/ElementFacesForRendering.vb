@@ -100,11 +100,7 @@ Module ElementFacesForRendering
         If Not element.IsLine Then Exit Sub
         For node As Integer = 1 To element.EType - 1
             If vertices Is Nothing OrElse n + 2 > vertices.Length Then ReDim Preserve vertices(2 * (n + 2))
-            vertices(n).Position = NodePosition(model, element(node))
-            vertices(n + 1).Position = NodePosition(model, element(node + 1))
-            vertices(n).Color.PackedValue = PackedColor(color)
-            vertices(n + 1).Color.PackedValue = PackedColor(color)
-            n += 2
+            model.AddEdge(elemID, node, node + 1, vertices, n, color)
         Next
     End Sub
 
@@ -439,7 +435,7 @@ Module ElementFacesForRendering
             For Each i As Integer In corner
                 vertices(vertexIndex).position = p(i)
                 vertices(vertexIndex).normal = normal
-                vertices(vertexIndex).color.PackedValue = PackedColor(color)
+                vertices(vertexIndex).color.PackedValue = CUInt(color)
                 vertices(vertexIndex).tu = tile.X + s(i) * tile.Z
                 vertices(vertexIndex).tv = tile.Y + t(i) * tile.Z
                 vertexIndex += 1
@@ -449,14 +445,6 @@ Module ElementFacesForRendering
 
     Private Function NodePosition(ByVal model As ModelData, ByVal node As Integer) As Microsoft.Xna.Framework.Vector3
         Return New Microsoft.Xna.Framework.Vector3(model.XGlobal(node, False), model.YGlobal(node, False), model.ZGlobal(node, False))
-    End Function
-
-    ''' <summary>
-    ''' The ARGB Integer the callers pass (for example from Color.ToArgb) as the packed colour,
-    ''' bit for bit, so negative values do not overflow.
-    ''' </summary>
-    Private Function PackedColor(ByVal argb As Integer) As UInteger
-        Return CUInt(argb And &HFFFFFFFFL)
     End Function
 
 End Module

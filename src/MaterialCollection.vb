@@ -68,11 +68,8 @@ Friend Class MaterialCollection
     ''' </summary>
     Public Sub MergeFrom(ByVal incomingMaterials As MaterialCollection)
         For Each material In incomingMaterials.Items
-            Dim newMaterial As MaterialProperties = material.DeepCopy
-            newMaterial.Rename(newMaterial.Name, Me)
-            Items.Add(newMaterial)
+            AddDuplicate(material)
         Next
-        ViewChanges.Manager = True
     End Sub
 
     ''' <summary>

@@ -295,7 +295,7 @@ Partial Friend Class ModelData
     ''' Writes one edge as two line-list vertices at VertexPos and VertexPos + 1, then advances
     ''' VertexPos by 2. The array must already have room for both.
     ''' </summary>
-    Private Sub AddEdge(ByVal Elem As Integer, ByVal LocalNode1 As Integer, ByVal LocalNode2 As Integer, ByRef Vertices() As VertexPositionColor, ByRef VertexPos As Integer, ByVal lineColor As Integer)
+    Friend Sub AddEdge(ByVal Elem As Integer, ByVal LocalNode1 As Integer, ByVal LocalNode2 As Integer, ByRef Vertices() As VertexPositionColor, ByRef VertexPos As Integer, ByVal lineColor As Integer)
         Dim GlobalNode1 As Integer
         Dim GlobalNode2 As Integer
 

@@ -68,41 +68,12 @@ Namespace Microsoft.Xna.Framework.Graphics
             Return a.PackedValue <> b.PackedValue
         End Operator
 
-        Public Shared ReadOnly Property Black As Color
-            Get
-                Return New Color With {.PackedValue = &HFF000000UI}
-            End Get
-        End Property
-
-        Public Shared ReadOnly Property Blue As Color
-            Get
-                Return New Color With {.PackedValue = &HFF0000FFUI}
-            End Get
-        End Property
-
-        Public Shared ReadOnly Property DarkRed As Color
-            Get
-                Return New Color With {.PackedValue = &HFF8B0000UI}
-            End Get
-        End Property
-
-        Public Shared ReadOnly Property Fuchsia As Color
-            Get
-                Return New Color With {.PackedValue = &HFFFF00FFUI}
-            End Get
-        End Property
-
-        Public Shared ReadOnly Property Goldenrod As Color
-            Get
-                Return New Color With {.PackedValue = &HFFDAA520UI}
-            End Get
-        End Property
-
-        Public Shared ReadOnly Property White As Color
-            Get
-                Return New Color With {.PackedValue = &HFFFFFFFFUI}
-            End Get
-        End Property
+        Public Shared ReadOnly Black As New Color With {.PackedValue = &HFF000000UI}
+        Public Shared ReadOnly Blue As New Color With {.PackedValue = &HFF0000FFUI}
+        Public Shared ReadOnly DarkRed As New Color With {.PackedValue = &HFF8B0000UI}
+        Public Shared ReadOnly Fuchsia As New Color With {.PackedValue = &HFFFF00FFUI}
+        Public Shared ReadOnly Goldenrod As New Color With {.PackedValue = &HFFDAA520UI}
+        Public Shared ReadOnly White As New Color With {.PackedValue = &HFFFFFFFFUI}
     End Structure
 
     Public Class Texture2D
