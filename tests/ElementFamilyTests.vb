@@ -44,53 +44,6 @@ Public Class ElementFamilyTests
         Return s.ToString & loads & "</liml8>"
     End Function
 
-    ' A 10 long bar along x of n hex20, its 1 x 1 section centred on the x axis, fixed at x = 0.
-    Private Function Bar(ByVal n As Integer, ByVal loads As String) As String
-        Dim ids As New Dictionary(Of String, Integer)
-        Dim nodes, elems As New System.Text.StringBuilder
-        Dim edges = {1, 2, 2, 3, 3, 4, 4, 1, 1, 5, 2, 6, 3, 7, 4, 8, 5, 6, 6, 7, 7, 8, 8, 5}
-        For e = 1 To n
-            Dim p As New List(Of Double())
-            For Each x In {10.0 * (e - 1) / n, 10.0 * e / n}
-                p.AddRange({New Double() {x, -0.5, -0.5}, New Double() {x, 0.5, -0.5}, New Double() {x, 0.5, 0.5}, New Double() {x, -0.5, 0.5}})
-            Next
-            For k = 0 To 22 Step 2
-                Dim a = p(edges(k) - 1), b = p(edges(k + 1) - 1)
-                p.Add({(a(0) + b(0)) / 2, (a(1) + b(1)) / 2, (a(2) + b(2)) / 2})
-            Next
-            Dim links As New List(Of Integer)
-            For Each c In p
-                Dim key = String.Join(" ", c)
-                If Not ids.ContainsKey(key) Then
-                    ids(key) = ids.Count + 1
-                    nodes.Append("<node nid=""" & ids.Count & """ x=""" & c(0) & """ y=""" & c(1) & """ z=""" & c(2) & """ />")
-                End If
-                links.Add(ids(key))
-            Next
-            elems.Append("<elem eid=""" & e & """ shape=""hex20"" nodes=""" & String.Join(" ", links) & """ />")
-        Next
-        ' Poisson's ratio 0 lets the fixed end stay free of lateral stress.
-        Return "<liml8><analysis type=""S30"" />" & nodes.ToString &
-            "<mat mid=""1"" name=""m""><mechanical type=""Isotropic"" youngsmodulus=""1000"" poissonratio=""0"" density=""1"" /></mat>" &
-            "<elset name=""bar"" color=""0"" material=""m"">" & elems.ToString & "</elset>" &
-            "<faceselection name=""root""><face eid=""1"" faceid=""1"" /></faceselection><fix selection=""root"" />" & loads & "</liml8>"
-    End Function
-
-    ' Opens the file as the program's start does and clicks Solve on the Solution node; returns the
-    ' solver window's log once its worker has finished.
-    Private Function SolveFromTree(ByVal file As String) As String
-        Lisa8.My.MyProject.Forms.frmModel.OpenFile(file)
-        Dim operations As New ModelOperations(Project.GPHModel, Project)
-        operations.GetMenu().Items(0).PerformClick()
-        Dim solver = Lisa8.My.MyProject.Forms.frmSolver
-        Do While solver.IsBusy
-            System.Windows.Forms.Application.DoEvents()
-        Loop
-        System.Windows.Forms.Application.DoEvents()
-        Assert.EndsWith("Solution complete" & vbCrLf, solver.txtMonitor.Text)
-        Return solver.txtMonitor.Text
-    End Function
-
     ' The model node nearest to (x, y, z).
     Private Function NodeAt(ByVal x As Double, ByVal y As Double, ByVal z As Double) As Integer
         Dim m = Project.GPHModel, best = 1
@@ -134,6 +87,20 @@ Public Class ElementFamilyTests
     End Sub
 
     <Fact>
+    Public Sub AxisymmetricRingUnderAxialPressure()
+        ' Quad4 from r = 100 to 110, height 1, held axially at the bottom, pressure 5 on top:
+        ' stress YY = -5 and the top moves p h / E = 0.005 down.
+        Dim loads = "<displacement selection=""bottom"" axis=""2""><value>0</value></displacement><surfacepressure selection=""top""><normal>5</normal></surfacepressure>"
+        SolveFromTree(WriteFile("ring.liml", Plate(4, 1, 10, 1, False, Function(x, y) {100 + x, y, 0}, "SA0", Elastic, loads)))
+
+        ' The pressure is shared equally between an edge's nodes, within 1 % of the weighting by radius.
+        For n = 1 To Project.GPHModel.NNGESGlobal
+            Assert.InRange(Project.GPHModel.NodeFieldValue(FieldValueType.StressYY, n), -5.05, -4.95)
+        Next
+        Assert.Equal(-0.005, Value(FieldValueType.DisplacementY, 105, 1), 5)
+    End Sub
+
+    <Fact>
     Public Sub SimplySupportedShellPlateUnderPressure()
         ' Square plate 10 wide and 0.1 thick, edges held in translation, pressure 0.01: the thin
         ' plate centre deflection is 0.00406 q a^4 / D, D = E h³ / 12 (1 - nu²), and the centre
@@ -157,14 +124,17 @@ Public Class ElementFamilyTests
     Public Sub SolidBarUnderGravityAndCentrifugalLoad()
         ' Hanging under its own weight, g = 10 along the bar: σ = ρ g (L - x), 100 at the root and
         ' the tip moves ρ g L² / 2 E.
-        SolveFromTree(WriteFile("gravity.liml", Bar(4, "<gravity><x>10</x></gravity>")))
+        ' The bar's section is centred on the x axis, and Poisson's ratio 0 lets the fixed end stay
+        ' free of lateral stress.
+        Dim material = Elastic.Replace("0.3", "0")
+        SolveFromTree(WriteFile("gravity.liml", Bar(4, True, "S30", material, "<fix selection=""root"" /><gravity><x>10</x></gravity>", True)))
         Assert.Equal(100.0, Value(FieldValueType.StressXX, 0, 0), 6)
         Assert.Equal(50.0, Value(FieldValueType.StressXX, 5, 0), 6)
         Assert.Equal(0.5, Value(FieldValueType.DisplacementX, 10, 0), 6)
 
         ' Spinning at 2 about z through the root: σ = ρ ω² (L² - x²) / 2, to which quadratic elements
         ' of length h add ρ ω² h² / 12 at their ends (the displacement is cubic).
-        SolveFromTree(WriteFile("spin.liml", Bar(4, "<centrifugal><angularvelocity><z>2</z></angularvelocity></centrifugal>")))
+        SolveFromTree(WriteFile("spin.liml", Bar(4, True, "S30", material, "<fix selection=""root"" /><centrifugal><angularvelocity><z>2</z></angularvelocity></centrifugal>", True)))
         Assert.Equal(4 * (50 + 2.5 ^ 2 / 12), Value(FieldValueType.StressXX, 0, 0), 2)
         Assert.Equal(4 * (37.5 + 2.5 ^ 2 / 12), Value(FieldValueType.StressXX, 5, 0), 2)
         ' Nothing pulls along the rotation axis.

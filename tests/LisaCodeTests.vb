@@ -4,12 +4,7 @@
 Public Class LisaCodeTests
     Inherits TestBase
 
-    Private Const Cube As String =
-        "<node nid=""1"" x=""0"" y=""0"" z=""0"" /><node nid=""2"" x=""1"" y=""0"" z=""0"" />" &
-        "<node nid=""3"" x=""1"" y=""1"" z=""0"" /><node nid=""4"" x=""0"" y=""1"" z=""0"" />" &
-        "<node nid=""5"" x=""0"" y=""0"" z=""1"" /><node nid=""6"" x=""1"" y=""0"" z=""1"" />" &
-        "<node nid=""7"" x=""1"" y=""1"" z=""1"" /><node nid=""8"" x=""0"" y=""1"" z=""1"" />" &
-        "<elset><elem eid=""1"" shape=""hex8"" nodes=""1 2 3 4 5 6 7 8"" /></elset>"
+    Private Const Cube As String = CubeNodes & "<elset>" & Hexahedron & "</elset>"
 
     <Fact>
     Public Sub BuildsSavesAndOpensModel()

@@ -10,14 +10,6 @@ Public Class MainWindowTests
     Inherits TestBase
     Implements IDisposable
 
-    Private Const CubeLiml As String =
-        "<liml8><analysis type=""S30"" />" &
-        "<node nid=""1"" x=""0"" y=""0"" z=""0"" /><node nid=""2"" x=""1"" y=""0"" z=""0"" />" &
-        "<node nid=""3"" x=""1"" y=""1"" z=""0"" /><node nid=""4"" x=""0"" y=""1"" z=""0"" />" &
-        "<node nid=""5"" x=""0"" y=""0"" z=""2"" /><node nid=""6"" x=""1"" y=""0"" z=""2"" />" &
-        "<node nid=""7"" x=""1"" y=""1"" z=""2"" /><node nid=""8"" x=""0"" y=""1"" z=""2"" />" &
-        "<elset><elem eid=""1"" shape=""hex8"" nodes=""1 2 3 4 5 6 7 8"" /></elset></liml8>"
-
     Private ReadOnly Cube As String
 
     ''' <summary>
@@ -29,12 +21,6 @@ Public Class MainWindowTests
         Window.Show()
         Window.OpenFile(Cube)
     End Sub
-
-    Private ReadOnly Property Window As frmModel
-        Get
-            Return Global.Lisa8.My.MyProject.Forms.frmModel
-        End Get
-    End Property
 
     Private Sub CloseWindow() Implements IDisposable.Dispose
         Window.Dispose()
@@ -137,17 +123,6 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub ViewItemsEachToggleTheirOwnSetting()
-        ' Hidden line comes before thick shells, which can be toggled only under hidden line.
-        For Each item As System.Windows.Forms.ToolStripItem In {Window.BtnWireFrame, Window.BtnHiddenLine, Window.btnThickShells,
-                Window.BtnShowElementNumbers, Window.btnElementAxes, Window.btnShowLoads, Window.btnDefUnDef, Window.btnVectorArrows}
-            Dim wasChecked As Boolean = CallByName(item, "Checked", CallType.Get)
-            item.PerformClick()
-            Assert.NotEqual(wasChecked, CallByName(item, "Checked", CallType.Get))
-        Next
-    End Sub
-
-    <Fact>
     Public Sub UndoAndRedoSwapTheModel()
         Project.SaveForUndo()
         Project.MDLmodel.AddNode(5, 6, 7)
@@ -158,6 +133,10 @@ Public Class MainWindowTests
         Assert.Equal(9, Project.MDLmodel.NNGESGlobal)
     End Sub
 
+    ''' <summary>
+    ''' Rebuilding the tree after the change must not activate the nodes it clears away: the solution
+    ''' node among them would switch to post-processing, and collapsing would be stored.
+    ''' </summary>
     <Fact>
     Public Sub MeshToolsMenuOffersToolsOfTheSelectionAndRunsThem()
         Dim names = Window.MeshToolsMenu(False, False, True).ConvertAll(Function(item) item.Text)
@@ -166,11 +145,15 @@ Public Class MainWindowTests
         Assert.DoesNotContain("Move", names)
         Assert.Contains("Move", Window.MeshToolsMenu(True, False, False).ConvertAll(Function(item) item.Text))
 
+        Window.tvManager.SelectedNode = Window.tvManager.Nodes(0)
         Window.mnuSelectElements.PerformClick()
         Drag(New System.Drawing.Point(1, 1), New System.Drawing.Point(Window.pnlRender.Width - 2, Window.pnlRender.Height - 2))
         Window.MeshToolsMenu(False, False, True).Find(Function(item) item.Text = "Refine").PerformClick()
         Assert.Equal(8, Project.MDLmodel.NEGESGlobal)
         Assert.True(Project.SaveChanges)
+        Assert.False(Project.IsPostPro)
+        Assert.StartsWith("Elements:  8 ", Window.Status.Text)
+        Assert.True(Window.tvManager.Nodes(2).IsExpanded)
     End Sub
 
     <Fact>
@@ -181,21 +164,6 @@ Public Class MainWindowTests
         Window.cmdExitOpenCracks.PerformClick()
         Assert.False(UIState.OpenCracks)
         Assert.True(Window.Elements.Enabled)
-    End Sub
-
-    ''' <summary>
-    ''' Rebuilding the tree after a change must not activate the nodes it clears away: the solution
-    ''' node among them would switch to post-processing, and collapsing would be stored.
-    ''' </summary>
-    <Fact>
-    Public Sub TreeRebuildAfterChangeKeepsModeAndExpandedNodes()
-        Window.tvManager.SelectedNode = Window.tvManager.Nodes(0)
-        Window.mnuSelectElements.PerformClick()
-        Drag(New System.Drawing.Point(1, 1), New System.Drawing.Point(Window.pnlRender.Width - 2, Window.pnlRender.Height - 2))
-        Window.MeshToolsMenu(False, False, True).Find(Function(item) item.Text = "Refine").PerformClick()
-        Assert.False(Project.IsPostPro)
-        Assert.StartsWith("Elements:  8 ", Window.Status.Text)
-        Assert.True(Window.tvManager.Nodes(2).IsExpanded)
     End Sub
 
     <Fact>

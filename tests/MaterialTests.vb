@@ -9,13 +9,9 @@ Public Class MaterialTests
     ' A hexahedron in component Solid and a flat quadrilateral in component Shell; materials are
     ' added by each test.
     Private Const SolidAndShell As String =
-        "<liml8><analysis type=""S30"" />" &
-        "<node nid=""1"" x=""0"" y=""0"" z=""0"" /><node nid=""2"" x=""1"" y=""0"" z=""0"" />" &
-        "<node nid=""3"" x=""1"" y=""1"" z=""0"" /><node nid=""4"" x=""0"" y=""1"" z=""0"" />" &
-        "<node nid=""5"" x=""0"" y=""0"" z=""1"" /><node nid=""6"" x=""1"" y=""0"" z=""1"" />" &
-        "<node nid=""7"" x=""1"" y=""1"" z=""1"" /><node nid=""8"" x=""0"" y=""1"" z=""1"" />" &
+        "<liml8><analysis type=""S30"" />" & CubeNodes &
         "<node nid=""9"" x=""2"" y=""0"" z=""0"" /><node nid=""10"" x=""2"" y=""1"" z=""0"" />" &
-        "<elset name=""Solid""><elem eid=""1"" shape=""hex8"" nodes=""1 2 3 4 5 6 7 8"" /></elset>" &
+        "<elset name=""Solid"">" & Hexahedron & "</elset>" &
         "<elset name=""Shell""><elem eid=""2"" shape=""quad4"" nodes=""2 9 10 3"" /></elset></liml8>"
 
     Private Model As ModelData
@@ -39,19 +35,6 @@ Public Class MaterialTests
         Return names
     End Function
 
-    Private Function MaterialNode(ByVal name As String) As ManagerCustomTreeNode
-        For Each treeNode As ManagerCustomTreeNode In ManagerTree.Node("Materials").Nodes
-            If treeNode.Text = name Then Return treeNode
-        Next
-        Return Nothing
-    End Function
-
-    <Fact>
-    Public Sub NewMaterialFromTheMaterialsFolder()
-        Assert.Equal({"Material", "Material(2)"}, NewMaterials(2))
-        Assert.True(CommonCode.Project.SaveChanges)
-    End Sub
-
     <Fact>
     Public Sub EditsMaterialInItsDialog()
         NewMaterials(1)
@@ -69,8 +52,9 @@ Public Class MaterialTests
     End Sub
 
     <Fact>
-    Public Sub AssignsMaterialToComponent()
-        NewMaterials(2)
+    Public Sub NewMaterialFromTheMaterialsFolderAssignedToComponent()
+        Assert.Equal({"Material", "Material(2)"}, NewMaterials(2))
+        Assert.True(CommonCode.Project.SaveChanges)
         ' What ChangeMaterialUI does around its dialog: the list opens on the component's current
         ' material and the user's pick becomes the component's material.
         Model.Components.Material(0) = Model.Materials.GetByName("Material")
@@ -99,7 +83,7 @@ Public Class MaterialTests
         Assert.NotSame(Model.Materials.GetByName("Steel"), copy)
         Assert.Equal(MechanicalPropertiesType.NoType, copy.MechanicalType)
 
-        ManagerTree.Click(MaterialNode("Steel(2)"), "Delete")
+        ManagerTree.Click(ManagerTree.Node("Steel(2)", ManagerTree.Node("Materials")), "Delete")
         Assert.Equal({"Steel"}, NewMaterials(0))
         Assert.True(Model.Element(1).Material.IsNothing)
     End Sub
@@ -132,7 +116,9 @@ Public Class MaterialTests
     End Sub
 
     <Fact>
-    Public Sub ErrorNodeForTypeNotAllowed()
+    Public Sub ErrorNodesForMissingMaterialAndTypeNotAllowed()
+        ' A component of elements without a material is an error.
+        Assert.Equal(System.Drawing.Color.Red, ManagerTree.Node("Solid <1 elements>").ForeColor)
         NewMaterials(2)
         Dim plate = Model.Materials.GetByName("Material")
         plate.GeometricType = GeometricPropertiesType.Plate
@@ -141,8 +127,9 @@ Public Class MaterialTests
         Model.Components.Material(0) = plate
         Model.Components.Material(1) = Model.Materials.GetByName("Material(2)")
         ' A plate on the hexahedron is an error; the same type on the shell is not.
-        Assert.Equal(System.Drawing.Color.Red, MaterialNode("Material").ForeColor)
-        Assert.NotEqual(System.Drawing.Color.Red, MaterialNode("Material(2)").ForeColor)
+        Dim materials = ManagerTree.Node("Materials")
+        Assert.Equal(System.Drawing.Color.Red, ManagerTree.Node("Material", materials).ForeColor)
+        Assert.NotEqual(System.Drawing.Color.Red, ManagerTree.Node("Material(2)", materials).ForeColor)
     End Sub
 
     <Fact>

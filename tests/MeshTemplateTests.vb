@@ -11,12 +11,6 @@ Public Class MeshTemplateTests
         Window.Show()
     End Sub
 
-    Private ReadOnly Property Window As frmModel
-        Get
-            Return Global.Lisa8.My.MyProject.Forms.frmModel
-        End Get
-    End Property
-
     Private Sub CloseWindow() Implements IDisposable.Dispose
         Window.Dispose()
         MyBase.Dispose()
@@ -141,22 +135,15 @@ Public Class MeshTemplateTests
     End Sub
 
     <Fact>
-    Public Sub TwoToOneTransitionAroundMarkedNodes()
-        ' Corners 6 and 7 of a 3 by 3 patch: the two quads holding both split in 4, the four holding
-        ' one split in 3.
-        Grid(3, 6, 7)
-        MeshTool("Refine 2:1 at nodes")
-        AssertMesh(23, 9)
-        AssertConforming()
-    End Sub
-
-    <Fact>
-    Public Sub ThreeToOneTransitionAroundMarkedNodes()
-        ' The two quads holding both marked corners split in 8, the four holding one split in 5.
-        Grid(3, 6, 7)
-        MeshTool("Refine 3:1 at nodes")
-        AssertMesh(39, 9)
-        AssertConforming()
+    Public Sub TwoToOneAndThreeToOneTransitionsAroundMarkedNodes()
+        ' Corners 6 and 7 of a 3 by 3 patch: at 2:1 the two quads holding both split in 4 and the
+        ' four holding one split in 3; at 3:1 they split in 8 and 5.
+        For Each c In {("Refine 2:1 at nodes", 23), ("Refine 3:1 at nodes", 39)}
+            Grid(3, 6, 7)
+            MeshTool(c.Item1)
+            AssertMesh(c.Item2, 9)
+            AssertConforming()
+        Next
     End Sub
 
     <Fact>

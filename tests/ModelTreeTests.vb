@@ -1,44 +1,4 @@
 ''' <summary>
-''' The main window's manager tree as the user reaches it: after the window refreshes, a node by
-''' its text, the menu it shows on a right click, and a click on one of its items.
-''' </summary>
-Friend Module ManagerTree
-    Public Function MainForm() As frmModel
-        Return Global.Lisa8.My.MyProject.Forms.frmModel
-    End Function
-
-    Public Function Node(ByVal text As String) As ManagerCustomTreeNode
-        CommonCode.WindowView.RefreshAll()
-        Return Find(MainForm.tvManager.Nodes, text)
-    End Function
-
-    Private Function Find(ByVal nodes As System.Windows.Forms.TreeNodeCollection, ByVal text As String) As ManagerCustomTreeNode
-        For Each treeNode As ManagerCustomTreeNode In nodes
-            If treeNode.Text = text Then Return treeNode
-            Dim found = Find(treeNode.Nodes, text)
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
-    End Function
-
-    Public Function Menu(ByVal treeNode As ManagerCustomTreeNode) As System.Windows.Forms.ContextMenuStrip
-        Dim operations = GetType(ManagerCustomTreeNode).GetField("Operations", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(treeNode)
-        Return DirectCast(operations, IManagerNodeOperations).GetMenu()
-    End Function
-
-    Public Function MenuItem(ByVal treeNode As ManagerCustomTreeNode, ByVal text As String) As System.Windows.Forms.ToolStripItem
-        For Each item As System.Windows.Forms.ToolStripItem In Menu(treeNode).Items
-            If item.Text = text Then Return item
-        Next
-        Return Nothing
-    End Function
-
-    Public Sub Click(ByVal treeNode As ManagerCustomTreeNode, ByVal text As String)
-        MenuItem(treeNode, text).PerformClick()
-    End Sub
-End Module
-
-''' <summary>
 ''' Issue 6: the manager tree's folders, CAD geometry, the VRML export and the time graph, reached
 ''' from the tree and from ProjectClass as the user reaches them.
 ''' </summary>
@@ -111,40 +71,30 @@ Public Class ModelTreeTests
 
     <Fact>
     Public Sub TimeGraphOfClickedNodeAfterTransientSolve()
-        ' A steel cube whose nodes 1 and 2 are held at 100 degrees for four steps of 0.5 s.
-        CommonCode.Project = New ProjectClass(WriteFile("transient.liml",
+        ' A steel block whose nodes 1 and 2 are held at 100 degrees for four steps of 0.5 s.
+        Window.Show()
+        SolveFromTree(WriteFile("transient.liml",
             "<liml8><analysis type=""T31"" timesteps=""4"" stepsize=""0.5"" />" &
             "<mat mid=""1"" name=""Steel""><mechanical type=""Isotropic"" density=""7800"" />" &
-            "<thermal type=""Isotropic"" thermalconductivity=""50"" specificheat=""500"" /></mat>" &
-            "<node nid=""1"" x=""0"" y=""0"" z=""0"" /><node nid=""2"" x=""1"" y=""0"" z=""0"" />" &
-            "<node nid=""3"" x=""1"" y=""1"" z=""0"" /><node nid=""4"" x=""0"" y=""1"" z=""0"" />" &
-            "<node nid=""5"" x=""0"" y=""0"" z=""1"" /><node nid=""6"" x=""1"" y=""0"" z=""1"" />" &
-            "<node nid=""7"" x=""1"" y=""1"" z=""1"" /><node nid=""8"" x=""0"" y=""1"" z=""1"" />" &
+            "<thermal type=""Isotropic"" thermalconductivity=""50"" specificheat=""500"" /></mat>" & CubeNodes &
             "<nodetemperature nid=""1"" value=""100"" /><nodetemperature nid=""2"" value=""100"" />" &
-            "<elset name=""Solid"" material=""Steel""><elem eid=""1"" shape=""hex8"" nodes=""1 2 3 4 5 6 7 8"" /></elset></liml8>"))
-        Dim form = ManagerTree.MainForm
-        form.Show()
-        form.NewProject()
-        ' What frmSolver does around its background worker.
-        Dim solution = CommonCode.Project.MDLmodel.DeepCopy
-        solution.CopyTablesFrom(CommonCode.Project.GPHModel)
-        solution.Solve(New System.ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True})
+            "<elset name=""Solid"" material=""Steel"">" & Hexahedron & "</elset></liml8>"))
         Assert.True(CommonCode.SolverSucceeded)
-        CommonCode.Project.InstallSolution(solution)
         ManagerTree.Node("Solution").AfterSelect()
 
         ' A click on node 7, as the render panel's MouseUp passes it on.
+        Dim solution = CommonCode.Project.GPHModel
         Dim x, y, z As Single
-        solution.DisplayInfo.ProjectPoint(1, 1, 1, x, y, z)
+        solution.DisplayInfo.ProjectPoint(1, 1, 2, x, y, z)
         solution.NamedSelections.ClickOnPoint(solution, x, y)
-        Dim curve = form.graphTime.GraphPane.CurveList(0)
+        Dim curve = Window.graphTime.GraphPane.CurveList(0)
         Assert.Equal("Temperature at node 7", curve.Label.Text)
         Assert.Equal(5, curve.Points.Count)
         Assert.Equal(2.0, curve.Points(4).X)
         Assert.True(curve.Points(4).Y > curve.Points(1).Y And curve.Points(1).Y > 0)
         ' With the node still selected, a result picked in the tree is plotted at it.
         ManagerTree.Node("Heat Flux X").AfterSelect()
-        Assert.Equal("Heat Flux X at node 7", form.graphTime.GraphPane.CurveList(0).Label.Text)
+        Assert.Equal("Heat Flux X at node 7", Window.graphTime.GraphPane.CurveList(0).Label.Text)
     End Sub
 
     <Fact>

@@ -1,14 +1,6 @@
 Public Class ProjectFileTests
     Inherits TestBase
 
-    Private Const CubeLiml As String =
-        "<liml8><analysis type=""S30"" />" &
-        "<node nid=""1"" x=""0"" y=""0"" z=""0"" /><node nid=""2"" x=""1"" y=""0"" z=""0"" />" &
-        "<node nid=""3"" x=""1"" y=""1"" z=""0"" /><node nid=""4"" x=""0"" y=""1"" z=""0"" />" &
-        "<node nid=""5"" x=""0"" y=""0"" z=""2"" /><node nid=""6"" x=""1"" y=""0"" z=""2"" />" &
-        "<node nid=""7"" x=""1"" y=""1"" z=""2"" /><node nid=""8"" x=""0"" y=""1"" z=""2"" />" &
-        "<elset><elem eid=""1"" shape=""hex8"" nodes=""1 2 3 4 5 6 7 8"" /></elset></liml8>"
-
     <Fact>
     Public Sub OpensSavesAndReopensLiml()
         Dim project As New ProjectClass(WriteFile("cube.liml", CubeLiml))

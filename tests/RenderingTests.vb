@@ -112,16 +112,19 @@ Public Class RenderingTests
 
     <Fact>
     Public Sub RendersWithEveryViewToggle()
-        Dim form = ManagerTree.MainForm
         ' Loading the window hands its render panel to the device, as at the program's start.
-        form.Show()
-        form.NewProject()
+        Window.Show()
+        Window.NewProject()
         Assert.NotNull(CommonCode.XnaDevice)
         Assert.Equal("", CommonCode.UIState.GraphicsError())
         Dim surfaceVertices As New List(Of Integer)
-        ' Hidden lines with thick shells, thin shells, element numbers, and no wire frame.
-        For Each toggle In {form.BtnHiddenLine, form.btnThickShells, form.BtnShowElementNumbers, form.BtnWireFrame}
-            toggle.PerformClick()
+        ' Hidden lines with thick shells, thin shells (toggled only under hidden line), element
+        ' numbers, no wire frame, then the other view items; each toggles its own setting.
+        For Each item As System.Windows.Forms.ToolStripItem In {Window.BtnHiddenLine, Window.btnThickShells, Window.BtnShowElementNumbers, Window.BtnWireFrame,
+                Window.btnElementAxes, Window.btnShowLoads, Window.btnDefUnDef, Window.btnVectorArrows}
+            Dim wasChecked As Boolean = CallByName(item, "Checked", CallType.Get)
+            item.PerformClick()
+            Assert.NotEqual(wasChecked, CallByName(item, "Checked", CallType.Get))
             Assert.Equal("", CommonCode.UIState.GraphicsError())
             surfaceVertices.Add(Direct3D.VB_Surfaces.SizeInBytes \ Direct3D.VertexPositionNormalColorTexture.SizeInBytes)
         Next

@@ -9,68 +9,9 @@ Public Class SolveTests
     Private Const Fixed As String = "<fix selection=""root"" />"
     Private Const TipDown As String = Fixed & "<force selection=""tip""><z>-1</z></force>"
 
-    ' A 10 x 1 x 1 bar along x of n hexahedra (hex20 when quadratic) of material m, with face
-    ' selections root (x = 0), tip (x = 10) and sides.
-    Private Function Bar(ByVal n As Integer, ByVal quadratic As Boolean, ByVal analysis As String, ByVal material As String, ByVal loads As String) As String
-        Dim ids As New Dictionary(Of String, Integer)
-        Dim nodes, elems, sides As New System.Text.StringBuilder
-        Dim edges = {1, 2, 2, 3, 3, 4, 4, 1, 1, 5, 2, 6, 3, 7, 4, 8, 5, 6, 6, 7, 7, 8, 8, 5}
-        For e = 1 To n
-            Dim p As New List(Of Double())
-            For Each x In {10.0 * (e - 1) / n, 10.0 * e / n}
-                p.AddRange({New Double() {x, 0, 0}, New Double() {x, 1, 0}, New Double() {x, 1, 1}, New Double() {x, 0, 1}})
-            Next
-            For k = 0 To If(quadratic, 22, -1) Step 2
-                Dim a = p(edges(k) - 1), b = p(edges(k + 1) - 1)
-                p.Add({(a(0) + b(0)) / 2, (a(1) + b(1)) / 2, (a(2) + b(2)) / 2})
-            Next
-            Dim links As New List(Of Integer)
-            For Each c In p
-                Dim key = String.Join(" ", c)
-                If Not ids.ContainsKey(key) Then
-                    ids(key) = ids.Count + 1
-                    nodes.Append("<node nid=""" & ids.Count & """ x=""" & c(0) & """ y=""" & c(1) & """ z=""" & c(2) & """ />")
-                End If
-                links.Add(ids(key))
-            Next
-            elems.Append("<elem eid=""" & e & """ shape=""" & If(quadratic, "hex20", "hex8") & """ nodes=""" & String.Join(" ", links) & """ />")
-            For f = 3 To 6 : sides.Append("<face eid=""" & e & """ faceid=""" & f & """ />") : Next
-        Next
-        Return "<liml8><analysis type=""" & analysis & """ maxmode=""2"" />" & nodes.ToString &
-            "<mat mid=""1"" name=""m"">" & material & "</mat><elset name=""bar"" color=""0"" material=""m"">" & elems.ToString & "</elset>" &
-            "<faceselection name=""root""><face eid=""1"" faceid=""1"" /></faceselection>" &
-            "<faceselection name=""tip""><face eid=""" & n & """ faceid=""2"" /></faceselection>" &
-            "<faceselection name=""sides"">" & sides.ToString & "</faceselection>" & loads & "</liml8>"
-    End Function
-
-    ' Opens the file as the program's start does (which builds the manager tree) and clicks Solve on
-    ' the Solution node; returns the solver window's log once its worker has finished.
-    Private Function SolveFromTree(ByVal file As String) As String
-        Lisa8.My.MyProject.Forms.frmModel.OpenFile(file)
-        Assert.NotNull(FindNode("Solution"))
-        Dim operations As New ModelOperations(Project.GPHModel, Project)
-        operations.GetMenu().Items(0).PerformClick()
-        Dim solver = Lisa8.My.MyProject.Forms.frmSolver
-        Do While solver.IsBusy
-            System.Windows.Forms.Application.DoEvents()
-        Loop
-        System.Windows.Forms.Application.DoEvents()
-        Return solver.txtMonitor.Text
-    End Function
-
-    ' The first node of the main window's manager tree whose text starts with the given text.
-    Private Function FindNode(ByVal text As String, Optional ByVal nodes As System.Windows.Forms.TreeNodeCollection = Nothing) As ManagerCustomTreeNode
-        For Each node As ManagerCustomTreeNode In If(nodes, Lisa8.My.MyProject.Forms.frmModel.tvManager.Nodes)
-            If node.Text.StartsWith(text) Then Return node
-            Dim found = FindNode(text, node.Nodes)
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
-    End Function
-
     <Fact>
     Public Sub AnalysisDialogSetsTypeAndSettings()
-        Lisa8.My.MyProject.Forms.frmModel.OpenFile(WriteFile("bar.liml", Bar(1, False, "S30", Steel, "")))
+        Window.OpenFile(WriteFile("bar.liml", Bar(1, False, "S30", Steel, "")))
         Dim dialog = Lisa8.My.MyProject.Forms.frmGlobalProperties
         Dim modesUsedByStatic, stepUsedByTransient As Boolean
         ' ShowDialog blocks, so the dialog is driven from its own Shown event, as a user would.
@@ -84,7 +25,7 @@ Public Class SolveTests
                                     End Sub
         AddHandler dialog.Shown, drive
         Try
-            FindNode("Analysis <Static 3D>").DoDefaultAction()
+            ManagerTree.Node("Analysis <Static 3D>").DoDefaultAction()
         Finally
             RemoveHandler dialog.Shown, drive
         End Try
@@ -103,8 +44,8 @@ Public Class SolveTests
 
         Assert.EndsWith("Solution complete" & vbCrLf, log)
         Assert.Equal(-4.024, Project.GPHModel.NodeFieldValue(FieldValueType.DisplacementZ, 45), 1)
-        Assert.NotNull(FindNode("Displacement in Z", FindNode("Solution").Nodes))
-        Assert.NotNull(FindNode("Stress XX", FindNode("Solution").Nodes))
+        Assert.NotNull(ManagerTree.Node("Displacement in Z", ManagerTree.Node("Solution")))
+        Assert.NotNull(ManagerTree.Node("Stress XX", ManagerTree.Node("Solution")))
     End Sub
 
     <Fact>
@@ -126,7 +67,7 @@ Public Class SolveTests
         Assert.Equal(2, Project.GPHModel.Modes.Count)
         Assert.Equal(Math.Sqrt(1000) / 40, Project.GPHModel.Modes.AngularFrequency(1) / 2 / Math.PI, 3)
         Assert.Equal(3 * Math.Sqrt(1000) / 40, Project.GPHModel.Modes.AngularFrequency(2) / 2 / Math.PI, 2)
-        Assert.NotNull(FindNode("Mode 1", FindNode("Solution").Nodes))
+        Assert.NotNull(ManagerTree.Node("Mode 1", ManagerTree.Node("Solution")))
     End Sub
 
     <Fact>
@@ -146,33 +87,7 @@ Public Class SolveTests
         For n = 1 To Project.GPHModel.NNGESGlobal
             Assert.Equal(100 - 8 * Project.GPHModel.XGlobal(n), Project.GPHModel.NodeFieldValue(FieldValueType.Temperature, n), 6)
         Next
-        Assert.NotNull(FindNode("Temperature", FindNode("Solution").Nodes))
-    End Sub
-
-    <Fact>
-    Public Sub AxisymmetricRingUnderAxialPressure()
-        ' Quad4 from r = 100 to 110, height 1, held axially at the bottom, pressure 5 on top:
-        ' stress YY = -5 and the top moves p h / E = 0.005 down.
-        Dim s As New System.Text.StringBuilder("<liml8><analysis type=""SA0"" />")
-        For i = 0 To 4
-            s.Append("<node nid=""" & 2 * i + 1 & """ x=""" & 100 + 2.5 * i & """ y=""0"" /><node nid=""" & 2 * i + 2 & """ x=""" & 100 + 2.5 * i & """ y=""1"" />")
-        Next
-        s.Append("<mat mid=""1"" name=""m"">" & Steel & "</mat><elset name=""ring"" color=""0"" material=""m"">")
-        Dim bottom, top As New System.Text.StringBuilder
-        For e = 1 To 4
-            s.Append("<elem eid=""" & e & """ shape=""quad4"" nodes=""" & 2 * e - 1 & " " & 2 * e + 1 & " " & 2 * e + 2 & " " & 2 * e & """ />")
-            bottom.Append("<face eid=""" & e & """ faceid=""1"" />")
-            top.Append("<face eid=""" & e & """ faceid=""3"" />")
-        Next
-        s.Append("</elset><faceselection name=""bottom"">" & bottom.ToString & "</faceselection><faceselection name=""top"">" & top.ToString & "</faceselection>")
-        s.Append("<displacement selection=""bottom"" axis=""2""><value>0</value></displacement><surfacepressure selection=""top""><normal>5</normal></surfacepressure></liml8>")
-        SolveFromTree(WriteFile("ring.liml", s.ToString))
-
-        ' The pressure is shared equally between an edge's nodes, within 1 % of the weighting by radius.
-        For n = 1 To 10
-            Assert.InRange(Project.GPHModel.NodeFieldValue(FieldValueType.StressYY, n), -5.05, -4.95)
-        Next
-        Assert.Equal(-0.005, Project.GPHModel.NodeFieldValue(FieldValueType.DisplacementY, 6), 5)
+        Assert.NotNull(ManagerTree.Node("Temperature", ManagerTree.Node("Solution")))
     End Sub
 
     <Fact>
@@ -196,12 +111,6 @@ Public Class SolveTests
         Assert.Contains("Error in matrix solver", log)
         Assert.EndsWith("Failed" & vbCrLf, log)
         Assert.False(SolverSucceeded)
-    End Sub
-
-    <Fact>
-    Public Sub ComponentWithoutMaterialIsReportedInTheTree()
-        Lisa8.My.MyProject.Forms.frmModel.OpenFile(WriteFile("bare.liml", Bar(1, False, "S30", Steel, TipDown).Replace(" material=""m""", "")))
-        Assert.Equal(System.Drawing.Color.Red, FindNode("bar <1 elements>").ForeColor)
     End Sub
 
     ' Runs the program's exe as the README says, in the test's folder (the exe where it was built,
