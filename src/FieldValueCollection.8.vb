@@ -659,7 +659,7 @@ Partial Friend Class FieldValueCollection : Implements IFieldValueGroup
             table(column) = CommonCode.FieldValueName(fieldValue)
 
             If Items.ContainsKey(fieldValue) Then
-                Items(fieldValue).FillTable(table, column, rowOffset)
+                Items(fieldValue).FillTable(table, column, rowOffset + 1)
             Else
                 ' A field with no data fills its column with the sentinel, one row per node.
                 For row = 1 To table.Options.NumberOfAnyNodes

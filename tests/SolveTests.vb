@@ -59,6 +59,27 @@ Public Class SolveTests
     End Sub
 
     <Fact>
+    Public Sub TableNodeListsEachValueInItsNodesRow()
+        SolveFromTree(WriteFile("bar.liml", Bar(2, False, "S30", Steel, Fixed & "<force selection=""tip""><x>3</x></force>")))
+        ' As the user fills the table in: the component and Displacement in X ticked, then Update.
+        Dim rows As New Dictionary(Of String, String)
+        ClickAndDrive(Of frmTable)(Sub() ManagerTree.Click(ManagerTree.Node("Table"), "Open"),
+                                   Sub(table)
+                                       table.lstComponentsAndSelections.Items(0).Checked = True
+                                       table.lstFieldValues.Items.Cast(Of System.Windows.Forms.ListViewItem).First(Function(i) i.Text = "Displacement in X").Checked = True
+                                       table.cmdUpdate.PerformClick()
+                                       For Each item As System.Windows.Forms.ListViewItem In table.lstTable.Items
+                                           rows(item.Text) = item.SubItems(1).Text
+                                       Next
+                                       table.Close()
+                                   End Sub)
+        Assert.Equal(12, rows.Count)
+        Assert.Equal(0.0, Val(rows("4")), 6)
+        Assert.Equal(0.015, Val(rows("8")), 6)
+        Assert.Equal(0.03, Val(rows("12")), 6)
+    End Sub
+
+    <Fact>
     Public Sub RodFirstAxialFrequency()
         ' Lateral movement is held, so the modes are axial: f1 = sqrt(E / rho) / 4 L, f2 = 3 f1.
         Dim lateral = "<displacement selection=""sides"" axis=""2""><value>0</value></displacement><displacement selection=""sides"" axis=""3""><value>0</value></displacement>"

@@ -39,6 +39,26 @@ Public MustInherit Class TestBase
     End Property
 
     ''' <summary>
+    ''' Clicks, and drives the dialog of the type that the click shows and waits on, as the user
+    ''' would, once it is open: a timer finds it, since a dialog shown again raises no Shown.
+    ''' </summary>
+    Protected Shared Sub ClickAndDrive(Of T As System.Windows.Forms.Form)(ByVal click As Action, ByVal drive As Action(Of T))
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub(s, e)
+                                   Dim form = System.Windows.Forms.Application.OpenForms.OfType(Of T).FirstOrDefault
+                                   If form Is Nothing OrElse Not form.Visible Then Exit Sub
+                                   timer.Stop()
+                                   drive(form)
+                               End Sub
+        timer.Start()
+        Try
+            click()
+        Finally
+            timer.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Opens the file in the main window as the program's start does and clicks Solve on the
     ''' Solution node; returns the solver window's log once its worker has finished.
     ''' </summary>
