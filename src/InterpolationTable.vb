@@ -50,7 +50,7 @@ Public Class InterpolationTable
         ' Keys above the last key are clamped to the last value.
         If foundPos < 0 And (Not foundPos) >= NumPairs Then Return Values(NumPairs - 1)
         If foundPos < 0 And (Not foundPos) < NumPairs Then
-            If (Not foundPos) <> 0 Then
+            If (Not foundPos) > 0 Then
                 ' Example: keys {0, 10}, values {0, 100}, desiredKey 2.5 gives Not foundPos = 1.
                 ' Then tScale = (2.5 - 0) / (10 - 0) = 0.25, and the result is 0 * 0.75 + 100 *
                 ' 0.25 = 25.

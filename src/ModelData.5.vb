@@ -18,7 +18,7 @@ Partial Friend Class ModelData
             Dim beginIndex As Integer
             Dim read As String = System.IO.File.ReadAllText(FileName)
             'Remove all new lines, since we have to read it space separated.
-            read = read.Replace(ControlChars.NewLine, " ")
+            read = read.Replace(ControlChars.Cr, " ").Replace(ControlChars.Lf, " ")
 
             ' Empty entries are dropped so runs of spaces give no empty tokens. From here on every
             ' record is read by advancing beginIndex through this flat token stream.

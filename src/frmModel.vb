@@ -289,7 +289,7 @@ Partial Class frmModel
             "Merge nearby nodes", "Erase unused nodes", "Insert node between", "Refine 2:1 at nodes", "Refine 3:1 at nodes", _
             "Fit to sphere/cylinder/cone"})
         If faces Then names.AddRange(New String() {"Extrude", "Revolve", "Loft"})
-        If elements Then names.AddRange(New String() {"Refine", "Refine custom", "Change shapes", "Change shape to", _
+        If elements Then names.AddRange(New String() {"Refine", "Refine custom", "Change shapes", _
             "Convert volumes to shells", "Disconnect elements", "Fix collapsed elements", "Remesh 2-D", "Remesh 3-D"})
         names.AddRange(New String() {"Quick hex", "Quick quad"})
         Dim items As New List(Of ToolStripItem)
@@ -315,7 +315,6 @@ Partial Class frmModel
             Case "Loft" : v = CustomInputBox(tool, Nothing, "Number of elements", "1", "Node number difference", "")
             Case "Refine custom" : v = CustomInputBox(tool, Nothing, "Divisions R", "2", "Divisions S", "2", "Divisions T", "2", _
                                                       "Grading R", "0", "Grading S", "0", "Grading T", "0")
-            Case "Change shape to" : v = CustomInputBox(tool, Nothing, "Shape (tri3, quad8, hex20 ...)", "")
             Case "Fit to sphere/cylinder/cone"
                 fit = New frmSurfaceFit
                 If fit.ShowDialog() <> DialogResult.OK Then v = Nothing
@@ -360,13 +359,6 @@ Partial Class frmModel
             Case "Change shapes"
                 Dim changeShape As New frmChangeShape
                 changeShape.ShowDialog()
-            Case "Change shape to"
-                ' As ChangeShapes does: elements added by the change are merged with the rest.
-                Dim lastElement As Integer = model.NEGESGlobal
-                For Each el As Integer In elements
-                    MeshTools.ChangeShape(model, el, ElementWrapper.ShapeByName(v(0)))
-                Next
-                MeshTools.MergeByElements(model, elements, lastElement)
             Case "Convert volumes to shells" : MeshTools.ConvertVolumesToShells(model, elements)
             Case "Disconnect elements" : MeshTools.DisconnectElements(model, elements)
             Case "Fix collapsed elements"

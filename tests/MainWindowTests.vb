@@ -55,6 +55,16 @@ Public Class MainWindowTests
         Assert.Equal("Component <1 elements>", Window.tvManager.Nodes(2).Nodes(0).Text)
         Assert.StartsWith("Elements:  1 ", Window.Status.Text)
         Assert.Equal("cube.liml - LISA", Window.Text)
+
+        ' A Netgen volume file opens the same with Unix or Windows line ends.
+        Dim vol = String.Join(vbLf, "mesh3d", "surfaceelements", "4", "1 1 1 0 3 1 3 2", "2 1 1 0 3 1 2 4", "3 1 1 0 3 2 3 4",
+                              "4 1 1 0 3 1 4 3", "volumeelements", "1", "1 4 1 2 3 4", "points", "4", "0 0 0", "1 0 0", "0 1 0", "0 0 1", "")
+        For Each lines In {vol, vol.Replace(vbLf, vbCrLf)}
+            Window.OpenFile(WriteFile("tet.vol", lines))
+            Assert.Equal(4, Project.MDLmodel.NNGESGlobal)
+            Assert.Equal(1, Project.MDLmodel.NEGESGlobal)
+            Assert.Equal(ShapeType.TET4, Project.MDLmodel.element(1).Shape)
+        Next
     End Sub
 
     <Fact>
@@ -175,5 +185,25 @@ Public Class MainWindowTests
         form.Close()
         Assert.Equal(9, Project.MDLmodel.NNGESGlobal)
         Assert.Equal(6.0, Project.MDLmodel.YGlobal(9))
+    End Sub
+
+    <Fact>
+    Public Sub EquationCurveSpacesNodesEvenlyAlongTheCurve()
+        ' y = x^2 from x = 0 to 2 in five elements of equal length, after the cube's eight nodes.
+        ClickAndDrive(Of frmEquationCurve)(AddressOf Window.mnuEquationCurve.PerformClick,
+                                           Sub(dialog)
+                                               dialog.txtPmin.Text = "0" : dialog.txtPmax.Text = "2"
+                                               dialog.txtXeqn.Text = "p" : dialog.txtYeqn.Text = "p^2" : dialog.txtZeqn.Text = "0"
+                                               dialog.txtNumElem.Text = "5"
+                                               dialog.optCurveLength.Checked = True
+                                               dialog.cmdOK.PerformClick()
+                                           End Sub)
+        Dim model = Project.MDLmodel
+        Assert.Equal(14, model.NNGESGlobal)
+        ' The length along y = x^2 from 0 to x; the nodes are a fifth of the whole apart.
+        Dim along As Func(Of Double, Double) = Function(x) x * Math.Sqrt(1 + 4 * x * x) / 2 + Math.Log(2 * x + Math.Sqrt(1 + 4 * x * x)) / 4
+        For n = 9 To 14
+            Assert.Equal(along(2) * (n - 9) / 5, along(model(n)), 0.01)
+        Next
     End Sub
 End Class

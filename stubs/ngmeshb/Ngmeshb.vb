@@ -65,8 +65,6 @@ Module Ngmeshb
         If netgen.ExitCode <> 0 Then Return netgen.ExitCode
         ' Netgen still ends with 0 after a 2-D failure it only reports, and writes a mesh anyway.
         If output.Contains("meshing failed") OrElse Not System.IO.File.Exists("ngmeshed.vol") Then Return 1
-        ' The program reads the mesh split at Windows line ends, as the mesher wrote it there.
-        System.IO.File.WriteAllText("ngmeshed.vol", System.IO.File.ReadAllText("ngmeshed.vol").Replace(vbLf, vbCrLf))
         Return 0
     End Function
 
