@@ -239,10 +239,42 @@ Partial Class frmModel
     End Sub
 
     Private Sub Template_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSphere.Click, mnuSemiEllipsoid.Click, mnuTorisphere.Click, mnuCircularPlate.Click, mnuPlateWithCircHole.Click, mnuPlateWithOctaHole.Click, mnuPlateWithQuadHole.Click, mnuOctagon.Click
-        ' frmComp builds the template its caption names; the Tag holds that name.
+        ' frmComp builds the template its caption names; the Tag holds that name. It is given the
+        ' values that SingleComps_F reads for that template, in that order, and its picture; only
+        ' the plates and the octagon are built by quadrant.
         Project.SaveForUndo()
-        frmComp.Text = CType(sender, ToolStripItem).Tag
-        frmComp.ShowDialog()
+        With frmComp
+            .Text = CType(sender, ToolStripItem).Tag
+            .framePositions.Visible = Not {"Sphere", "Semi Ellipsoid", "Torisphere"}.Contains(.Text)
+            .chkConcentric.Visible = .Text = "CircularPlate"
+            Select Case .Text
+                Case "Sphere"
+                    .LblParam.Text = "Inner radius, radius, divisions"
+                    .txtParam.Text = "20,54,8"
+                    .Picture1.Image = .ImageSphere.Image
+                Case "Semi Ellipsoid", "Torisphere"
+                    .LblParam.Text = "Inner radius, radius, thickness, divisions"
+                    .txtParam.Text = "10,50,10,8"
+                    .Picture1.Image = .ImagePolyshell.Image
+                Case "CircularPlate"
+                    .LblParam.Text = "Radius"
+                    .txtParam.Text = "40"
+                    .Picture1.Image = .ImageCircularPlate.Image
+                Case "Octagon"
+                    .LblParam.Text = "Width"
+                    .txtParam.Text = "40"
+                    .Picture1.Image = .ImageOctagon.Image
+                Case "PlateWithCircHole"
+                    .LblParam.Text = "Width, hole radius"
+                    .txtParam.Text = "40,10"
+                    .Picture1.Image = .ImageBox.Image
+                Case Else
+                    .LblParam.Text = "Width, hole width"
+                    .txtParam.Text = "40,20"
+                    .Picture1.Image = .ImageBox.Image
+            End Select
+            .ShowDialog()
+        End With
     End Sub
 
     Private Sub mnuCylinderNozzle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCylinderNozzle.Click

@@ -162,4 +162,23 @@ Public Class MeshTemplateTests
         Assert.Equal(-2.0, Project.MDLmodel(9))
         AssertMesh(3, 2.5)
     End Sub
+
+    <Fact>
+    Public Sub TemplatesMenuBuildsOneShellAndPlatesByTickedQuadrant()
+        ' Each template's dialog is accepted with the values it offers: the sphere with all four
+        ' quadrant boxes ticked, which it does not read, and the plate with two of them.
+        For Each c In {(Window.mnuSphere, 96, True), (Window.mnuCircularPlate, 96, False)}
+            CommonCode.Project = New ProjectClass
+            Window.NewProject()
+            Lisa8.My.MyProject.Forms.frmComp.Chk180270DEG.Checked = c.Item3
+            Lisa8.My.MyProject.Forms.frmComp.Chk270360DEG.Checked = c.Item3
+            ClickAndDrive(Of frmComp)(AddressOf c.Item1.PerformClick, Sub(dialog) dialog.Command1.PerformClick())
+            Dim model = Project.MDLmodel
+            Assert.Equal(c.Item2, model.NEGESGlobal)
+            Dim elements As New HashSet(Of String)
+            For e = 1 To model.NEGESGlobal
+                Assert.True(elements.Add(String.Join(" ", Enumerable.Range(1, 4).Select(Function(k) model.Element(e)(k)).OrderBy(Function(n) n))), "duplicate element " & e)
+            Next
+        Next
+    End Sub
 End Class
