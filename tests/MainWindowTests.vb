@@ -153,6 +153,7 @@ Public Class MainWindowTests
         Assert.Contains("Refine", names)
         Assert.Contains("Quick hex", names)
         Assert.DoesNotContain("Move", names)
+        Assert.DoesNotContain("Change shape to", names)
         Assert.Contains("Move", Window.MeshToolsMenu(True, False, False).ConvertAll(Function(item) item.Text))
 
         Window.tvManager.SelectedNode = Window.tvManager.Nodes(0)
@@ -164,6 +165,15 @@ Public Class MainWindowTests
         Assert.False(Project.IsPostPro)
         Assert.StartsWith("Elements:  8 ", Window.Status.Text)
         Assert.True(Window.tvManager.Nodes(2).IsExpanded)
+
+        ' The selected hexahedra into tetrahedra.
+        ClickAndDrive(Of frmChangeShape)(AddressOf Window.MeshToolsMenu(False, False, True).Find(Function(item) item.Text = "Change shapes").PerformClick,
+                                         Sub(dialog)
+                                             dialog.opt84.Checked = True
+                                             dialog.Command1.PerformClick()
+                                         End Sub)
+        Assert.True(Project.MDLmodel.NEGESGlobal > 8)
+        Assert.Equal(ShapeType.TET4, Project.MDLmodel.element(1).Shape)
     End Sub
 
     <Fact>
