@@ -576,7 +576,8 @@ Friend Class AutoMesh
             sumx3 += dvdx(i) * thisElement.GetX(i)
             sumy3 += dvdx(i) * thisElement.GetY(i)
         Next
-        angle = Abs(Atan2(sumy1, sumx1) - Atan2(sumy3, sumx3))
+        angle = Abs(Atan2(sumy1, sumx1) - Atan2(sumy3, sumx3)) Mod PI
+        angle = Min(angle, PI - angle)
         ' For nearly parallel tangents the 2x2 system is close to singular, so the middle node is
         ' used instead.
         If angle < 0.00000001 Then 'Almost parallel
