@@ -11,6 +11,7 @@ Friend Class BackgroundPicture
 
     Dim GraphicsVertexBuffer As VertexBuffer
     Dim GraphicsTexture As Texture2D
+    Dim GraphicsVertexDeclaration As VertexDeclaration
     Dim FileAccessError As Boolean
 
     ''' <summary>
@@ -62,7 +63,7 @@ Friend Class BackgroundPicture
     Private Sub Initialize()
 
         ' load the background file
-        Dim originalBitmap As System.Drawing.Bitmap
+        Dim originalBitmap As System.Drawing.Bitmap = Nothing
 
         ' make background plane variables
         Dim BackgroundPlane(5) As VertexPositionNormalTexture
@@ -134,6 +135,10 @@ Friend Class BackgroundPicture
 
         Catch e As System.IO.FileNotFoundException
             FileAccessError = True
+        Finally
+            If originalBitmap IsNot Nothing Then
+                originalBitmap.Dispose()
+            End If
         End Try
 
     End Sub
@@ -154,7 +159,10 @@ Friend Class BackgroundPicture
             effect.VertexColorEnabled = False
 
             ' prepare to draw by setting the proper vertex format and source
-            Dim vertexDeclaration As New VertexDeclaration(xnaDevice, VertexPositionNormalTexture.VertexElements)
+            If Me.GraphicsVertexDeclaration Is Nothing Then
+                Me.GraphicsVertexDeclaration = New VertexDeclaration(xnaDevice, VertexPositionNormalTexture.VertexElements)
+            End If
+            Dim vertexDeclaration As VertexDeclaration = Me.GraphicsVertexDeclaration
             xnaDevice.VertexDeclaration = vertexDeclaration
             xnaDevice.Vertices(0).SetSource(Me.GraphicsVertexBuffer, 0, _
                                          vertexDeclaration.GetVertexStrideSize(0))
