@@ -537,7 +537,7 @@ Module BeamShapes
             Case SHAPE_U
                 Iyy = (B * C ^ 3 / 12 + B * C * (C / 2 - CentY) ^ 2 + 2 * (C * (A - C) ^ 3 / 12 + (A - C) * C * ((A - C) / 2 + C - CentY) ^ 2))
             Case SHAPE_T2
-                Iyy = (A * C ^ 3 / 12 + A * C * (D + C / 2 - CentY) ^ 2 + B * D ^ 3 / 12 + B * D * (D / 2 + C - CentY) ^ 2)
+                Iyy = (A * C ^ 3 / 12 + A * C * (C / 2 - CentY) ^ 2 + B * D ^ 3 / 12 + B * D * (D / 2 + C - CentY) ^ 2)
             Case SHAPE_H
                 Iyy = ((A - 2 * C) * D ^ 3 / 12 + C * B ^ 3 / 6)
             Case Else
