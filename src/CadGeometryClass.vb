@@ -106,7 +106,7 @@ Friend Class CadGeometryClass
 
     End Sub
     Public Sub EditUI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim newForm As New frmCADmesher
+        Using newForm As New frmCADmesher
         newForm.FileName = AbsolutePathFileName
         newForm.SetValues(AbsolutePathFileName, Me.Parameters)
         If newForm.ShowDialog = DialogResult.OK Then
@@ -118,6 +118,7 @@ Friend Class CadGeometryClass
             WindowView.RefreshAll()                   ' need to return model, because parameters that change mesh refresh.
 
         End If
+        End Using
     End Sub
 
     Public Sub WriteLimlFile(ByRef Writer As XmlWriter, ByVal geomId As Integer, ByVal referenceDirectory As String)
