@@ -141,13 +141,14 @@ Module Direct3D
         End If
 
         If vertices IsNot Nothing Then
-            Dim decl = New VertexDeclaration(xnaDevice, declaration)
+            Using decl = New VertexDeclaration(xnaDevice, declaration)
             xnaDevice.VertexDeclaration = decl
             xnaDevice.Vertices(0).SetSource(vertices, 0, decl.GetVertexStrideSize(0))
             ' The vertex count comes from the buffer size and the declared stride. For example, a
             ' 2800-byte buffer at a 28-byte stride holds 100 vertices, so the buffer's vertex type
             ' must match the declaration chosen above.
             DrawVertices(effect, shapeType, 0, vertices.SizeInBytes \ decl.GetVertexStrideSize(0))
+            End Using
         End If
     End Sub
 

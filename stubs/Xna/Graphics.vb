@@ -150,7 +150,16 @@ Namespace Microsoft.Xna.Framework.Graphics
         End Sub
     End Class
 
+    ' Buffers, declarations and textures hold nothing here that needs releasing.
+    Public MustInherit Class GraphicsResource
+        Implements IDisposable
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
     Public Class VertexBuffer
+        Inherits GraphicsResource
         Private data As Array
 
         Public ReadOnly Property SizeInBytes As Integer
@@ -177,6 +186,7 @@ Namespace Microsoft.Xna.Framework.Graphics
     End Structure
 
     Public Class VertexDeclaration
+        Inherits GraphicsResource
         Private ReadOnly elements() As VertexElement
 
         Public Sub New(ByVal graphicsDevice As GraphicsDevice, ByVal elements() As VertexElement)

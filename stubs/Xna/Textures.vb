@@ -77,6 +77,7 @@ Namespace Microsoft.Xna.Framework.Graphics
     End Structure
 
     Public Class Texture2D
+        Inherits GraphicsResource
         Private ReadOnly width, height As Integer
         ' Texels as packed colours, row by row; Nothing until SetData or FromFile fills them.
         Private pixels() As UInteger
