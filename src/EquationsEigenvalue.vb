@@ -980,7 +980,7 @@ Public Class EquationsEigenvalue
                                                 ' The check runs while the row's count is still
                                                 ' below the 1000 limit, leaving room for the two
                                                 ' entries the complex branch appends.
-                                                If DOFLinksStiff(DOF1, 0) = UBound(DOFLinksStiff, 2) - 1 Then
+                                                If DOFLinksStiff(DOF1, 0) >= UBound(DOFLinksStiff, 2) - 1 OrElse DOFLinksStiff(DOF2, 0) >= UBound(DOFLinksStiff, 2) Then
                                                     Throw New Exception("E625543")
                                                 End If
                                                 ' In complex mode one pairing fills four 2N-form
@@ -1513,14 +1513,17 @@ Public Class EquationsEigenvalue
     Public Sub WriteStiffnessMatrixToFileSparse(ByVal FileName As String)
         Dim MFile As Integer = FreeFile()
         FileOpen(MFile, FileName, OpenMode.Output)
-        For myRow As Integer = 1 To TotalDOFs
-            For i As Integer = ia(myRow - 1) To ia(myRow) - 1
-                Dim s As String
-                s = myRow & "," & ja(i - 1) & "," & StiffSparse(i - 1)
-                PrintLine(MFile, s)
+        Try
+            For myRow As Integer = 1 To TotalDOFs
+                For i As Integer = ia(myRow - 1) To ia(myRow) - 1
+                    Dim s As String
+                    s = myRow & "," & ja(i - 1) & "," & StiffSparse(i - 1)
+                    PrintLine(MFile, s)
+                Next
             Next
-        Next
-        FileClose(MFile)
+        Finally
+            FileClose(MFile)
+        End Try
     End Sub
 
     Public Sub WriteMassMatrixToFileSparse(ByVal FileName As String)
@@ -1875,8 +1878,8 @@ Public Class EquationsEigenvalue
                 RMS = 0
                 For I As Integer = 1 To TotalDOFs
                     If MasterOf(I) = 0 Then
-                        RMS += (EigenvectorsReal(I, J)) ^ 2
-                        RMS += (EigenvectorsImag(I, J)) ^ 2
+                        RMS += (EigenVectorReal(I, J)) ^ 2
+                        RMS += (EigenVectorImag(I, J)) ^ 2
                     End If
                 Next
                 RMS = Math.Sqrt(RMS)
