@@ -232,7 +232,11 @@ Public Class EquationsKuEqualsF
             If k = -2 Then
                 ' If error = -2 here then not enough RAM
                 ' Loop back and re-run with lower amount of RAM set for PARDISO
-                WorkSpace = WorkSpace - 100
+                If WorkSpace <= 100 Then
+                    k = -9
+                Else
+                    WorkSpace = WorkSpace - 100
+                End If
             End If
             ' Allow operator to cancel process
             If Thread.CancellationPending Then
