@@ -229,14 +229,15 @@ Public Class EquationsUnsymmetric
 
             LISApardisoUnsym(TotalDOFs, a, ia, ja, RHS, _Vector, ErrorCode, refinesteps)
 
-            ' On error -2 the out-of-core memory limit is lowered by 100 and the solve is retried.
+            ' On error -2 the out-of-core memory limit is lowered by 100 and the solve is retried
+            ' while the limit stays above zero.
             If ErrorCode = -2 Then
                 OOC_MaxCoreSize = OOC_MaxCoreSize - 100
             End If
             ' Cancellation is checked once per attempt and returns False without a progress
             ' message.
             If Thread.CancellationPending Then Return False
-        Loop While (ErrorCode = -2) Or ((Me._Vector(0) = 1.2345698765432100E+248) And (ErrorCode = 0))
+        Loop While ((ErrorCode = -2) And (OOC_MaxCoreSize > 0)) Or ((Me._Vector(0) = 1.2345698765432100E+248) And (ErrorCode = 0))
         'temporary code. will be taken out once we are more sure that things are fully stable.
 
         If ErrorCode <> 0 Then
