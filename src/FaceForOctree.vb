@@ -195,6 +195,6 @@ Friend Class FaceForOctree
         'The check below works assuming origin is not within the box
         '==================================================================
 
-        Return (tmin < tmax)
+        Return (tmin < tmax) AndAlso (tmax >= 0)
     End Function
 End Class
