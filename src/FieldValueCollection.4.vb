@@ -129,7 +129,7 @@ Partial Class FieldValueCollection
                 C(1, 2) = (NUVU_O * EU_O) / (1.0# - NUUV_O * NUVU_O)
                 C(2, 1) = (NUVU_O * EU_O) / (1.0# - NUUV_O * NUVU_O)
                 C(2, 2) = EV_O / (1.0# - NUUV_O * NUVU_O)
-                C(3, 3) = 2.0# * material(MaterialProp.ShearModulusUV)
+                C(3, 3) = material(MaterialProp.ShearModulusUV)
             End If
         End If
 
@@ -252,7 +252,7 @@ Partial Class FieldValueCollection
                 If S1 * S2 < S3 ^ 2 Then
                     TQ = Math.Sqrt((S1 - S2) ^ 2 + 4.0# * S3 ^ 2)
                 Else
-                    TQ = VMQ
+                    TQ = Math.Abs(0.5 * (S1 + S2)) + Math.Sqrt((0.5 * (S1 - S2)) ^ 2 + S3 ^ 2)
                 End If
 
                 Dim QQX, QQY, S12, RQR As Double
