@@ -262,7 +262,7 @@ Partial Friend Class FieldValueCollection
     Public Overloads Sub RenderGraphics(ByVal model As ModelData, ByVal xnaDevice As Graphics.GraphicsDevice, ByRef effect As Graphics.BasicEffect, ByVal forceTextureRebuild As Boolean) Implements IFieldValueGroup.RenderGraphics
         RenderGraphics(model, xnaDevice, effect, forceTextureRebuild, Nothing)
     End Sub
-    Public Overloads Sub RenderGraphics(ByVal model As ModelData, ByVal xnaDevice As Graphics.GraphicsDevice, ByRef effect As Graphics.BasicEffect, ByVal forceTextureRebuild As Boolean, Optional ByVal sourceOfMinAndMax As FieldValueCollection = Nothing)
+    Public Overloads Sub RenderGraphics(ByVal model As ModelData, ByVal xnaDevice As Graphics.GraphicsDevice, ByRef effect As Graphics.BasicEffect, ByVal forceTextureRebuild As Boolean, ByVal sourceOfMinAndMax As FieldValueCollection)
         Dim FieldValueClassInstance As FieldValueClass
         Dim highValue, lowValue As Double
         ' The colour range can come from another collection; without one, this collection's own
