@@ -215,9 +215,7 @@ Partial Class FieldValueCollection
 
         d3dvertexElement = Direct3D.VertexPositionNormalColorTexture.VertexElements()
 
-        'The VertexDeclaration extends GraphicsResource so I should have used the using() statement for this
-        'However, I never do any disposing of Graphics resources thoughout the program.
-        'I just wait for the memory to run out and reload the effects and stuff I need.
+        'The VertexDeclaration extends GraphicsResource, so it is disposed once the surfaces have been drawn.
 
         vertexDeclaration = New VertexDeclaration(xnaDevice, d3dvertexElement)
         xnaDevice.VertexDeclaration = vertexDeclaration
@@ -235,6 +233,7 @@ Partial Class FieldValueCollection
             Direct3D.DrawVertices(effect, PrimitiveType.TriangleList, Direct3D.FirstVertexInTexture(Iterator), _
                 Direct3D.FirstVertexInTexture(Iterator + 1) - Direct3D.FirstVertexInTexture(Iterator))
         Next
+        vertexDeclaration.Dispose()
         effect.TextureEnabled = False
         effect.VertexColorEnabled = True
     End Sub
