@@ -466,6 +466,7 @@ Partial Friend Class FieldValueCollection : Implements IFieldValueGroup
 
         colorBuffer.SetData(Of Direct3D.VertexPositionNormalColor)(ColorPoint)
         Direct3D.RenderAVertexBuffer(xnaDevice, effect, colorBuffer, Microsoft.Xna.Framework.Graphics.PrimitiveType.TriangleList, False)
+        colorBuffer.Dispose()
 
         Dim minValue As Double
         Dim maxValue As Double
@@ -482,6 +483,8 @@ Partial Friend Class FieldValueCollection : Implements IFieldValueGroup
             xnaDevice.Vertices(0).SetSource(fieldValueBuffer, 0, vertexDeclaration.GetVertexStrideSize(0))
             effect.Texture = Direct3D.Tex_Font
             Direct3D.DrawVertices(effect, Microsoft.Xna.Framework.Graphics.PrimitiveType.TriangleList, 0, fieldValueBuffer.SizeInBytes \ vertexDeclaration.GetVertexStrideSize(0))
+            vertexDeclaration.Dispose()
+            fieldValueBuffer.Dispose()
             effect.TextureEnabled = False
             effect.VertexColorEnabled = True
         End If
