@@ -119,6 +119,7 @@ Friend Class GaussPointFieldValue
         ' afterwards because the effect is shared with other drawing.
         vbuf = MakeGaussianPoints(Display, model, xnaDevice, gaussPointInfo, sourceOfMinAndMax)
         Direct3D.RenderAVertexBuffer(xnaDevice, effect, vbuf, PrimitiveType.TriangleList, False)
+        If vbuf IsNot Nothing Then vbuf.Dispose()
 
         effect.LightingEnabled = True
 
