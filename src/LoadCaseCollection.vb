@@ -126,10 +126,11 @@ Friend Class LoadCaseCollection
   Public Function Rename(ByVal oldName As String, ByVal newName As String) As String
     If Items.ContainsKey(oldName) Then
       ViewChanges.Manager = True
-      ' The candidate is checked against a list that still holds oldName.
-      Dim newLCname As String = FixName(newName)
+      ' A name that cleans up to oldName keeps it; any other is checked against a list that still
+      ' holds oldName.
+      Dim newLCname As String = If(UniqueName(newName, New String() {}) = oldName, oldName, FixName(newName))
       Items(newLCname) = Items(oldName)
-      Items.Remove(oldName)
+      If newLCname <> oldName Then Items.Remove(oldName)
 
       For i = 0 To Count() - 1
         If legacyIDsToNames(i) = oldName Then legacyIDsToNames(i) = newLCname
