@@ -111,10 +111,10 @@ Friend Class LoadCaseOperations
     End Sub
 
     Private Sub Rename_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Project.SaveForUndo()
         Dim newName As String = InputBox("New name", "Rename Load Case", Me.Name)
         ' A blank name (cancel) or an unchanged name skips the rename.
         If newName <> "" And newName <> Me.Name Then
+            Project.SaveForUndo()
             LoadCases.Rename(Me.Name, newName)
         End If
         WindowView.RefreshAll()
