@@ -112,7 +112,7 @@ Public Class LoadComponent
             For Each i In timeStepList.Keys
                 SortedTimeSteps.Add(i, timeStepList(i))
             Next
-            ' An empty dictionary leaves TimeData unset but still marks the component TimeList.
+            ' An empty dictionary leaves TimeData unset and makes the component Undefined.
             If SortedTimeSteps.Count > 0 Then
                 Dim max As Integer
                 Dim min As Integer
@@ -147,8 +147,10 @@ Public Class LoadComponent
                 If constraint = False Then
                     TimeData.AddNextPair((min + 1) * timeStepSize, 0)
                 End If
+                DataType = SpDataType.TimeList
+            Else
+                DataType = SpDataType.Undefined
             End If
-            DataType = SpDataType.TimeList
         End If
     End Sub
 
