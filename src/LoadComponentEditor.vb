@@ -40,7 +40,7 @@ Public Class LoadComponentEditor
     ''' </summary>
     Private Sub PasteToTable()
         Try
-            Dim rowindex As Integer = dgvTable.CurrentCell.RowIndex
+            Dim rowindex As Integer = If(dgvTable.CurrentCell IsNot Nothing, dgvTable.CurrentCell.RowIndex, 0)
             ' Discards the grid's uncommitted new row before the paste writes rows.
             TimeValues.CancelNew(rowindex)
 
@@ -79,7 +79,7 @@ Public Class LoadComponentEditor
         Catch ex As FormatException
         Catch ex As InvalidOperationException
             ' Probably in edit mode
-            TimeValues.Clear()
+            Beep()
             TimeValues.ResetBindings()
         Catch ex As NullReferenceException
         End Try
