@@ -124,7 +124,7 @@ Class MeshRefinementOperations
     Public Function GetMenu() As System.Windows.Forms.ContextMenuStrip Implements Lisa8.IManagerNodeOperations.GetMenu
         Dim ctxMenu As New ContextMenuStrip
 
-        ctxMenu.Items.Add("Edit", Nothing, Sub(Xsender, Xe) Refinement.EditUI())
+        ctxMenu.Items.Add("Edit", Nothing, AddressOf Edit_Click)
         ' Called between the two Adds so Edit, not Delete, becomes the default item.
         ManagerCustomTreeNode.SetLastMenuItemToDefault(ctxMenu)
 
