@@ -1149,6 +1149,8 @@ Friend Class MaterialProperties
                                     Writer.WriteAttributeString("poissonratio2", "", Prop(MaterialProp.PoissonRatioUV) * Prop(MaterialProp.YoungsModulusV) / Prop(MaterialProp.YoungsModulusU))
                                 End If
                             Case MaterialProp.PoissonRatioVW
+                                ' Static 2D already wrote poissonratio2 from the UV ratio above.
+                                If analysisType = ModelDataBase.AnalysisTypeType.Static2D AndAlso HasProp(MaterialProp.PoissonRatioUV) Then Continue For
                                 ct = "poissonratio2"
                             Case MaterialProp.PoissonRatioWU
                                 ct = "poissonratio3"
@@ -1739,10 +1741,11 @@ Friend Class MaterialProperties
         _Name = materials.FixName(newName)
     End Sub
     Public Sub EditUI()
-        Dim materialForm As New frmMaterial
-        materialForm.MaterialName = Name
-        materialForm.Material = Me
-        materialForm.ShowDialog()
+        Using materialForm As New frmMaterial
+            materialForm.MaterialName = Name
+            materialForm.Material = Me
+            materialForm.ShowDialog()
+        End Using
     End Sub
 #End Region
     ''' <summary>
