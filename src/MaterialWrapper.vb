@@ -465,25 +465,25 @@ Friend Class MaterialWrapper
             ' equals Q.
             If MechanicalType = MechanicalPropertiesType.Laminate Then
 
-                ' In this branch nu12 holds LayerNu12(k) * E2 / E1, the same quantity nu21
-                ' holds in the single-material branch. The plane-stress denominator is then 1
-                ' - LayerNu12 * nu12.
-                nu12 = ActualMaterial.LayerNu12(k) * ActualMaterial.LayerE2(k) / ActualMaterial.LayerE1(k)
+                ' In this branch nu12 holds LayerNu12 * E2 / E1 of layer NLayers + 1 - k, the
+                ' same quantity nu21 holds in the single-material branch. The plane-stress
+                ' denominator is then 1 - LayerNu12 * nu12.
+                nu12 = ActualMaterial.LayerNu12(NLayers + 1 - k) * ActualMaterial.LayerE2(NLayers + 1 - k) / ActualMaterial.LayerE1(NLayers + 1 - k)
 
-                ShellStiff.Q(1, 1) = ActualMaterial.LayerE1(k) / (1 - (ActualMaterial.LayerNu12(k) * nu12))
-                ShellStiff.Q(1, 2) = (ActualMaterial.LayerE1(k) * nu12) / (1 - (ActualMaterial.LayerNu12(k) * nu12))
+                ShellStiff.Q(1, 1) = ActualMaterial.LayerE1(NLayers + 1 - k) / (1 - (ActualMaterial.LayerNu12(NLayers + 1 - k) * nu12))
+                ShellStiff.Q(1, 2) = (ActualMaterial.LayerE1(NLayers + 1 - k) * nu12) / (1 - (ActualMaterial.LayerNu12(NLayers + 1 - k) * nu12))
                 ShellStiff.Q(1, 6) = 0
 
                 ShellStiff.Q(2, 1) = ShellStiff.Q(1, 2)
-                ShellStiff.Q(2, 2) = ActualMaterial.LayerE2(k) / (1 - (ActualMaterial.LayerNu12(k) * nu12))
+                ShellStiff.Q(2, 2) = ActualMaterial.LayerE2(NLayers + 1 - k) / (1 - (ActualMaterial.LayerNu12(NLayers + 1 - k) * nu12))
                 ShellStiff.Q(2, 6) = 0
 
                 ShellStiff.Q(6, 1) = 0
                 ShellStiff.Q(6, 2) = 0
-                ShellStiff.Q(6, 6) = ActualMaterial.LayerG12(k)
+                ShellStiff.Q(6, 6) = ActualMaterial.LayerG12(NLayers + 1 - k)
 
-                ShellStiff.Q(4, 4) = ActualMaterial.LayerG23(k)
-                ShellStiff.Q(5, 5) = ActualMaterial.LayerG31(k)
+                ShellStiff.Q(4, 4) = ActualMaterial.LayerG23(NLayers + 1 - k)
+                ShellStiff.Q(5, 5) = ActualMaterial.LayerG31(NLayers + 1 - k)
             End If
 
             ' The angle is read from T(NLayers + 1 - k) so that it pairs with the reversed
@@ -570,6 +570,10 @@ Friend Class MaterialWrapper
         For k = 1 To NLayers
             Dim TR As Double
             TR = Math.PI * T(NLayers + 1 - k) / 180
+            If MechanicalType = MechanicalPropertiesType.Laminate Then
+                ShellStiff.Q(4, 4) = ActualMaterial.LayerG23(NLayers + 1 - k)
+                ShellStiff.Q(5, 5) = ActualMaterial.LayerG31(NLayers + 1 - k)
+            End If
 
             CosT = Math.Cos(TR)
             SinT = Math.Sin(TR)
