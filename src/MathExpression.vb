@@ -487,6 +487,10 @@ Public Class MathExpression
                             Me.ErrorPositions(thisToken.startPosition) = True
                         End If
                     Loop Until (tempToken.type = tokentype.openbracket) Or (paramStack.Count = 0)
+                    If tempToken.type <> tokentype.openbracket Then
+                        'error
+                        Me.ErrorPositions(thisToken.startPosition) = True
+                    End If
                     If paramStack.Count > 0 Then
                         tempToken = CType(paramStack.Peek(), MathToken)
                         ' A function directly below the matched "(" is emitted once its bracket
