@@ -960,7 +960,7 @@ Partial Class MeshTools
         Dim genauigkeit As Double
 
         For I_ = 1 To Anzahl
-            coords(I_) = coordinates(I_, 1) & " , " & coordinates(I_, 2)
+            coords(I_) = coordinates(I_, 1).ToString(System.Globalization.CultureInfo.InvariantCulture) & " , " & coordinates(I_, 2).ToString(System.Globalization.CultureInfo.InvariantCulture)
         Next
         ' The tolerance scales with model size: 1e-8 × sqrt(DrmShl² + Laenge²). For DrmShl = 1000
         ' and Laenge = 2000 this is about 2.2e-5. Both coordinates must lie within it, so the
