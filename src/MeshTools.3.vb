@@ -125,12 +125,14 @@ Partial Friend Class MeshTools
 			Dim xmin, xmax, ymin, ymax, zmin, zmax As Double
         Model.BoundingBox(xmin, ymin, zmin, xmax, ymax, zmax, True)
 
-			Dim Vol As Double = (xmax - xmin) * (ymax - ymin) * (zmax - zmin)
+			' A zero extent counts as 1, so a flat mesh still gets a grid in its plane; the counts
+			' are held to the cap of 100 below before they are made Integer.
+			Dim Vol As Double = If(xmax > xmin, xmax - xmin, 1.0) * If(ymax > ymin, ymax - ymin, 1.0) * If(zmax > zmin, zmax - zmin, 1.0)
 			' Cell count per axis grows with node density: a 10 x 10 x 10 box with 1000 nodes
 			' gives 20 * 1000 * 10 / 1000 = 200 cells, cut to 20 by a TOL of 0.5.
-			Dim NumsX As Integer = CInt(20.0 * Model.NNGESGlobal * (xmax - xmin) / Vol)
-			Dim NumsY As Integer = CInt(20.0 * Model.NNGESGlobal * (ymax - ymin) / Vol)
-			Dim NumsZ As Integer = CInt(20.0 * Model.NNGESGlobal * (zmax - zmin) / Vol)
+			Dim NumsX As Integer = CInt(Math.Min(100.0, 20.0 * Model.NNGESGlobal * (xmax - xmin) / Vol))
+			Dim NumsY As Integer = CInt(Math.Min(100.0, 20.0 * Model.NNGESGlobal * (ymax - ymin) / Vol))
+			Dim NumsZ As Integer = CInt(Math.Min(100.0, 20.0 * Model.NNGESGlobal * (zmax - zmin) / Vol))
 			' Capping the cell count at extent / TOL keeps each cell at least TOL wide, so any two
 			' nodes closer than TOL land in the same or adjacent cells and the 3x3x3 neighbour
 			' search below finds them.
