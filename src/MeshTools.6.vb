@@ -1195,6 +1195,9 @@ Partial Friend Class MeshTools
 
         End Select
 
+        ' No branch matched the old shape, so no replacement exists and the element is kept.
+        If model.NEGESGlobal = DupStartID Then Exit Sub
+
         Dim FaceList As New System.Collections.Generic.List(Of AFace)
 
         ' FaceIDs and the face keys built from ElemID below refer to the old element, so this loop
