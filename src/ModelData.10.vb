@@ -134,7 +134,7 @@ Partial Friend Class ModelData
 			Normal.X = 0
 			Normal.Y = -Points(I).position.Y
 			Normal.Z = -Points(I).position.Z
-			Vector3.Normalize(Normal)
+			Normal = Vector3.Normalize(Normal)
 			Points(I).normal = Normal
 		Next I
 
@@ -144,7 +144,7 @@ Partial Friend Class ModelData
 			Normal.X = -1
 			Normal.Y = -Points(I).position.Y
 			Normal.Z = -Points(I).position.Z
-			Vector3.Normalize(Normal)
+			Normal = Vector3.Normalize(Normal)
 			Points(I).normal = Normal
 		Next I
 
@@ -634,6 +634,7 @@ Partial Friend Class ModelData
                     ' The vertex count is the buffer size divided by the vertex stride, using
                     ' integer division.
                     DrawVertices(effect, Graphics.PrimitiveType.TriangleList, 0, NumbersVertexBuffer.SizeInBytes \ NumbersBuffer.GetVertexStrideSize(0))
+                    NumbersBuffer.Dispose()
                     effect.TextureEnabled = False
                     effect.VertexColorEnabled = True
                 End If
