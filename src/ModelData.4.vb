@@ -334,8 +334,8 @@ Partial Friend Class ModelData
         End If
         Dim p As Integer = 84
         For f As Integer = 1 To CInt(UI32)
-            ' The check above assumes 50 bytes per facet, but p also skips the attribute byte
-            ' count read below. So each facet is checked again. The p < 0 test catches Integer
+            ' The check above assumes 50 bytes per facet, and p advances by 50 per facet below.
+            ' Each facet is still checked again. The p < 0 test catches Integer
             ' wrap-around.
             If p < 0 OrElse p > AllTheBytes.Length - 50 Then
                 Throw New InvalidDataException("The binary STL file is shorter than its facet count indicates.")
@@ -364,9 +364,9 @@ Partial Friend Class ModelData
             ElementNode(f, 2) = NNGESGlobal - 1
             ElementNode(f, 3) = NNGESGlobal - 0
             Dim UI16 As UShort = BitConverter.ToUInt16(AllTheBytes, p + 48)
-            ' The two-byte attribute field is taken as a count of extra bytes after the 50-byte
-            ' facet record.
-            p = p + 50 + UI16
+            ' The two-byte attribute field is the last part of the 50-byte facet record and may
+            ' hold data such as colour, so it does not move the next record.
+            p = p + 50
         Next f
     End Sub
 
@@ -378,6 +378,7 @@ Partial Friend Class ModelData
         Dim SR As StreamReader
 
         SR = New StreamReader(FileName, System.Text.Encoding.ASCII)
+        Try
         Reset(False)
         SR.ReadLine()       ' header
         Line = SR.ReadLine()
@@ -409,7 +410,9 @@ Partial Friend Class ModelData
             ElementNode(NEGESGlobal, 3) = NNGESGlobal - 0
         Loop
 
-        SR.Close()
+        Finally
+            SR.Close()
+        End Try
     End Sub
 
     ' Writes STL file.
@@ -520,10 +523,10 @@ Partial Friend Class ModelData
             nz = nz / length
 
             ' The "e" format gives forms such as 5.000000e-001 for 0.5.
-            SW.WriteLine(" facet normal " & CSng(nx).ToString("e") & " " & CSng(ny).ToString("e") & " " & CSng(nz).ToString("e"))
+            SW.WriteLine(" facet normal " & CSng(nx).ToString("e", Globalization.CultureInfo.InvariantCulture) & " " & CSng(ny).ToString("e", Globalization.CultureInfo.InvariantCulture) & " " & CSng(nz).ToString("e", Globalization.CultureInfo.InvariantCulture))
             SW.WriteLine("  outer loop")
             For Q = 1 To 3
-                SW.WriteLine("   vertex " & CSng(TempModelData.element(i).GetX(Q)).ToString("e") & " " & CSng(TempModelData.element(i).GetY(Q)).ToString("e") & " " & CSng(TempModelData.element(i).GetZ(Q)).ToString("e"))
+                SW.WriteLine("   vertex " & CSng(TempModelData.element(i).GetX(Q)).ToString("e", Globalization.CultureInfo.InvariantCulture) & " " & CSng(TempModelData.element(i).GetY(Q)).ToString("e", Globalization.CultureInfo.InvariantCulture) & " " & CSng(TempModelData.element(i).GetZ(Q)).ToString("e", Globalization.CultureInfo.InvariantCulture))
             Next Q
             SW.WriteLine("  endloop")
             SW.WriteLine(" endfacet")
