@@ -200,10 +200,10 @@ Partial Friend Class ModelData
                 If CoordinateSystem Then
 
                     ' Field 2 is the radius and field 3 the angle in degrees. The first coordinate
-                    ' is r*sin and Y is r*cos. For example, r = 10 and angle 30 give 5 and 8.660.
+                    ' is r*cos and Y is r*sin. For example, r = 10 and angle 30 give 8.660 and 5.
                     ' Field 4 is used as Z unchanged.
-                    Me(TheNodeNumbers(CosmosNodeNumber), False) = CType(Val(LineArray(2)) * Math.Sin(Math.PI / 180 * Val(LineArray(3))), Double)
-                    YGlobal(TheNodeNumbers(CosmosNodeNumber), False) = CType(Val(LineArray(2)) * Math.Cos(Math.PI / 180 * Val(LineArray(3))), Double)
+                    Me(TheNodeNumbers(CosmosNodeNumber), False) = CType(Val(LineArray(2)) * Math.Cos(Math.PI / 180 * Val(LineArray(3))), Double)
+                    YGlobal(TheNodeNumbers(CosmosNodeNumber), False) = CType(Val(LineArray(2)) * Math.Sin(Math.PI / 180 * Val(LineArray(3))), Double)
                     ZGlobal(TheNodeNumbers(CosmosNodeNumber), False) = CType(Val(LineArray(4)), Double)
                 Else
                     Me(TheNodeNumbers(CosmosNodeNumber), False) = CType(Val(LineArray(2)), Double)
@@ -391,6 +391,7 @@ Partial Friend Class ModelData
 
 MsgError:
         MsgBox("COSMOS File Conversion Error ", MsgBoxStyle.Critical)
+        Microsoft.VisualBasic.FileClose(COSMOS_File_Number)
         ' Unqualified Reset() binds to the class member, so the same Reset called at the start
         ' runs again after the message.
         Reset()
