@@ -279,18 +279,20 @@ Partial Class ModelData
         ' whole operation.
         Project.SaveForUndo()
         Dim mat As MaterialProperties = Nothing
+        Dim multipleMaterials As Boolean = False
 
         Dim c As Integer = Components.Add("")
         For Each ElemID As Integer In SelectedElements(False, True)
             ' mat holds the material shared by the elements seen so far. IsNot compares
             ' references, so two separate material objects with equal values count as different.
-            If mat Is Nothing Then
+            If mat Is Nothing AndAlso Not multipleMaterials Then
                 If Not element(ElemID).Material.IsNothing Then
                     mat = element(ElemID).Material.ActualMaterial
                 End If
             ElseIf mat IsNot element(ElemID).Material.ActualMaterial Then
                 'multiple materials
                 mat = Nothing
+                multipleMaterials = True
             End If
             SetElementComponent(ElemID, c)
         Next
