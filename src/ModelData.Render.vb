@@ -761,6 +761,7 @@ Partial Friend Class ModelData
         effect.LightingEnabled = False
         Direct3D.RenderAVertexBuffer(xnaDevice, effect, axesBuffer, Microsoft.Xna.Framework.Graphics.PrimitiveType.LineList, False)
         effect.LightingEnabled = True
+        axesBuffer.Dispose()
 
     End Sub
 
