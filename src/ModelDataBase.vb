@@ -747,7 +747,7 @@ Friend MustInherit Class ModelDataBase
         ViewChanges.Manager = True
         Dim E As ElementWrapper = element(NEGESGlobal)
         For I As Integer = 1 To E.EType
-            Node(E(I)).Elements.Remove(NEGESGlobal)
+            If E(I) > 0 Then Node(E(I)).Elements.Remove(NEGESGlobal)
         Next
         If Elem <> NEGESGlobal Then
             OverwriteElement(Elem, element(NEGESGlobal))
