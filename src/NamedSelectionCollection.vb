@@ -216,9 +216,9 @@ Friend Class NamedSelectionCollection
 
     Public Sub Rename(ByVal namedSelection As INamedSelection, ByVal newName As String)
         ViewChanges.Manager = True
-        ' Names lists every item, including namedSelection itself when it is already in Items. Its
-        ' old name therefore counts as taken.
-        namedSelection.Name = UniqueName(newName, Names)
+        ' Only the names of the other items are compared, so the selection's own old name is
+        ' not counted as taken.
+        namedSelection.Name = UniqueName(newName, Items.Where(Function(ns) ns IsNot namedSelection).Select(Function(ns) ns.Name).ToList())
     End Sub
 
     Public Sub ChangeEID(ByVal oldElemID As Integer, ByVal newElemID As Integer)
@@ -789,10 +789,9 @@ Friend Class NamedSelectionCollection
                         For Each oldFace As AFace In iNamedSelection
                             mySelection.ContainsFace(New AFace(oldFace.ElemID + elemIdOffset, oldFace.FaceID)) = True
                         Next
-                        ' Dictionary.Add throws if the same name is recorded twice. This happens
-                        ' when two incoming selections share a surface id that matches one
-                        ' existing selection.
-                        namedSelectionDictionary.Add(mySelection.Name, 0)
+                        ' The name is recorded once, even when two incoming selections share a
+                        ' surface id that matches one existing selection.
+                        namedSelectionDictionary(mySelection.Name) = 0
                     End If
                 Next
                 If Not found Then
