@@ -553,6 +553,8 @@ Friend Class NodePropertyCollection
                     ' Restores the effect state that the other draw calls expect.
                     effect.TextureEnabled = False
                     effect.VertexColorEnabled = True
+                    tempDeclaration.Dispose()
+                    tempVB.Dispose()
                 End If
             End If
 
@@ -722,7 +724,6 @@ Friend Class NodePropertyCollection
             If Model.NodeVisible(aLoad.Node) Then
                 If aLoad.Type = PointLoadType.VelX Then
                     AddedVertices = MakeArrowHead(Vertices, VertexIndex)
-                    VertexNumber += AddedVertices
 
                     ' The arrow is mirrored in X and Y by -Sign(value). A zero value gets -1, so
                     ' it is drawn like a positive one.
@@ -772,7 +773,6 @@ Friend Class NodePropertyCollection
             If Model.NodeVisible(aLoad.Node) Then
                 If aLoad.Type = PointLoadType.VelY Then
                     AddedVertices = MakeArrowHead(Vertices, VertexIndex)
-                    VertexNumber += AddedVertices
 
                     Dim directionFactor As Double = -Math.Sign(aLoad.Value)
                     If Not NonZero(directionFactor) Then
@@ -825,7 +825,6 @@ Friend Class NodePropertyCollection
             If Model.NodeVisible(aLoad.Node) Then
                 If aLoad.Type = PointLoadType.VelZ Then
                     AddedVertices = MakeArrowHead(Vertices, VertexIndex)
-                    VertexNumber += AddedVertices
 
                     Dim directionFactor As Double = -Math.Sign(aLoad.Value)
                     If Not NonZero(directionFactor) Then
@@ -879,7 +878,6 @@ Friend Class NodePropertyCollection
             If Model.NodeVisible(aLoad.Node) Then
                 If aLoad.Type = PointLoadType.RotationalInertiaX Or aLoad.Type = PointLoadType.RotationalInertiaY Or aLoad.Type = PointLoadType.RotationalInertiaZ Then
                     AddedVertices = MakeRing(Vertices, VertexIndex)
-                    VertexNumber += AddedVertices
 
                     'Shrink on the right side
                     For a = VertexIndex - AddedVertices To VertexIndex - 1
