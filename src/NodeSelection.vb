@@ -150,12 +150,13 @@ Partial Friend Class NodeSelection
             Else
                 effect.Texture = Tex_SelectedNodeNamed
             End If
-            Dim vdecl = New VertexDeclaration(xnaDevice, VertexPositionNormalColorTexture.VertexElements)
+            Using vdecl As New VertexDeclaration(xnaDevice, VertexPositionNormalColorTexture.VertexElements)
             xnaDevice.VertexDeclaration = vdecl
             xnaDevice.Vertices(0).SetSource(theBuffer, 0, vdecl.GetVertexStrideSize(0))
             ' Vertex count is bytes divided by stride. For example, a buffer of 3600 bytes with a
             ' stride of 36 draws 100 vertices.
             DrawVertices(effect, PrimitiveType.TriangleList, 0, theBuffer.SizeInBytes \ vdecl.GetVertexStrideSize(0))
+            End Using
             ' The effect is switched back to vertex colours so later draws sharing it are not
             ' textured.
             effect.TextureEnabled = False
