@@ -54,7 +54,13 @@ Friend Class OctreeNode
     ''' </summary>
     Public Function TestAndAdd(ByVal thing As OctreeGeometricThing) As Boolean
         If thing.ExistsInNode(Center, Width) Then
-            Things.Add(thing)
+            If Children Is Nothing Then
+                Things.Add(thing)
+            Else
+                For Each node In Children
+                    node.TestAndAdd(thing)
+                Next
+            End If
             Return True
         End If
 
