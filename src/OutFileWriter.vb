@@ -247,7 +247,7 @@ Friend Class OutFileWriter
                         PrintLine(OutFileNumber, "Element :   " & CStr(IE))
                         ' The tensile force is the longitudinal stress at local node 1 times the
                         ' section area from CalcArea1.
-                        PrintLine(OutFileNumber, "Tensile force  =  " & CDbl(Str(Model.TimeSteps.ElementFieldValue(incrnumb, FieldValueType.StressLongitudinalUserDefined, IE, 1))) * material.CalcArea1)
+                        PrintLine(OutFileNumber, "Tensile force  =  " & Model.TimeSteps.ElementFieldValue(incrnumb, FieldValueType.StressLongitudinalUserDefined, IE, 1) * material.CalcArea1)
                         PrintLine(OutFileNumber, "Tensile stress =  " & Str(Model.TimeSteps.ElementFieldValue(incrnumb, FieldValueType.StressLongitudinalUserDefined, IE, 1)))
                         PrintLine(OutFileNumber, " ")
                     Case ModelDataBase.AnalysisTypeType.DynResp3D
@@ -315,7 +315,7 @@ Friend Class OutFileWriter
                         SIGTMP = 0.0#
                     End If
                     If SIGTMP <> 1.0633823966279327E+37 Then
-                        ELEMENTNT(element(jj), I) = ELEMENTNT(element(jj), I) + Model.TimeSteps.ElementFieldValue(incrnumb, FieldArray(I), j, jj)
+                        ELEMENTNT(element(jj), I) = ELEMENTNT(element(jj), I) + SIGTMP
                     End If
                 Next jj
             Next j
@@ -411,7 +411,7 @@ Friend Class OutFileWriter
         For JSTEP = 1 To model.NSTEPGlobal
             'write number of loadcase
 
-            If JSTEP >= model.LoadCases.Count Then
+            If JSTEP > model.LoadCases.Count Then
                 LCname = ""
             Else
                 LCname = model.LoadCases.NameFromNumber(JSTEP)
@@ -1569,16 +1569,16 @@ Friend Class OutFileWriter
             For j = 1 To Model.NNGESGlobal
                 STRM = 14 - Len(CStr(j))
                 Print(OutFileNum, CStr(j), SPC(STRM))
-                SFF = (CLng(Model.NodeFieldValue(FieldValueType.VelocityX, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
+                SFF = (Int(Model.NodeFieldValue(FieldValueType.VelocityX, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
                 If SFF = 1.0633823966279327E+37 Then SFF = 0.0#
                 STRM = 14 - Len(CStr(SFF))
                 Print(OutFileNum, SPC(STRM + 1), CStr(SFF))
-                SFF = (CLng(Model.NodeFieldValue(FieldValueType.VelocityY, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
+                SFF = (Int(Model.NodeFieldValue(FieldValueType.VelocityY, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
                 If SFF = 1.0633823966279327E+37 Then SFF = 0.0#
                 STRM = 14 - Len(CStr(SFF))
                 Print(OutFileNum, SPC(STRM + 1), CStr(SFF))
                 'druk
-                SFF = (CLng(Model.NodeFieldValue(FieldValueType.Pressure, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
+                SFF = (Int(Model.NodeFieldValue(FieldValueType.Pressure, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
                 If SFF = 1.0633823966279327E+37 Then SFF = 0.0#
                 STRM = 14 - Len(CStr(SFF))
                 PrintLine(OutFileNum, SPC(STRM + 1), CStr(SFF))
@@ -1592,20 +1592,20 @@ Friend Class OutFileWriter
             For j = 1 To Model.NNGESGlobal
                 STRM = 14 - Len(CStr(j))
                 Print(OutFileNum, CStr(j), SPC(STRM))
-                SFF = (CLng(Model.NodeFieldValue(FieldValueType.VelocityX, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
+                SFF = (Int(Model.NodeFieldValue(FieldValueType.VelocityX, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
                 If SFF = 1.0633823966279327E+37 Then SFF = 0.0#
                 STRM = 14 - Len(CStr(SFF))
                 Print(OutFileNum, SPC(STRM + 1), CStr(SFF))
-                SFF = (CLng(Model.NodeFieldValue(FieldValueType.VelocityY, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
+                SFF = (Int(Model.NodeFieldValue(FieldValueType.VelocityY, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
                 If SFF = 1.0633823966279327E+37 Then SFF = 0.0#
                 STRM = 14 - Len(CStr(SFF))
                 Print(OutFileNum, SPC(STRM + 1), CStr(SFF))
-                SFF = (CLng(Model.NodeFieldValue(FieldValueType.VelocityZ, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
+                SFF = (Int(Model.NodeFieldValue(FieldValueType.VelocityZ, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
                 If SFF = 1.0633823966279327E+37 Then SFF = 0.0#
                 STRM = 14 - Len(CStr(SFF))
                 Print(OutFileNum, SPC(STRM + 1), CStr(SFF))
                 'druk
-                SFF = (CLng(Model.NodeFieldValue(FieldValueType.Pressure, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
+                SFF = (Int(Model.NodeFieldValue(FieldValueType.Pressure, j) * 1000000.0# + 0.5) / 1000000.0#) 'Strip an extra digit
                 If SFF = 1.0633823966279327E+37 Then SFF = 0.0#
                 STRM = 14 - Len(CStr(SFF))
                 PrintLine(OutFileNum, SPC(STRM + 1), CStr(SFF))
