@@ -208,9 +208,15 @@ Friend Class ProjectClass
                 MsgBox("Some information such as time dependent loads cannot be saved in the LISA Version 7 format.", MsgBoxStyle.Exclamation)
                 SaveLimlFile(FileName, fileFormatVersion)
             ElseIf fileFormatVersion = LimlFormatVersion.v8 Then
-                SaveChanges = False
+                Dim previousSaveFileName As String = SaveFileName
                 SaveFileName = FileName
-                SaveLimlFile(FileName, fileFormatVersion)
+                Try
+                    SaveLimlFile(FileName, fileFormatVersion)
+                Catch
+                    SaveFileName = previousSaveFileName
+                    Throw
+                End Try
+                SaveChanges = False
             End If
         Else
             MsgBox("Cannot save this file format")
