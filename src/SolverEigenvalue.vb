@@ -45,7 +45,7 @@ Module SolverEigenvalue
         End If
         If CyclicSymmetry Then
             'Eigenvalues must be computed for each number of nodal diameters from 0 to N/2 (N even) or (N-1)/2 (N odd)
-            If Model.NumberOfCyclicSegmentsFast() \ 2 * 2 = Model.NumberOfCyclicSegmentsFast Then
+            If (Model.NumberOfCyclicSegmentsFast() \ 2) * 2 = Model.NumberOfCyclicSegmentsFast Then
                 NumberOfNodalDiameters = CInt(Model.NumberOfCyclicSegmentsFast / 2)
             Else
                 NumberOfNodalDiameters = CInt((Model.NumberOfCyclicSegmentsFast - 1) / 2)
@@ -676,9 +676,9 @@ Module SolverEigenvalue
         ReDim OMEGA(0 To Model.NumberOfTimeSteps)
         ReDim B(0 To numberOfModes, 0 To N)
         ReDim U(0 To numberOfModes, 0 To Model.NumberOfTimeSteps)
-        Dim VR(0 To numberOfModes, 0 To numberOfModes) As Double
+        Dim VR(0 To N, 0 To numberOfModes) As Double
         '** DERIVE THE MODE SHAPES AT THE NODES OF INTEREST
-        For I = 1 To numberOfModes
+        For I = 1 To N
             For J = 1 To numberOfModes
                 VR(I, J) = Equations.EigenVectorRealCondensed(I, J)
             Next J
