@@ -227,6 +227,9 @@ Friend Class TimeStepCollection : Implements IFieldValueGroup
 
             Items(timeStepNo).TimeValue = value 'set the time value for this step
 
+            'drop any earlier pair for this step so only its current time is listed
+            TimeValuesAndSteps.RemoveAll(Function(pair) pair.TimeStepID = timeStepNo)
+
             'insert the timevalue, ID pair into the list
             If TimeValuesAndSteps.Count > 0 Then
                 Dim position As Integer
