@@ -27,7 +27,7 @@ Friend Class TableColumn
                     If DoubleData(row) = 1.0633823966279327E+37 Then
                         Return "n/a"
                     Else
-                        Return DoubleData(row)
+                        Return DoubleData(row).ToString(System.Globalization.CultureInfo.InvariantCulture)
                     End If
                 End If
             Else
