@@ -112,7 +112,7 @@ Friend Class TableData
                 End If
                 ' Every column up to the last one written needs a header, or a missing key
                 ' throws KeyNotFoundException. Headers are quoted and values are written as
-                ' shown.
+                ' shown, quoted only when they hold a comma, quote or line break.
                 Writer.Write("""" & Headers(H) & """")
                 first = False
             Next H
@@ -124,13 +124,21 @@ Friend Class TableData
                     If Not first Then
                         Writer.Write(",")
                     End If
-                    Writer.Write(Columns(C)(R))
+                    Writer.Write(CsvField(Columns(C)(R)))
                     first = False
                 Next C
             Next R
             Writer.Close()
         End Using
     End Sub
+
+    Private Function CsvField(ByVal s As String) As String
+        If s Is Nothing Then Return ""
+        If s.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & s.Replace("""", """""") & """"
+        End If
+        Return s
+    End Function
 
     Private Headers As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)
     Private _NumberOfColumns As Integer = 0
