@@ -65,7 +65,7 @@ Class TimeStepTemperatures
             Next
 
             Dim iterationTemperatures As Dictionary(Of Integer, Double) = New Dictionary(Of Integer, Double)
-            For Each timeStep As Integer In Temperature.Keys
+            For Each timeStep As Integer In sortedTemps.Keys
                 ' A gap in the steps ends the current run. Steps 1, 2, 3, 7, 8 arriving in that
                 ' order give two properties, {1, 2, 3} and {7, 8}.
                 If timeStep > previousTimeStep + 1 Then
