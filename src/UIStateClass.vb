@@ -239,6 +239,7 @@ Friend Class UIStateClass
         ' switched back on afterwards so the next scene pass is depth-tested again.
         xnaDevice.RenderState.DepthBufferEnable = False
         Direct3D.RenderAVertexBuffer(xnaDevice, effect, VertexBufferRubberband, Graphics.PrimitiveType.LineList, False)
+        If VertexBufferRubberband IsNot Nothing Then VertexBufferRubberband.Dispose()
         xnaDevice.RenderState.DepthBufferEnable = True
         effect.LightingEnabled = True
 
@@ -283,6 +284,7 @@ Friend Class UIStateClass
             Dim vb As New Microsoft.Xna.Framework.Graphics.VertexBuffer(xnaDevice, GetType(Direct3D.VertexPositionNormalColor), 6, Graphics.BufferUsage.None)
             vb.SetData(Vertices)
             Direct3D.RenderAVertexBuffer(xnaDevice, effect, vb, Microsoft.Xna.Framework.Graphics.PrimitiveType.TriangleList, False)
+            vb.Dispose()
 
             Dim TheseVertices() As Graphics.VertexPositionNormalTexture
             TheseVertices = Direct3D.MakeUntransformedText(strNum)
@@ -309,7 +311,9 @@ Friend Class UIStateClass
                 Direct3D.DrawVertices(effect, Microsoft.Xna.Framework.Graphics.PrimitiveType.TriangleList, 0, FontVertexBuffer.SizeInBytes \ FontVertexDeclaration.GetVertexStrideSize(0))
                 effect.TextureEnabled = False
                 effect.VertexColorEnabled = True
+                FontVertexDeclaration.Dispose()
             End If
+            FontVertexBuffer.Dispose()
         End If
 
         xnaDevice.RenderState.DepthBufferEnable = True
