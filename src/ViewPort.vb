@@ -69,7 +69,9 @@ Class ViewPort
         If Project.DoesItNeedToRefreshManager Then
             ' A new list replaces the old one, so icons are rebuilt fully each time the
             ' manager needs refreshing.
+            Dim oldImageList As ImageList = frmModel.tvManager.ImageList
             frmModel.tvManager.ImageList = New ImageList
+            If oldImageList IsNot Nothing Then oldImageList.Dispose()
             frmModel.tvManager.ImageList.ColorDepth = ColorDepth.Depth32Bit
             frmModel.tvManager.ImageList.ImageSize = New Size(16, 16)
             frmModel.tvManager.ImageList.TransparentColor = System.Drawing.Color.Fuchsia
@@ -207,6 +209,7 @@ Class ViewPort
                 ' save as png
                 texture.Save(FileName, ImageFileFormat.Png)
             End If
+            texture.Dispose()
         End If
     End Sub
 
@@ -345,7 +348,9 @@ Class ViewPort
         With mainForm.graphTime.GraphPane
             lineobj = .GraphObjList("cursor")
             If lineobj IsNot Nothing Then
-                Dim ChartRectangle = .CalcChartRect(mainForm.graphTime.CreateGraphics)
+                Dim cursorGraphics = mainForm.graphTime.CreateGraphics
+                Dim ChartRectangle = .CalcChartRect(cursorGraphics)
+                cursorGraphics.Dispose()
                 ' Centres the button on the cursor: cursor pixel 120, graph Left 10 and button
                 ' width 20 give Left 120.
                 mainForm.cmdTimeCursor.Left = mainForm.graphTime.Left + CInt(lineobj.Location.TransformTopLeft(mainForm.graphTime.GraphPane).X) - mainForm.cmdTimeCursor.Width \ 2
