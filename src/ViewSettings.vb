@@ -553,7 +553,7 @@ Class ViewSettings
         If discrete Then
             ' Snaps to the centre of one of NumberOfColors bands. With 16 bands, Fraction 0.30
             ' gives Fix(4.8) = 4 and (4 + 0.5) / 16 = 0.28125.
-            Fraction = (Fix(Fraction * NumberOfColors) + 0.5) / NumberOfColors
+            Fraction = (Fix(Fraction * NumberOfColors) - If(Fraction = 1, 1, 0) + 0.5) / NumberOfColors
         End If
 
         ' Out-of-range fractions come out black, as does any ColorSpectrum value with no case.
@@ -639,7 +639,7 @@ Class ViewSettings
         End If
 
         ' put it together!
-        Return &HFF000000 + _
+        Return &HFF000000UI + _
                 &H10000 * red + _
                 &H100 * green + _
                 blue
