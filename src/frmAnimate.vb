@@ -81,6 +81,10 @@ Public Class frmAnimate
 		Me.Close()
 	End Sub
 
+    Private Sub frmAnimate_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        KeepGoing = False
+    End Sub
+
     Private Sub cmdStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdStop.Click
         KeepGoing = False
         cmdPlayCont.Enabled = True
@@ -157,7 +161,7 @@ Public Class frmAnimate
             End If
             If ZH - ZL > MaxDimension Then MaxDimension = ZH - ZL
             ' Max dimension 4 and displacement 0.5 give 4 / (0.5 × 8) = 1.
-            txtFactor.Text = CStr(CSng(MaxDimension / (AmountOfDisplacement * 8.0)))
+            If AmountOfDisplacement <> 0 Then txtFactor.Text = CStr(CSng(MaxDimension / (AmountOfDisplacement * 8.0)))
         End With
     End Sub
 
