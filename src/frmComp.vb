@@ -82,7 +82,7 @@ Friend Class frmComp
 			Project.MDLmodel.NamedSelections.CurrentType(Project.MDLmodel) = SelectionType.Elements
 			' Elements numbered above LastElementOld are the ones just merged.
 			For iCount = LastElementOld + 1 To Project.MDLmodel.NEGESGlobal
-				vModel.NamedSelections.AddElement(Nothing, iCount)
+				Project.MDLmodel.NamedSelections.AddElement(Nothing, iCount)
 			Next
             Project.MDLmodel.FindFittedSize()
             WindowView.RefreshAll()
