@@ -319,7 +319,7 @@ Public Class frmEquationCurve
                     ' centre back in global coordinates.
                     xdis = xc : Ydis = yc : Zdis = zc : locm.TransposeMatrixVectorMultiply(xdis, Ydis, Zdis)
 
-                    If (theta1 < 0) Then
+                    If (theta2 < theta1) Then
                         ' Angles are written in degrees times pi/180 so the box stays readable
                         ' while p is still in radians.
                         txtPmax.Text = (theta2 * 180 / Math.PI + 360) & "*pi/180"
