@@ -119,7 +119,10 @@ Friend Class frmSolver
 	Private Sub BackgroundSolver_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundSolver.RunWorkerCompleted
 
 		' Only a run that sets SolverSucceeded installs the solved copy and turns the log green.
-		If SolverSucceeded Then
+		If e.Error IsNot Nothing Then
+			ChangeProgressBar(0, "Error: " & e.Error.Message)
+			ChangeProgressBar(0, "Failed")
+		ElseIf SolverSucceeded Then
 			Project.InstallSolution(SolvingModel)
 
 			Project.GPHModel.FindFittedSize()
