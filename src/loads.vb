@@ -845,6 +845,7 @@ Friend Class spTemperature
                             ' division. VertexPositionNormalTexture is 32 bytes, so a 960-byte
                             ' buffer draws 30 vertices, or 10 triangles.
                             effect.Texture = Direct3D.Tex_Font : Direct3D.DrawVertices(effect, PrimitiveType.TriangleList, 0, vb.SizeInBytes \ basicVertexDeclaration.GetVertexStrideSize(0))
+                            basicVertexDeclaration.Dispose()
 
                             effect.TextureEnabled = False
                             effect.VertexColorEnabled = True
