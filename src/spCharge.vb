@@ -26,7 +26,7 @@ Friend Class spCharge
     Public Sub New(ByVal namedSelection As INamedSelection)
         'Default constructor.  Supplies default values.
         ScalarValue = New LoadScalar
-        NamedSelection = namedSelection
+        Me.NamedSelection = namedSelection
     End Sub
 
     ''' <summary>
@@ -41,7 +41,7 @@ Friend Class spCharge
     End Sub
 
     Public Sub New(ByVal value As Double, ByVal namedSelection As INamedSelection)
-        NamedSelection = namedSelection
+        Me.NamedSelection = namedSelection
         ScalarValue = New LoadScalar(value)
     End Sub
 
