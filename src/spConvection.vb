@@ -23,7 +23,7 @@ Friend Class spConvection
     Public Sub New(ByVal namedSelection As INamedSelection)
         AmbientTemperature = New LoadScalar
         HeatTransferCoefficient = New LoadScalar
-        NamedSelection = namedSelection
+        Me.NamedSelection = namedSelection
     End Sub
     ''' <summary>
     ''' The names "selection", "ambienttemp" and "coefficient" must match those written by
@@ -37,7 +37,7 @@ Friend Class spConvection
         HeatTransferCoefficient = New LoadScalar(xpiter, "coefficient")
     End Sub
     Public Sub New(ByVal ambientTemp As Double, ByVal heatTransferCoeff As Double, ByVal namedSelection As INamedSelection)
-        NamedSelection = namedSelection
+        Me.NamedSelection = namedSelection
         Me.AmbientTemperature = New LoadScalar(ambientTemp)
         Me.HeatTransferCoefficient = New LoadScalar(heatTransferCoeff)
     End Sub
@@ -160,7 +160,7 @@ Friend Class spConvection
     ''' dependence turned off for both.
     ''' </summary>
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim editBox As New frmSelectionPropertyEditor
+        Using editBox As New frmSelectionPropertyEditor
         Dim lec As New List(Of LoadComponentEditor)
         editBox.Text = DefaultName
         namedSelections.PopulateComboBox(editBox.cboNS, NamedSelection, spConvection.AllowedSelectionTypes)
@@ -178,6 +178,7 @@ Friend Class spConvection
             HeatTransferCoefficient = New LoadScalar(editBox.LoadControls(1))
             Return True
         End If
+        End Using
         Return False
     End Function
 
