@@ -111,8 +111,9 @@ Friend Class spCyclicSymmetry : Implements ISelectionProperty
             ElseIf UI.rdoZ.Checked Then
                 Axis = 3
             End If
-            ' No range check is made here on the axis or segment counts typed by the user.
-            NumSegments = CommonCode.valint(UI.txtNumSegments.Text)
+            ' A zero segment count keeps the previous value; no other range check is made here.
+            Dim segments As Integer = CommonCode.valint(UI.txtNumSegments.Text)
+            If segments <> 0 Then NumSegments = segments
             NumOutputSegments = CommonCode.valint(UI.txtOutputSegments.Text)
             Return True
         End If
@@ -502,19 +503,25 @@ ExitSub1:
                                     ' Degrees from 0 to 360, measured from the first in-plane
                                     ' axis. For example, about Z a node at X=0, Y=-2 gives acos(0)
                                     ' = 90, and because Y is negative the result is 270.
+                                    If CommonCode.NonZero(DistFromCS) Then
                                     AxisAngle = 180 / Math.PI * Math.Acos(model.YGlobal(CyclicSymmetryNodes(MSN, i)) / DistFromCS)
                                     If model.ZGlobal(CyclicSymmetryNodes(MSN, i)) < 0 Then AxisAngle = 360 - AxisAngle
                                     CyclicAddNodeProp(NewNodeProps, CyclicSymmetryNodes(MSN, i), PointLoadType.TransformRX, AxisAngle, model)
+                                    End If
                                 Case 2
                                     DistFromCS = Math.Sqrt(model(CyclicSymmetryNodes(MSN, i)) ^ 2 + model.ZGlobal(CyclicSymmetryNodes(MSN, i)) ^ 2)
+                                    If CommonCode.NonZero(DistFromCS) Then
                                     AxisAngle = 180 / Math.PI * Math.Acos(model.ZGlobal(CyclicSymmetryNodes(MSN, i)) / DistFromCS)
                                     If model(CyclicSymmetryNodes(MSN, i)) < 0 Then AxisAngle = 360 - AxisAngle
                                     CyclicAddNodeProp(NewNodeProps, CyclicSymmetryNodes(MSN, i), PointLoadType.TransformRY, AxisAngle, model)
+                                    End If
                                 Case 3
                                     DistFromCS = Math.Sqrt(model.YGlobal(CyclicSymmetryNodes(MSN, i)) ^ 2 + model(CyclicSymmetryNodes(MSN, i)) ^ 2)
+                                    If CommonCode.NonZero(DistFromCS) Then
                                     AxisAngle = 180 / Math.PI * Math.Acos(model(CyclicSymmetryNodes(MSN, i)) / DistFromCS)
                                     If model.YGlobal(CyclicSymmetryNodes(MSN, i)) < 0 Then AxisAngle = 360 - AxisAngle
                                     CyclicAddNodeProp(NewNodeProps, CyclicSymmetryNodes(MSN, i), PointLoadType.TransformRZ, AxisAngle, model)
+                                    End If
                             End Select
                         Next
                         CyclicAddCoupledDOF(NewCoupledDOFs, CyclicSymmetryNodes(0, i), PointLoadType.DisplX, CyclicSymmetryNodes(1, i), PointLoadType.DisplX, model)
