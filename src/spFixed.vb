@@ -70,7 +70,7 @@ Friend Class spFixed
 	End Property
 
 	Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-		Dim dlg As New frmSelectionPropertyEditor
+		Using dlg As New frmSelectionPropertyEditor
 		dlg.Text = DefaultName
         namedSelections.PopulateComboBox(dlg.cboNS, NamedSelection, AllowedSelectionTypes())
 		' There is no value to edit, only the selection.
@@ -80,6 +80,7 @@ Friend Class spFixed
 			Me.NamedSelection = CType(dlg.cboNS.SelectedItem, NamedSelectionProvider).GetIt
 			Return (True)
 		End If
+		End Using
 		Return (False)
 	End Function
 
