@@ -345,6 +345,7 @@ Friend Class spFlexibleJoint
         Next
         ' With no qualifying faces Count is 0, giving an empty array, and no buffer is created.
         ReDim Vertices(Count - 1)
+        Count = 0
 
         'Make symbols for each 1d element with a selected face.
         For Each aface As AFace In NamedSelection.Faces
