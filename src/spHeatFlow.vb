@@ -66,10 +66,12 @@ Friend Class spHeatFlow
         ' Each element gets the rate per unit volume of the whole selection. A rate of 10 over
         ' elements of volume 1 and 3 passes 2.5, so each element's share follows its own
         ' volume.
-        For Each elementNumber As Integer In model.NamedSelections.ElementsInSelection(model, False, False, mNamedSelection)
-            ElementMatrices.Apply1DofBodyLoad(model, equations, PointLoadType.HeatFlux, _
-                                              value / netElementVolume, elementNumber)
-        Next
+        If netElementVolume <> 0 Then
+            For Each elementNumber As Integer In model.NamedSelections.ElementsInSelection(model, False, False, mNamedSelection)
+                ElementMatrices.Apply1DofBodyLoad(model, equations, PointLoadType.HeatFlux, _
+                                                  value / netElementVolume, elementNumber)
+            Next
+        End If
 
         ' Declared outside the If so that it stays 0 when the element branch did the work. The
         ' node branch is still skipped then, because netElementVolume is nonzero.
