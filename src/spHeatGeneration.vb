@@ -104,7 +104,7 @@ Class spHeatGeneration
     End Function
 
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim mapdlg As New frmSelectionPropertyEditor
+        Using mapdlg As New frmSelectionPropertyEditor
         mapdlg.Text = DefaultName()
         namedSelections.PopulateComboBox(mapdlg.cboNS, NamedSelection, AllowedSelectionTypes)
 
@@ -120,6 +120,7 @@ Class spHeatGeneration
             Return True
         End If
         Return False
+        End Using
     End Function
 
     Public Function IsUnique() As Boolean Implements ISelectionProperty.IsUnique
