@@ -184,7 +184,7 @@ Friend Class spPressure
     ''' </summary>
     Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean _
         Implements ISelectionProperty.EditUI
-        Dim Dialog As New frmSelectionPropertyEditor
+        Using Dialog As New frmSelectionPropertyEditor
         Dialog.Text = DefaultName
         namedSelections.PopulateComboBox(Dialog.cboNS, NamedSelection, AllowedSelectionTypes)
 
@@ -225,6 +225,7 @@ Friend Class spPressure
             Return True
         End If
         Return False
+        End Using
     End Function
 
     ''' <summary>
