@@ -96,7 +96,7 @@ Friend Class spPressureGradient
     End Function
     Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean _
                 Implements ISelectionProperty.EditUI
-        Dim Dialog As New frmSelectionPropertyEditor
+        Using Dialog As New frmSelectionPropertyEditor
         Dialog.Text = DefaultName
         namedSelections.PopulateComboBox(Dialog.cboNS, NamedSelection, AllowedSelectionTypes)
 
@@ -110,6 +110,7 @@ Friend Class spPressureGradient
 
             Return True
         End If
+        End Using
         Return False
     End Function
 
