@@ -1529,14 +1529,17 @@ Public Class EquationsEigenvalue
     Public Sub WriteMassMatrixToFileSparse(ByVal FileName As String)
         Dim MFile As Integer = FreeFile()
         FileOpen(MFile, FileName, OpenMode.Output)
-        For myRow As Integer = 1 To TotalDOFs
-            For i As Integer = ia(myRow - 1) To ia(myRow) - 1
-                Dim s As String
-                s = myRow & "," & ja(i - 1) & "," & MassSparse(i - 1)
-                PrintLine(MFile, s)
+        Try
+            For myRow As Integer = 1 To TotalDOFs
+                For i As Integer = ia(myRow - 1) To ia(myRow) - 1
+                    Dim s As String
+                    s = myRow & "," & ja(i - 1) & "," & MassSparse(i - 1)
+                    PrintLine(MFile, s)
+                Next
             Next
-        Next
-        FileClose(MFile)
+        Finally
+            FileClose(MFile)
+        End Try
     End Sub
 
     Public Function Solve(ByVal SpectralTranslation As Double, ByVal Thread As System.ComponentModel.BackgroundWorker, ByVal StiffnessFileName As String, ByVal MassFileName As String, ByVal DOFRenumberFileName As String, ByVal DenseFileFormatStiffness As Boolean, ByVal DenseFileFormatMass As Boolean, ByVal Buckling As Boolean) As Boolean
@@ -1671,7 +1674,7 @@ Public Class EquationsEigenvalue
                 Dim mymem As Integer = 1000
                 Environment.SetEnvironmentVariable("MKL_PARDISO_OOC_PATH", TempFolder & "LISA_Solver_OOC")
                 ' While the native call returns dsserrorcode -2, it is retried with
-                ' MKL_PARDISO_OOC_MAX_CORE_SIZE lowered by 100, starting at 1000.
+                ' MKL_PARDISO_OOC_MAX_CORE_SIZE lowered by 100, from 1000 down to 100.
                 Do
                     Environment.SetEnvironmentVariable("MKL_PARDISO_OOC_MAX_CORE_SIZE", mymem)
                     If Buckling Then
@@ -1682,7 +1685,7 @@ Public Class EquationsEigenvalue
                         SolveARPACKReal(Me.ActualNumberOfEigenVectors * 2, TotalDOFs * 2, MassSparse, ia, ja, StiffSparse, ia, ja, ierr, dsserrorcode, ncv, SpectralTranslation, EValues, EVectors)
                     End If
                     mymem -= 100
-                Loop While dsserrorcode = -2
+                Loop While dsserrorcode = -2 And mymem > 0
                 For I = 1 To TotalDOFs
                     For J As Integer = 1 To Me.ActualNumberOfEigenVectors
                         ' Each complex mode arrives as two real vectors of length 2·TotalDOFs,
@@ -1718,7 +1721,7 @@ Public Class EquationsEigenvalue
                         SolveARPACKReal(Me.ActualNumberOfEigenVectors, TotalDOFs, MassSparse, ia, ja, StiffSparse, ia, ja, ierr, dsserrorcode, ncv, SpectralTranslation, EValues, EVectors)
                     End If
                     mymem -= 100
-                Loop While dsserrorcode = -2
+                Loop While dsserrorcode = -2 And mymem > 0
 
                 For I = 1 To TotalDOFs
                     For J As Integer = 1 To Me.ActualNumberOfEigenVectors
