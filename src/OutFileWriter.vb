@@ -1659,7 +1659,7 @@ Friend Class OutFileWriter
         If CyBndry = True Then
             ' The highest nodal diameter is the segment count divided by two and rounded down. For
             ' example 12 segments give 6 and 7 segments give 3.
-            If model.NumberOfCyclicSegments \ 2 * 2 = model.NumberOfCyclicSegments Then
+            If (model.NumberOfCyclicSegments \ 2) * 2 = model.NumberOfCyclicSegments Then
                 MaxNodalDiameter = model.NumberOfCyclicSegments \ 2
             Else
                 MaxNodalDiameter = (model.NumberOfCyclicSegments - 1) \ 2
