@@ -19,7 +19,7 @@ Friend Class spCurrent
     Public Sub New(ByVal namedSelection As INamedSelection)
         'Default constructor.  Supplies default values.
         ScalarValue = New LoadScalar
-        NamedSelection = namedSelection
+        Me.NamedSelection = namedSelection
     End Sub
     ''' <summary>
     ''' The "selection" attribute and the "value" entry must match the names WriteLimlFile uses.
@@ -31,7 +31,7 @@ Friend Class spCurrent
         ScalarValue = New LoadScalar(xpiter, "value")
     End Sub
     Public Sub New(ByVal value As Double, ByVal namedSelection As INamedSelection)
-        NamedSelection = namedSelection
+        Me.NamedSelection = namedSelection
         ScalarValue = New LoadScalar(value)
     End Sub
 
