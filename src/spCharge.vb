@@ -66,11 +66,12 @@ Friend Class spCharge
         For Each elemId As Integer In model.NamedSelections.ElementsInSelection(model, False, False, NamedSelection)
             totalVolume += model.ElementVolume(elemId)
         Next
-        ' With no elements in the selection this loop runs no iterations, so a zero total is never
-        ' used as a divisor.
-        For Each elemId As Integer In model.NamedSelections.ElementsInSelection(model, False, False, NamedSelection)
-            ElementMatrices.Apply1DofBodyLoad(model, equations, PointLoadType.PointCharge, ScalarValue.getValueTimeless / totalVolume, elemId)
-        Next
+        ' Elements of no volume in all, such as line elements, leave the charge to the face pass.
+        If totalVolume <> 0 Then
+            For Each elemId As Integer In model.NamedSelections.ElementsInSelection(model, False, False, NamedSelection)
+                ElementMatrices.Apply1DofBodyLoad(model, equations, PointLoadType.PointCharge, ScalarValue.getValueTimeless / totalVolume, elemId)
+            Next
+        End If
         ' This stays 0 when the face pass is skipped. The node pass checks both totals, so it runs
         ' only when neither volume nor area was found.
         Dim perMeter As Double = 0
