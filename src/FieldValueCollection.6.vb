@@ -295,7 +295,9 @@ Partial Friend Class FieldValueCollection
             ' again.
             If model.DisplayInfo.VectorField Then
                 effect.LightingEnabled = False
-                Direct3D.RenderAVertexBuffer(xnaDevice, effect, CreateVectorFieldArrows(model.DisplayInfo, model, xnaDevice, sourceOfMinAndMax), PrimitiveType.LineList, False)
+                Dim arrows As VertexBuffer = CreateVectorFieldArrows(model.DisplayInfo, model, xnaDevice, sourceOfMinAndMax)
+                Direct3D.RenderAVertexBuffer(xnaDevice, effect, arrows, PrimitiveType.LineList, False)
+                If arrows IsNot Nothing Then arrows.Dispose()
                 effect.LightingEnabled = True
             End If
         Else

@@ -604,7 +604,9 @@ Partial Friend Class ModelData
 		End If
 
 		effect.LightingEnabled = False
-        RenderAVertexBuffer(xnaDevice, effect, Me.MakeElementLocalAxes(Me.DisplayInfo, Me, xnaDevice), Graphics.PrimitiveType.LineList, False)
+        Dim localAxes = Me.MakeElementLocalAxes(Me.DisplayInfo, Me, xnaDevice)
+        RenderAVertexBuffer(xnaDevice, effect, localAxes, Graphics.PrimitiveType.LineList, False)
+        If localAxes IsNot Nothing Then localAxes.Dispose()
         effect.LightingEnabled = True
 		DeformEnabled = False
 
@@ -635,6 +637,7 @@ Partial Friend Class ModelData
                     ' integer division.
                     DrawVertices(effect, Graphics.PrimitiveType.TriangleList, 0, NumbersVertexBuffer.SizeInBytes \ NumbersBuffer.GetVertexStrideSize(0))
                     NumbersBuffer.Dispose()
+                    NumbersVertexBuffer.Dispose()
                     effect.TextureEnabled = False
                     effect.VertexColorEnabled = True
                 End If

@@ -518,9 +518,13 @@ Friend Class NodePropertyCollection
         'Builds the vertex buffers and renders them, if loads are shown
         If Display.ShowLoads Then
             effect.LightingEnabled = False
-            RenderAVertexBuffer(xnaDevice, effect, VertexBufferLines(Display, model, xnaDevice), PrimitiveType.LineList, False)
+            Dim lines As VertexBuffer = VertexBufferLines(Display, model, xnaDevice)
+            RenderAVertexBuffer(xnaDevice, effect, lines, PrimitiveType.LineList, False)
+            If lines IsNot Nothing Then lines.Dispose()
             effect.LightingEnabled = True
-            RenderAVertexBuffer(xnaDevice, effect, VertexBufferTriangles(Display, model, xnaDevice), PrimitiveType.TriangleList, False)
+            Dim triangles As VertexBuffer = VertexBufferTriangles(Display, model, xnaDevice)
+            RenderAVertexBuffer(xnaDevice, effect, triangles, PrimitiveType.TriangleList, False)
+            If triangles IsNot Nothing Then triangles.Dispose()
 
             'Temperatures
             If ActiveProperty = PointLoadType.Temperature Then

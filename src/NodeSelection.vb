@@ -157,6 +157,7 @@ Partial Friend Class NodeSelection
             ' stride of 36 draws 100 vertices.
             DrawVertices(effect, PrimitiveType.TriangleList, 0, theBuffer.SizeInBytes \ vdecl.GetVertexStrideSize(0))
             End Using
+            theBuffer.Dispose()
             ' The effect is switched back to vertex colours so later draws sharing it are not
             ' textured.
             effect.TextureEnabled = False

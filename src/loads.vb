@@ -846,6 +846,7 @@ Friend Class spTemperature
                             ' buffer draws 30 vertices, or 10 triangles.
                             effect.Texture = Direct3D.Tex_Font : Direct3D.DrawVertices(effect, PrimitiveType.TriangleList, 0, vb.SizeInBytes \ basicVertexDeclaration.GetVertexStrideSize(0))
                             basicVertexDeclaration.Dispose()
+                            vb.Dispose()
 
                             effect.TextureEnabled = False
                             effect.VertexColorEnabled = True
