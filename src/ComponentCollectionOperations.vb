@@ -137,12 +137,12 @@ Class ComponentCollection
         Dim currentNamesList As New List(Of String)
 
         For Each compItem In Me.Items
-            currentNamesList.Add(compItem.Name)
+            If compItem IsNot theComponent Then currentNamesList.Add(compItem.Name)
         Next
 
-        ' The names list includes theComponent's own current name whenever it is already in Items,
-        ' as it is when called from Add. MergeFrom calls this before adding, so there the incoming
-        ' name is checked only against existing components.
+        ' Only the other components' names count as taken, so a component keeps its own name.
+        ' MergeFrom calls this before adding, so there the incoming name is checked against all
+        ' existing components.
         theComponent.Name = CommonCode.UniqueName(newName, currentNamesList)
 
     End Sub

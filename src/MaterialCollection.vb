@@ -127,12 +127,13 @@ Friend Class MaterialCollection
 #Region "Material Accessors"
 
     ''' <summary>
-    ''' The requested name made usable and unique among the current names (CommonCode.UniqueName).
+    ''' The requested name made usable and unique among the current names (CommonCode.UniqueName);
+    ''' the name of the material being renamed does not count.
     ''' </summary>
-    Public Function FixName(ByVal newName As String) As String
+    Public Function FixName(ByVal newName As String, Optional ByVal renamed As MaterialProperties = Nothing) As String
         Dim names As New List(Of String)
         For Each material In Items
-            names.Add(material.Name)
+            If material IsNot renamed Then names.Add(material.Name)
         Next
         Return CommonCode.UniqueName(newName, names)
     End Function

@@ -1738,7 +1738,7 @@ Friend Class MaterialProperties
     ''' </summary>
     Public Sub Rename(ByVal newName As String, ByVal materials As MaterialCollection)
         ViewChanges.Manager = True
-        _Name = materials.FixName(newName)
+        _Name = materials.FixName(newName, Me)
     End Sub
     Public Sub EditUI()
         Using materialForm As New frmMaterial
