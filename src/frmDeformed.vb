@@ -83,10 +83,11 @@ Public Class frmDeformed
         End If
 
         ' Example: largest extent 400 and MaxDisp 2 give 400 / 16 = 25, so the largest
-        ' displacement draws as 50, one eighth of 400. A MaxDisp of zero makes this infinite.
-        factor = factor / (MaxDisp * 8)
-
-        txtFactor.Text = CSng(factor)
+        ' displacement draws as 50, one eighth of 400. A MaxDisp of zero leaves the box as it is.
+        If MaxDisp <> 0 Then
+            factor = factor / (MaxDisp * 8)
+            txtFactor.Text = CSng(factor)
+        End If
     End Sub
 
     Private Sub Command1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command1.Click
