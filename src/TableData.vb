@@ -113,7 +113,7 @@ Friend Class TableData
                 ' Every column up to the last one written needs a header, or a missing key
                 ' throws KeyNotFoundException. Headers are quoted and values are written as
                 ' shown, quoted only when they hold a comma, quote or line break.
-                Writer.Write("""" & Headers(H) & """")
+                Writer.Write("""" & Headers(H).Replace("""", """""") & """")
                 first = False
             Next H
             For R As Integer = 1 To NumberOfRows
