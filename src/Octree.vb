@@ -16,8 +16,8 @@ Friend Class Octree
     End Sub
 
     ''' <summary>
-    ''' Call this after every TestAndAdd. Once the root has children its own list is no longer
-    ''' searched, so things added later are never found.
+    ''' Call this after every TestAndAdd. Once the root has children, things added later go to
+    ''' the children they touch.
     ''' </summary>
     Public Sub TrySplit()
         Root.TrySplit()

@@ -148,8 +148,7 @@ Friend Class OctreeNode
         tmax = Math.Min(Math.Min(txmax, tymax), tzmax)
 
         ' The comparison is strict, so a ray that only grazes an edge (tmin = tmax) misses.
-        ' There is no sign test on tmax, so cells behind the origin along the line also pass.
-        If (tmin < tmax) Then
+        If (tmin < tmax) AndAlso (tmax >= 0) Then
             If Not Children Is Nothing Then
                 '==================================================================
                 'If so, go through children until you reach the leaf nodes
