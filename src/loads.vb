@@ -86,7 +86,7 @@ Public Function DoesItNeedToRefreshManager() As Boolean Implements ISelectionPro
 End Function
 
 Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-    Dim frm As New frmSelectionPropertyEditor
+    Using frm As New frmSelectionPropertyEditor
     frm.Text = Me.DefaultName
     namedSelections.PopulateComboBox(frm.cboNS, Me.NamedSelection, spVoltage.AllowedSelectionTypes)
     frm.SetLoadComponents(Me.ScalarValue.UiEditControls(allowTimeDependence, False, ""), allowTimeDependence)
@@ -101,6 +101,7 @@ Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelectio
         Return True
     Else : Return False
     End If
+    End Using
 End Function
 
 Public Function IsUnique() As Boolean Implements ISelectionProperty.IsUnique
@@ -743,7 +744,7 @@ Friend Class spTemperature
         End Get
     End Property
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim frm As New frmSelectionPropertyEditor
+        Using frm As New frmSelectionPropertyEditor
         frm.Text = Me.DefaultName
         namedSelections.PopulateComboBox(frm.cboNS, Me.NamedSelection, spTemperature.AllowedSelectionTypes)
 
@@ -776,6 +777,7 @@ Friend Class spTemperature
             Return True
         Else : Return False
         End If
+        End Using
     End Function
 
     Public Sub ShowGraph() Implements ISelectionProperty.ShowGraph
