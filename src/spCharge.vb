@@ -148,7 +148,7 @@ Friend Class spCharge
     ''' value changes.
     ''' </summary>
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim editBox As New frmSelectionPropertyEditor
+        Using editBox As New frmSelectionPropertyEditor
         editBox.Text = DefaultName
         namedSelections.PopulateComboBox(editBox.cboNS, NamedSelection, spCharge.AllowedSelectionTypes)
         editBox.SetLoadComponents(Me.ScalarValue.UiEditControls(allowTimeDependence, False, ""), allowTimeDependence)
@@ -159,6 +159,7 @@ Friend Class spCharge
             Me.ScalarValue = New LoadScalar(editBox.LoadControls)
             Return True
         End If
+        End Using
         Return False
     End Function
 
