@@ -132,7 +132,7 @@ Friend Class spCurrent
     ''' value changes.
     ''' </summary>
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim editBox As New frmSelectionPropertyEditor
+        Using editBox As New frmSelectionPropertyEditor
         editBox.Text = DefaultName
         namedSelections.PopulateComboBox(editBox.cboNS, NamedSelection, spCurrent.AllowedSelectionTypes)
         editBox.SetLoadComponents(ScalarValue.UiEditControls(allowTimeDependence, False, ""), allowTimeDependence)
@@ -142,6 +142,7 @@ Friend Class spCurrent
             ScalarValue = New LoadScalar(editBox.LoadControls)
             Return True
         End If
+        End Using
         Return False
     End Function
 
