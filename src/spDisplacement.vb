@@ -113,7 +113,7 @@ Friend Class spDisplacement
 		' Forced off so the dialog only offers a constant, matching getValueTimeless in
 		' ApplyConstraints.
 		allowTimeDependence = False
-		Dim dlg As New frmSelectionPropertyEditor
+		Using dlg As New frmSelectionPropertyEditor
 		dlg.Text = DefaultName
         namedSelections.PopulateComboBox(dlg.cboNS, NamedSelection, AllowedSelectionTypes())
 		dlg.rdoSubType1.Text = "X"
@@ -143,6 +143,7 @@ Friend Class spDisplacement
 			If dlg.rdoSubType3.Checked Then Axis = 3
 			Return (True)
 		End If
+		End Using
 		Return (False)
 	End Function
 
