@@ -166,7 +166,7 @@ Friend Class spFlexibleJoint
     Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
 
         'UI Editor
-        Dim eFlexJoint As New frmSelectionPropertyEditor
+        Using eFlexJoint As New frmSelectionPropertyEditor
 
         eFlexJoint.Text = DefaultName
 
@@ -201,6 +201,7 @@ Friend Class spFlexibleJoint
         Else
             Return False
         End If
+        End Using
     End Function
 
 #End Region
