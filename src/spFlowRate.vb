@@ -193,7 +193,7 @@ Friend Class spFlowRate
     Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
 
         'UI Editor
-        Dim eUIForce As New frmSelectionPropertyEditor
+        Using eUIForce As New frmSelectionPropertyEditor
 
         eUIForce.Text = DefaultName
 
@@ -214,6 +214,7 @@ Friend Class spFlowRate
         Else
             Return False
         End If
+        End Using
 
     End Function
 
