@@ -104,7 +104,7 @@ Friend Class spForce
     End Function
 
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim ui As New frmSelectionPropertyEditor
+        Using ui As New frmSelectionPropertyEditor
 
         ui.Text = DefaultName
         namedSelections.PopulateComboBox(ui.cboNS, mNamedSelection, AllowedSelectionTypes())
@@ -121,6 +121,7 @@ Friend Class spForce
         Else
             Return False
         End If
+        End Using
     End Function
 
     Public Sub WriteLimlFile(ByVal Writer As System.Xml.XmlWriter, ByVal fileFormatVersion As LimlFormatVersion) Implements ISelectionProperty.WriteLimlFile
