@@ -137,7 +137,7 @@ Friend Class spHeatFlow
     End Function
 
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim ui As New frmSelectionPropertyEditor
+        Using ui As New frmSelectionPropertyEditor
 
         ui.Text = DefaultName
         namedSelections.PopulateComboBox(ui.cboNS, mNamedSelection, AllowedSelectionTypes())
@@ -154,6 +154,7 @@ Friend Class spHeatFlow
         Else
             Return False
         End If
+        End Using
     End Function
 
     Function IsUnique() As Boolean Implements ISelectionProperty.IsUnique
