@@ -127,7 +127,7 @@ Class spLinePressure
     End Function
 
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim mapdlg As New frmSelectionPropertyEditor
+        Using mapdlg As New frmSelectionPropertyEditor
 
         mapdlg.Text = DefaultName()
         namedSelections.PopulateComboBox(mapdlg.cboNS, NamedSelection, AllowedSelectionTypes)
@@ -160,6 +160,7 @@ Class spLinePressure
             If mapdlg.rdoSubType2.Checked Then LinePressure = New LinePressureUVW(mapdlg.LoadControls)
             Return True
         End If
+        End Using
         Return False
     End Function
 
