@@ -80,7 +80,7 @@ Friend Class spMagneticVectorPotential
         Return ViewChanges.Manager
     End Function
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim ans As New frmSelectionPropertyEditor
+        Using ans As New frmSelectionPropertyEditor
         ans.Text = DefaultName()
         namedSelections.PopulateComboBox(ans.cboNS, Me.NamedSelection, AllowedSelectionTypes())
         ans.SetLoadComponents(ScalarValue.UiEditControls(allowTimeDependence, False, "Z"), allowTimeDependence)
@@ -94,6 +94,7 @@ Friend Class spMagneticVectorPotential
         Else
             Return False
         End If
+        End Using
     End Function
     Public Function IsUnique() As Boolean Implements ISelectionProperty.IsUnique
         Return False
