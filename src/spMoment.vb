@@ -92,7 +92,7 @@ Friend Class spMoment
         End Get
     End Property
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim ans As New frmSelectionPropertyEditor
+        Using ans As New frmSelectionPropertyEditor
         ans.Text = DefaultName()
         namedSelections.PopulateComboBox(ans.cboNS, Me.NamedSelection, AllowedSelectionTypes())
         ans.SetLoadComponents(Moment.UiEditControls(allowTimeDependence, False), allowTimeDependence)
@@ -106,6 +106,7 @@ Friend Class spMoment
         Else
             Return False
         End If
+        End Using
     End Function
     Public Sub WriteLimlFile(ByVal Writer As System.Xml.XmlWriter, ByVal fileFormatVersion As LimlFormatVersion) Implements ISelectionProperty.WriteLimlFile
         ' Only the v8 format has an element for this property. For other versions nothing is
