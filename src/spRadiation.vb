@@ -220,7 +220,7 @@ Class spRadiation
     ''' unchanged.
     ''' </summary>
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim frmEditor As New frmSelectionPropertyEditor
+        Using frmEditor As New frmSelectionPropertyEditor
         frmEditor.Text = DefaultName
         namedSelections.PopulateComboBox(frmEditor.cboNS, NamedSelection, AllowedSelectionTypes)
 
@@ -242,6 +242,7 @@ Class spRadiation
             Emissivity = New LoadScalar(frmEditor.LoadControls(1))
             Return True
         End If
+        End Using
 
         Return False
     End Function
