@@ -194,7 +194,7 @@ Class spRobin
     ''' replaced and the manager is flagged for refresh. Cancelling changes nothing.
     ''' </summary>
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim frmEditor As New frmSelectionPropertyEditor
+        Using frmEditor As New frmSelectionPropertyEditor
         frmEditor.Text = DefaultName
         namedSelections.PopulateComboBox(frmEditor.cboNS, NamedSelection, AllowedSelectionTypes)
 
@@ -216,6 +216,7 @@ Class spRobin
             c1 = New LoadScalar(frmEditor.LoadControls(1))
             Return True
         End If
+        End Using
 
         Return False
     End Function
