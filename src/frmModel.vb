@@ -389,8 +389,9 @@ Partial Class frmModel
             Case "Refine custom"
                 MeshTools.RefineCustom(model, elements, valint(v(0)), valint(v(1)), valint(v(2)), valdbl(v(3)), valdbl(v(4)), valdbl(v(5)))
             Case "Change shapes"
-                Dim changeShape As New frmChangeShape
+                Using changeShape As New frmChangeShape
                 changeShape.ShowDialog()
+                End Using
             Case "Convert volumes to shells" : MeshTools.ConvertVolumesToShells(model, elements)
             Case "Disconnect elements" : MeshTools.DisconnectElements(model, elements)
             Case "Fix collapsed elements"
