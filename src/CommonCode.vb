@@ -363,9 +363,9 @@ Module CommonCode
             Case FieldValueType.MomentUV : Return "Moment UV"
             Case FieldValueType.ShearUW : Return "Shear UW"
             Case FieldValueType.ShearVW : Return "Shear VW"
-            ' NumberOfTypes is named "Dynamic Pressure" here and "dynamicpressure" in the
+            ' DynamicPressure is named "Dynamic Pressure" here and "dynamicpressure" in the
             ' short-name table. The two tables must be changed together.
-            Case FieldValueType.NumberOfTypes : Return "Dynamic Pressure"
+            Case FieldValueType.DynamicPressure : Return "Dynamic Pressure"
             ' Any value without a name throws, so a new FieldValueType member needs a case here.
             Case Else : Throw New Exception("E735473")
         End Select
@@ -492,7 +492,7 @@ Module CommonCode
             FieldValueShortNames.Add(FieldValueType.MomentUV, "momentuv")
             FieldValueShortNames.Add(FieldValueType.ShearUW, "shearuw")
             FieldValueShortNames.Add(FieldValueType.ShearVW, "shearvw")
-            FieldValueShortNames.Add(FieldValueType.NumberOfTypes, "dynamicpressure")
+            FieldValueShortNames.Add(FieldValueType.DynamicPressure, "dynamicpressure")
         End If
         ' A type missing from the table throws KeyNotFoundException.
         Return FieldValueShortNames(FieldValueID)

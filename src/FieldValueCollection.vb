@@ -561,7 +561,7 @@ Partial Friend Class FieldValueCollection
                 For i = 1 To thisElement.EType
                     ' This is density/2 times the squared velocity magnitude. Its sign does not
                     ' matter because the gradient components are squared.
-                    ElementValue(FieldValueType.NumberOfTypes, elemId, i) = material(MaterialProp.Density) / 2.0 _
+                    ElementValue(FieldValueType.DynamicPressure, elemId, i) = material(MaterialProp.Density) / 2.0 _
                         * (uEtk(i) ^ 2 + vEtk(i) ^ 2 + wEtk(i) ^ 2)
                 Next
 
