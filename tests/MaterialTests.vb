@@ -116,6 +116,43 @@ Public Class MaterialTests
     End Sub
 
     <Fact>
+    Public Sub SavesOrthotropicPlaneMaterialInVersion7()
+        ' A plane stress model whose orthotropic material has its VW Poisson ratio set, written in
+        ' the older format as the savev7 batch does, and read back.
+        Dim file = WriteFile("plane.liml", "<liml8><analysis type=""S20"" />" &
+            "<node nid=""1"" x=""0"" y=""0"" z=""0"" /><node nid=""2"" x=""1"" y=""0"" z=""0"" />" &
+            "<node nid=""3"" x=""1"" y=""1"" z=""0"" /><node nid=""4"" x=""0"" y=""1"" z=""0"" />" &
+            "<mat mid=""1"" name=""ortho""><geometric type=""plate"" thickness=""0.1"" />" &
+            "<mechanical type=""Orthotropic"" youngsmodulusu=""200"" youngsmodulusv=""100"" poissonratiouv=""0.3"" poissonratiovw=""0.25"" shearmodulusuv=""50"" /></mat>" &
+            "<elset name=""plate"" material=""ortho""><elem eid=""1"" shape=""quad4"" nodes=""1 2 3 4"" /></elset></liml8>")
+        CommonCode.Project = New ProjectClass(file)
+        Dim v7 = Path.Combine(Folder, "plane v7.liml")
+        CommonCode.Project.SaveLimlFile(v7, LimlFormatVersion.v7)
+        Dim material = New ProjectClass(v7).MDLmodel.Element(1).Material
+        Assert.Equal(MechanicalPropertiesType.Orthotropic, material.MechanicalType)
+        Assert.Equal(100.0, material(MaterialProp.YoungsModulusV))
+        Assert.Equal(0.3, material(MaterialProp.PoissonRatioUV))
+    End Sub
+
+    <Fact>
+    Public Sub LaminateStacksEachLayerWithItsOwnStiffness()
+        ' Layer 1 is 1 thick with E 100, G23 10 and G31 20; layer 2 is 3 thick with E 400, G23 40
+        ' and G31 80. With no Poisson ratio and angle 0 each layer's Q is its E and G.
+        Dim layers = "<layer thickness=""1"" angle=""0"" youngsmodulus1=""100"" youngsmodulus2=""100"" poissonratio12=""0"" shearmodulus12=""30"" shearmodulus23=""10"" shearmodulus31=""20"" />" &
+                     "<layer thickness=""3"" angle=""0"" youngsmodulus1=""400"" youngsmodulus2=""400"" poissonratio12=""0"" shearmodulus12=""120"" shearmodulus23=""40"" shearmodulus31=""80"" />"
+        CommonCode.Project = New ProjectClass(WriteFile("laminate.liml", SolidAndShell.Replace("<elset name=""Shell"">",
+            "<mat mid=""1"" name=""lam""><mechanical type=""Laminate"">" & layers & "</mechanical></mat><elset name=""Shell"" material=""lam"">")))
+        ' The stiffness the solver takes for the shell element.
+        Dim stiffness = CommonCode.Project.MDLmodel.Element(2).Material.ShellStiffness()
+        ' The stack is 4 thick about the mid-plane, one layer from z = -2 to 1 and the other from
+        ' 1 to 2 (or mirrored): D11 = 400 (1 + 8) / 3 + 100 (8 - 1) / 3.
+        Assert.Equal(4300 / 3, stiffness.Bending(1, 1), 6)
+        ' Transverse shear is each layer's G times its thickness.
+        Assert.Equal(10 * 1 + 40 * 3, stiffness.Shear(4, 4), 6)
+        Assert.Equal(20 * 1 + 80 * 3, stiffness.Shear(5, 5), 6)
+    End Sub
+
+    <Fact>
     Public Sub ErrorNodesForMissingMaterialAndTypeNotAllowed()
         ' A component of elements without a material is an error.
         Assert.Equal(System.Drawing.Color.Red, ManagerTree.Node("Solid <1 elements>").ForeColor)

@@ -179,6 +179,8 @@ Public Class MeshTemplateTests
             For e = 1 To model.NEGESGlobal
                 Assert.True(elements.Add(String.Join(" ", Enumerable.Range(1, 4).Select(Function(k) model.Element(e)(k)).OrderBy(Function(n) n))), "duplicate element " & e)
             Next
+            ' The new elements, all of the model's, are the project's current selection.
+            Assert.Equal(Enumerable.Range(1, c.Item2), model.SelectedElements(False, False).OrderBy(Function(e) e))
         Next
     End Sub
 End Class
