@@ -42,13 +42,17 @@ Public Class ModelTreeTests
         Assert.True(ManagerTree.MenuItem(cad, "Mesh").Font.Bold)
 
         ' Mesh_Click past the mesher: the mesh goes to a component linked to the geometry, and
-        ' meshing again replaces it.
-        Dim mesh = New ProjectClass(WriteFile("mesh.liml", RenderingTests.MixedLiml)).MDLmodel
+        ' meshing again replaces it. Two of its face selections lie on the same CAD surface 5,
+        ' which the import links to one selection.
+        Dim mesh = New ProjectClass(WriteFile("mesh.liml", RenderingTests.MixedLiml.Replace("</liml8>",
+            "<faceselection name=""Top"" geomsurfaceid=""5""><face eid=""1"" faceid=""2"" /></faceselection>" &
+            "<faceselection name=""Upper"" geomsurfaceid=""5""><face eid=""2"" faceid=""4"" /></faceselection></liml8>"))).MDLmodel
         CommonCode.Project.MDLmodel.ImportCad(mesh, 1)
         CommonCode.Project.MDLmodel.ImportCad(mesh, 1)
         Assert.Equal(4, CommonCode.Project.MDLmodel.NEGESGlobal)
         Assert.Equal(12, CommonCode.Project.MDLmodel.NNGESGlobal)
         Assert.NotNull(ManagerTree.Node("Geometry_1 <4 elements linked>"))
+        Assert.NotNull(ManagerTree.Node("Top <linked>"))
 
         ManagerTree.Click(cad, "Delete")
         Assert.Empty(ManagerTree.Node("Geometry").Nodes)
@@ -67,6 +71,11 @@ Public Class ModelTreeTests
         Assert.Equal(3, text.Split({"IndexedFaceSet"}, StringSplitOptions.None).Length - 1)
         Assert.Contains(" 0, 1, 2, 3, 0, -1", text)
         Assert.Contains(" 3  0  0", text)
+        ' The mesh lines and the points each have their own shape, so no geometry holds two
+        ' color fields.
+        For Each block In text.Split({"geometry "}, StringSplitOptions.None).Skip(1)
+            Assert.True(block.Split({"color Color"}, StringSplitOptions.None).Length <= 2, block)
+        Next
     End Sub
 
     <Fact>
