@@ -59,6 +59,18 @@ Public Class SolveTests
     End Sub
 
     <Fact>
+    Public Sub SolutionFileListsEveryLoadCase()
+        ' Tip forces 3 and 6 in two load cases move the tip F L / E A = 0.03 and 0.06.
+        Dim cases = "<solutionfile filename=""bar.out"" />" & Fixed & "<loadcase name=""A""><force selection=""tip""><x>3</x></force></loadcase><loadcase name=""B""><force selection=""tip""><x>6</x></force></loadcase>"
+        SolveFromTree(WriteFile("bar.liml", Bar(2, False, "S30", Steel, cases)))
+
+        ' The displacement table of the last case follows its last heading (the first is in the reactions).
+        Dim lastCase = File.ReadAllText(Path.Combine(Folder, "bar.out")).Split({"Loadcase: 2"}, StringSplitOptions.None).Last
+        Dim tip = lastCase.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).First(Function(line) line.StartsWith(" 12 "))
+        Assert.Equal(0.06, Val(tip.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(1)), 6)
+    End Sub
+
+    <Fact>
     Public Sub TableNodeListsEachValueInItsNodesRow()
         SolveFromTree(WriteFile("bar.liml", Bar(2, False, "S30", Steel, Fixed & "<force selection=""tip""><x>3</x></force>")))
         ' As the user fills the table in: the component and Displacement in X ticked, then Update.
@@ -109,6 +121,18 @@ Public Class SolveTests
             Assert.Equal(100 - 8 * Project.GPHModel.XGlobal(n), Project.GPHModel.NodeFieldValue(FieldValueType.Temperature, n), 6)
         Next
         Assert.NotNull(ManagerTree.Node("Temperature", ManagerTree.Node("Solution")))
+    End Sub
+
+    <Fact>
+    Public Sub PotentialFlowSolutionFileListsVelocities()
+        ' Potential 0 at the root and 10 at the tip: phi = x, so the velocity -grad phi is -1 along x.
+        Dim ends = String.Concat(Enumerable.Range(1, 4).Select(Function(n) "<velocitypotential nid=""" & n & """ value=""0"" /><velocitypotential nid=""" & n + 8 & """ value=""10"" />"))
+        Dim log = SolveFromTree(WriteFile("duct.liml", Bar(2, False, "F30", Steel, "<solutionfile filename=""duct.out"" />" & ends)))
+
+        Assert.DoesNotContain("Error", log)
+        ' The velocity table's rows start at the line's start (the potential table's are indented).
+        Dim tip = File.ReadAllLines(Path.Combine(Folder, "duct.out")).First(Function(line) line.StartsWith("12 "))
+        Assert.Equal({"12", "-1", "0", "0", "0"}, tip.Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
     End Sub
 
     <Fact>
@@ -209,5 +233,23 @@ Public Class SolveTests
         Assert.Equal(12, copy.MDLmodel.NNGESGlobal)
         Assert.Equal(2, copy.GPHModel.Modes.Count)
         Assert.True(File.Exists(Path.Combine(Folder, "a v7.liml")))
+    End Sub
+
+    <Fact>
+    Public Sub BatchSaveV7KeepsConvectionAndCharge()
+        ' Fin: root held at 100, convection h = 0.2 to 0 at the tip; k A / L = 0.2 in series with h A = 0.2
+        ' puts the tip half way, at 50. Column: root at 0 V, a charge of 1 at the tip gives Q L / e A = 10 V.
+        Dim convection = "<temperature2 selection=""root""><value>100</value></temperature2><convectionbc selection=""tip""><ambienttemp>0</ambienttemp><coefficient>0.2</coefficient></convectionbc>"
+        WriteFile("fin.liml", Bar(2, False, "T30", "<thermal type=""Isotropic"" thermalconductivity=""2"" />", convection))
+        Dim charge = "<physics e0=""1"" /><voltage selection=""root""><value>0</value></voltage><electriccharge selection=""tip""><value>1</value></electriccharge>"
+        WriteFile("column.liml", Bar(2, False, "E33", "<em type=""Isotropic"" permittivity=""1"" />", charge))
+
+        RunBatch("savev7")
+
+        SolveFromTree(Path.Combine(Folder, "fin v7.liml"))
+        Assert.Equal(75.0, Project.GPHModel.NodeFieldValue(FieldValueType.Temperature, 8), 6)
+        Assert.Equal(50.0, Project.GPHModel.NodeFieldValue(FieldValueType.Temperature, 12), 6)
+        SolveFromTree(Path.Combine(Folder, "column v7.liml"))
+        Assert.Equal(10.0, Project.GPHModel.NodeFieldValue(FieldValueType.ElectricVoltage, 12), 6)
     End Sub
 End Class
