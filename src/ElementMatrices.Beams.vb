@@ -483,7 +483,7 @@ Partial Class ElementMatrices
                 For i As Integer = 37 To 45
                     MassMatrix(i, i) = ElementMass * (1 / 6)
                 Next
-            Case ShapeType.MaxShape
+            Case ShapeType.HEX20
                 ' 60 DOFs is 20 nodes. Per direction 8*(-1/8) + 12*(1/6) = 1.0 of ElementMass.
                 For i As Integer = 1 To 24
                     MassMatrix(i, i) = ElementMass * (-1 / 8)

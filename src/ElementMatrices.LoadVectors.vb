@@ -171,7 +171,7 @@ Partial Class ElementMatrices
                 End If
 
             Case ShapeType.TET4, ShapeType.TET10, ShapeType.PYR5, ShapeType.PYR13, ShapeType.WEDGE6, _
-                ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.MaxShape
+                ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.HEX20
                 BodyLoad1dof3D(Thiselement, value, P1)
             ' Any shape not listed above raises an exception before any load is applied.
             Case Else

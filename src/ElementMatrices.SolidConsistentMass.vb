@@ -807,7 +807,7 @@ Partial Class ElementMatrices
             ' diagonal of 0.7 and nodes 9 to 20 have 1.6. The full rows sum to -3.375/27 = -0.125
             ' for each of nodes 1 to 8 and 4.5/27 = 1/6 for each of nodes 9 to 20. In total that
             ' is 8 * -0.125 + 12 * 1/6 = 1.
-            Case ShapeType.MaxShape
+            Case ShapeType.HEX20
 
                 ' Among nodes 1 to 8 every pair is positive (0.55, 0.5 or 0.425 over 27). Every
                 ' pair between those nodes and nodes 9 to 20 is negative (-0.8, -0.65 or -0.45

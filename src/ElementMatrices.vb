@@ -263,7 +263,7 @@ Partial Class ElementMatrices
                     APPARAmatrix = Conductance1dof2D(thisElement, GRADX, GRADY, material(MaterialProp.FirstGeometric), TEMFIN, TEMREL)
                     Capacitance1dof2D(thisElement, EQUIT, material(MaterialProp.FirstGeometric), SUMTUeLIN, TEMFIN, TEMREL)
                 End If
-            Case ShapeType.TET4, ShapeType.TET10, ShapeType.PYR5, ShapeType.PYR13, ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.MaxShape
+            Case ShapeType.TET4, ShapeType.TET10, ShapeType.PYR5, ShapeType.PYR13, ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.HEX20
                 APPARAmatrix = Conductance1dof3D(thisElement, GRADX, GRADY, GRADZ)
                 Capacitance1dof3D(thisElement, SUMTUeLIN, EQUIT)
             Case Else

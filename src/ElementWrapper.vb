@@ -296,7 +296,7 @@ Friend Class ElementWrapper
 #Region "Shape, Order, Face Shape"
 
     ''' <summary>
-    ''' Case and surrounding spaces are ignored, and "hex20" maps to MaxShape, the 20-node shape. An
+    ''' Case and surrounding spaces are ignored, and "hex20" maps to HEX20, the 20-node shape. An
     ''' unknown name returns LINE2 instead of throwing, and a Nothing name throws
     ''' NullReferenceException.
     ''' </summary>
@@ -318,7 +318,7 @@ Friend Class ElementWrapper
         If Name = "wedge6" Then Return ShapeType.WEDGE6
         If Name = "wedge15" Then Return ShapeType.WEDGE15
         If Name = "hex8" Then Return ShapeType.HEX8
-        If Name = "hex20" Then Return ShapeType.MaxShape
+        If Name = "hex20" Then Return ShapeType.HEX20
 
         Return ShapeType.LINE2
     End Function
@@ -343,7 +343,7 @@ Friend Class ElementWrapper
             Case lisa8.ShapeType.WEDGE6 : Return "wedge6"
             Case lisa8.ShapeType.WEDGE15 : Return "wedge15"
             Case lisa8.ShapeType.HEX8 : Return "hex8"
-            Case lisa8.ShapeType.MaxShape : Return "hex20"
+            Case lisa8.ShapeType.HEX20 : Return "hex20"
         End Select
         Throw New Exception("E890802")
     End Function
@@ -375,7 +375,7 @@ Friend Class ElementWrapper
                 Case lisa8.ShapeType.WEDGE6 : Return 6
                 Case lisa8.ShapeType.WEDGE15 : Return 15
                 Case lisa8.ShapeType.HEX8 : Return 8
-                Case lisa8.ShapeType.MaxShape : Return 20
+                Case lisa8.ShapeType.HEX20 : Return 20
             End Select
         End Get
     End Property
@@ -437,7 +437,7 @@ Friend Class ElementWrapper
                 If FaceID = 3 Or FaceID = 4 Or FaceID = 5 Then Return FaceShapeType.Quad8
             Case lisa8.ShapeType.HEX8
                 Return FaceShapeType.Quad4
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 Return FaceShapeType.Quad8
         End Select
         Throw New Exception("E487251")
@@ -486,7 +486,7 @@ Friend Class ElementWrapper
                 If FaceID = 3 Then Return 7
                 If FaceID = 4 Then Return 8
                 If FaceID = 5 Then Return 9
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 If FaceID = 1 Then Return 12
                 If FaceID = 2 Then Return 17
                 If FaceID = 3 Then Return 9
@@ -522,7 +522,7 @@ Friend Class ElementWrapper
                 If FaceID = 3 Then Return 11
                 If FaceID = 4 Then Return 12
                 If FaceID = 5 Then Return 10
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 If FaceID = 1 Then Return 11
                 If FaceID = 2 Then Return 18
                 If FaceID = 3 Then Return 14
@@ -558,7 +558,7 @@ Friend Class ElementWrapper
                 If FaceID = 3 Then Return 13
                 If FaceID = 4 Then Return 14
                 If FaceID = 5 Then Return 15
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 If FaceID = 1 Then Return 10
                 If FaceID = 2 Then Return 19
                 If FaceID = 3 Then Return 17
@@ -591,7 +591,7 @@ Friend Class ElementWrapper
                 If FaceID = 3 Then Return 10
                 If FaceID = 4 Then Return 11
                 If FaceID = 5 Then Return 12
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 If FaceID = 1 Then Return 9
                 If FaceID = 2 Then Return 20
                 If FaceID = 3 Then Return 13
@@ -678,7 +678,7 @@ Friend Class ElementWrapper
             If FaceID = 4 Then Return 2
             If FaceID = 5 Then Return 3
         End If
-        If Shape = lisa8.ShapeType.HEX8 Or Shape = lisa8.ShapeType.MaxShape Then
+        If Shape = lisa8.ShapeType.HEX8 Or Shape = lisa8.ShapeType.HEX20 Then
             If FaceID = 1 Then Return 1
             If FaceID = 2 Then Return 5
             If FaceID = 3 Then Return 1
@@ -745,7 +745,7 @@ Friend Class ElementWrapper
             If FaceID = 4 Then Return 3
             If FaceID = 5 Then Return 1
         End If
-        If Shape = lisa8.ShapeType.HEX8 Or Shape = lisa8.ShapeType.MaxShape Then
+        If Shape = lisa8.ShapeType.HEX8 Or Shape = lisa8.ShapeType.HEX20 Then
             If FaceID = 1 Then Return 4
             If FaceID = 2 Then Return 6
             If FaceID = 3 Then Return 2
@@ -797,7 +797,7 @@ Friend Class ElementWrapper
             If FaceID = 4 Then Return 6
             If FaceID = 5 Then Return 4
         End If
-        If Shape = lisa8.ShapeType.HEX8 Or Shape = lisa8.ShapeType.MaxShape Then
+        If Shape = lisa8.ShapeType.HEX8 Or Shape = lisa8.ShapeType.HEX20 Then
             If FaceID = 1 Then Return 3
             If FaceID = 2 Then Return 7
             If FaceID = 3 Then Return 6
@@ -826,7 +826,7 @@ Friend Class ElementWrapper
             If FaceID = 4 Then Return 5
             If FaceID = 5 Then Return 6
         End If
-        If Shape = lisa8.ShapeType.HEX8 Or Shape = lisa8.ShapeType.MaxShape Then
+        If Shape = lisa8.ShapeType.HEX8 Or Shape = lisa8.ShapeType.HEX20 Then
             If FaceID = 1 Then Return 2
             If FaceID = 2 Then Return 8
             If FaceID = 3 Then Return 5
@@ -1419,7 +1419,7 @@ Friend Class ElementWrapper
             Case lisa8.ShapeType.WEDGE6 : Return FaceNodesWedge6(faceID - 1, faceNode - 1)
             Case lisa8.ShapeType.WEDGE15 : Return FaceNodesWedge15(faceID - 1, faceNode - 1)
             Case lisa8.ShapeType.HEX8 : Return FaceNodesHex8(faceID - 1, faceNode - 1)
-            Case lisa8.ShapeType.MaxShape : Return FaceNodesHex20(faceID - 1, faceNode - 1)
+            Case lisa8.ShapeType.HEX20 : Return FaceNodesHex20(faceID - 1, faceNode - 1)
         End Select
     End Function
 
@@ -1446,7 +1446,7 @@ Friend Class ElementWrapper
             Case lisa8.ShapeType.TET10 : If LocalNode <= 4 Then Return True
             Case lisa8.ShapeType.PYR13 : If LocalNode <= 5 Then Return True
             Case lisa8.ShapeType.WEDGE15 : If LocalNode <= 6 Then Return True
-            Case lisa8.ShapeType.MaxShape : If LocalNode <= 8 Then Return True
+            Case lisa8.ShapeType.HEX20 : If LocalNode <= 8 Then Return True
             Case Else : Throw New Exception("E329551")
         End Select
     End Function
@@ -1470,7 +1470,7 @@ Friend Class ElementWrapper
             Case lisa8.ShapeType.TET10 : Return LocalNode
             Case lisa8.ShapeType.PYR13 : Return LocalNode
             Case lisa8.ShapeType.WEDGE15 : Return LocalNode
-            Case lisa8.ShapeType.MaxShape : Return LocalNode
+            Case lisa8.ShapeType.HEX20 : Return LocalNode
             Case Else : Throw New Exception("E329823")
         End Select
     End Function
@@ -1485,7 +1485,7 @@ Friend Class ElementWrapper
             Case lisa8.ShapeType.TET10 : Return lisa8.ShapeType.TET4
             Case lisa8.ShapeType.PYR13 : Return lisa8.ShapeType.PYR5
             Case lisa8.ShapeType.WEDGE15 : Return lisa8.ShapeType.WEDGE6
-            Case lisa8.ShapeType.MaxShape : Return lisa8.ShapeType.HEX8
+            Case lisa8.ShapeType.HEX20 : Return lisa8.ShapeType.HEX8
             Case Else : Throw New Exception("E761143")
         End Select
     End Function
@@ -1554,7 +1554,7 @@ Friend Class ElementWrapper
         If (Me.Shape = lisa8.ShapeType.PYR5 Or Me.Shape = lisa8.ShapeType.PYR13 Or _
             Me.Shape = lisa8.ShapeType.TET4 Or Me.Shape = lisa8.ShapeType.TET10 Or _
             Me.Shape = lisa8.ShapeType.WEDGE6 Or Me.Shape = lisa8.ShapeType.WEDGE15 Or _
-            Me.Shape = lisa8.ShapeType.HEX8 Or Me.Shape = lisa8.ShapeType.MaxShape) Then Return True
+            Me.Shape = lisa8.ShapeType.HEX8 Or Me.Shape = lisa8.ShapeType.HEX20) Then Return True
         Return False
     End Function
 
@@ -1599,7 +1599,7 @@ Friend Class ElementWrapper
                 L.Add(3)
                 L.Add(4)
                 L.Add(5)
-            Case lisa8.ShapeType.HEX8, lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX8, lisa8.ShapeType.HEX20
                 L.Add(1)
                 L.Add(2)
                 L.Add(3)
@@ -1733,7 +1733,7 @@ Friend Class ElementWrapper
                 End Select
             ' This is the 2 x 2 x 2 rule on -1..1, so every weight is 1 and they sum to 8.
             Case lisa8.ShapeType.HEX8 : Return 1
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 ' Here one is 8/9 and third is 5/9. Point 14, the centre, gets (8/9)³ ≈ 0.702, and
                 ' the 27 weights sum to 8.
                 one = 0.888888888888889
@@ -1928,7 +1928,7 @@ Friend Class ElementWrapper
                     Case 7 : Return 0.577350269189626
                     Case 8 : Return -0.577350269189626
                 End Select
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 Select Case GaussianPointNumber
                     ' R cycles fastest, S changes every 3 points and T every 9, so point 14 is the
                     ' centre.
@@ -2104,7 +2104,7 @@ Friend Class ElementWrapper
                     Case 7 : Return 0.577350269189626
                     Case 8 : Return 0.577350269189626
                 End Select
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 Select Case GaussianPointNumber
                     Case 1 : Return -0.774596669241483
                     Case 2 : Return -0.774596669241483
@@ -2211,7 +2211,7 @@ Friend Class ElementWrapper
                     Case 7 : Return 0.577350269189626
                     Case 8 : Return 0.577350269189626
                 End Select
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 'gausspoint z
                 Select Case GaussianPointNumber
                     Case 1 : Return -0.774596669241483
@@ -2390,7 +2390,7 @@ Friend Class ElementWrapper
                     Case 7 : Return 1
                     Case 8 : Return -1
                 End Select
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 Select Case NodeNo
                     Case 1 : Return -1
                     Case 2 : Return 1
@@ -2541,7 +2541,7 @@ Friend Class ElementWrapper
                     Case 7 : Return 1
                     Case 8 : Return 1
                 End Select
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 Select Case NodeNo
                     Case 1 : Return -1
                     Case 2 : Return -1
@@ -2660,7 +2660,7 @@ Friend Class ElementWrapper
                     Case 7 : Return 1
                     Case 8 : Return 1
                 End Select
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 Select Case NodeNo
                     Case 1 : Return -1
                     Case 2 : Return -1
@@ -2716,7 +2716,7 @@ Friend Class ElementWrapper
             Case lisa8.ShapeType.WEDGE6 : Return 9
             Case lisa8.ShapeType.WEDGE15 : Return 18
             Case lisa8.ShapeType.HEX8 : Return 8
-            Case lisa8.ShapeType.MaxShape : Return 27
+            Case lisa8.ShapeType.HEX20 : Return 27
         End Select
     End Function
 
@@ -3178,7 +3178,7 @@ Friend Class ElementWrapper
                 NT(6) = 1 / 8 * (1 + R * 1) * (1 + S * -1) * 1
                 NT(7) = 1 / 8 * (1 + R * 1) * (1 + S * 1) * 1
                 NT(8) = 1 / 8 * (1 + R * -1) * (1 + S * 1) * 1
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 ' RR, SS and TT are the derivatives of R2, S2 and T2; for example, d(1 - R*R)/dR =
                 ' -2R. The assignments are grouped by face, not by node number, but each of nodes
                 ' 1 to 20 is written exactly once in NR, NS and NT.
@@ -3473,7 +3473,7 @@ Friend Class ElementWrapper
             ' Corner functions are the trilinear term minus half of each of the three midside
             ' functions next to that corner. At node 1 (R = S = T = -1), RM = SM = TM = 2 and R2 =
             ' S2 = T2 = 0, so N(1) = 0.125 * 8 = 1 and every subtracted term vanishes.
-            Case lisa8.ShapeType.MaxShape
+            Case lisa8.ShapeType.HEX20
                 Dim RP, RM, SP, SM, TP, TM, R2, S2, T2 As Double
                 RP = 1 + R
                 RM = 1 - R
@@ -4022,7 +4022,7 @@ Friend Class ElementWrapper
 
                 Return Vol1 + Vol2 + Vol3
 
-            Case ShapeType.HEX8, lisa8.ShapeType.MaxShape
+            Case ShapeType.HEX8, lisa8.ShapeType.HEX20
                 Temp(1, 1) = 1
                 Temp(1, 2) = GetX(1)
                 Temp(1, 3) = GetY(1)

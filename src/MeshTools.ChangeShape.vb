@@ -1048,9 +1048,9 @@ Partial Friend Class MeshTools
 
                 End If
 
-                ' The MaxShape element keeps corners in slots 1 to 8. Midside slots 9 to 20 are
+                ' The HEX20 element keeps corners in slots 1 to 8. Midside slots 9 to 20 are
                 ' marked.
-                If oldShape = ShapeType.MaxShape Then
+                If oldShape = ShapeType.HEX20 Then
 
                     NodesToDelete(model.element(ElemID)(9)) = model.element(ElemID)(9)
                     NodesToDelete(model.element(ElemID)(10)) = model.element(ElemID)(10)
@@ -1070,7 +1070,7 @@ Partial Friend Class MeshTools
 
                 End If
 
-            Case ShapeType.MaxShape
+            Case ShapeType.HEX20
 
                 ' Keeps the eight corners and adds twelve edge midpoints in slots 9 to 20.
                 If oldShape = ShapeType.HEX8 Then
@@ -1159,7 +1159,7 @@ Partial Friend Class MeshTools
 
                     model.AddDuplicateElement(ElemID)
 
-                    model.ElementShape(DupStartID + 1) = ShapeType.MaxShape
+                    model.ElementShape(DupStartID + 1) = ShapeType.HEX20
 
                     model.ElementNode(DupStartID + 1, 1) = i
                     model.ElementNode(DupStartID + 1, 2) = j

@@ -5,7 +5,7 @@ Partial Friend Class MeshTools
     ''' Maps a face ID of the original element to the matching face ID on an element extruded from
     ''' it. Invert must match the reversed base winding used for that element. Returns 0 when there
     ''' is no counterpart, which includes triangle faces when the new shape is not a wedge and quad
-    ''' faces when it is not HEX8 or MaxShape.
+    ''' faces when it is not HEX8 or HEX20.
     ''' </summary>
     Private Shared Function ExtrusionFaceChange(ByVal OldFID As Integer, ByVal OldShape As ShapeType, ByVal NewShape As ShapeType, ByVal Invert As Boolean) As Integer
         Select Case OldShape
@@ -30,7 +30,7 @@ Partial Friend Class MeshTools
                     End If
                 End If
             Case ShapeType.QUAD4, ShapeType.QUAD8, ShapeType.QUAD9
-                If NewShape = ShapeType.HEX8 Or NewShape = ShapeType.MaxShape Then
+                If NewShape = ShapeType.HEX8 Or NewShape = ShapeType.HEX20 Then
                     If Invert Then
                         If OldFID = 1 Then Return 6
                         If OldFID = 2 Then Return 5
@@ -73,7 +73,7 @@ Partial Friend Class MeshTools
                             ShapeType.TET4, ShapeType.TET10, _
                             ShapeType.PYR5, ShapeType.PYR13, _
                             ShapeType.WEDGE6, ShapeType.WEDGE15, _
-                            ShapeType.HEX8, ShapeType.MaxShape
+                            ShapeType.HEX8, ShapeType.HEX20
                     ' A line is kept only as a whole (face 1), and never when direction is 4 or
                     ' -4.
                     Case ShapeType.LINE2, ShapeType.LINE3
@@ -254,7 +254,7 @@ Partial Friend Class MeshTools
             ' The layers of this face get consecutive element IDs starting here, and the face
             ' mapping below relies on that.
             thisnewelement = model.NEGESGlobal + 1
-            ' Sized for the 20 node entries that MaxShape receives, indices 0 to 19.
+            ' Sized for the 20 node entries that HEX20 receives, indices 0 to 19.
             Dim tempArray(20) As Integer
             'create a new element by extruding the face
             For count = 1 To NumberOfElements
@@ -270,7 +270,7 @@ Partial Friend Class MeshTools
                     Case FaceShapeType.Quad4
                         shape = ShapeType.HEX8
                     Case FaceShapeType.Quad8, FaceShapeType.Quad9
-                        shape = ShapeType.MaxShape
+                        shape = ShapeType.HEX20
                 End Select
 
 
@@ -450,7 +450,7 @@ Partial Friend Class MeshTools
                             tempArray(6) = newC(3)
                             tempArray(7) = newC(4)
                         End If
-                    Case ShapeType.MaxShape
+                    Case ShapeType.HEX20
                         If orientationtest Then
                             tempArray(0) = originalCornerN(1)
                             tempArray(1) = originalCornerN(4)

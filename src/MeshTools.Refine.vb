@@ -475,7 +475,7 @@ Partial Friend Class MeshTools
                     AddBetween(model, e1, 2, 8, Links, enode)
                     AddBetween(model, e1, 3, 5, Links, enode)
                     AddBetween(model, e1, 4, 6, Links, enode)
-                Case Is = ShapeType.MaxShape
+                Case Is = ShapeType.HEX20
                     ' Nodes 9 to 20 are linked in as the middles of the twelve edges, so each edge
                     ' is split twice, once on each side of its existing middle node.
                     AddBetween(model, e1, 1, 9, Links, 0)
@@ -614,7 +614,7 @@ Partial Friend Class MeshTools
             ' exactly one element at the end. With four copies, NEGESGlobal - 3 is the first copy
             ' and NEGESGlobal - 0 the last. Adding or dropping one AddDuplicateElement call in a
             ' case shifts every offset in that case. Copies per parent are 2 for lines, 4 for
-            ' triangles and quadrilaterals, 8 for TET, WEDGE, HEX8 and MaxShape, and 10 for
+            ' triangles and quadrilaterals, 8 for TET, WEDGE, HEX8 and HEX20, and 10 for
             ' pyramids.
             Select Case model.element(e1).Shape
                 Case Is = ShapeType.LINE2
@@ -1553,7 +1553,7 @@ Partial Friend Class MeshTools
                     SetLinks(model, Links, model.NEGESGlobal - 0, 6, e1, 8, 6)
                     SetLinks(model, Links, model.NEGESGlobal - 0, 7, e1, 8, 7)
                     SetLinks(model, Links, model.NEGESGlobal - 0, 8, e1, 8, 0)
-                Case Is = ShapeType.MaxShape
+                Case Is = ShapeType.HEX20
                     ' Copy k keeps original corner k at position k. Each copy reaches the body
                     ' centre under one of its four names: (1,7), (2,8), (3,5) or (4,6). Positions
                     ' 9 to 20 take pairs added in the first pass, some of them under a partner

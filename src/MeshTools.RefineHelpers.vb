@@ -206,7 +206,7 @@ Friend Partial Class MeshTools
                         outputList.Add(New AFace(numberOfElements - 0, originalFaceID))
                 End Select
 
-            Case ShapeType.HEX8, ShapeType.MaxShape
+            Case ShapeType.HEX8, ShapeType.HEX20
                 Select Case originalFaceID
                     Case 1
                         outputList.Add(New AFace(numberOfElements - 7, originalFaceID))
@@ -264,7 +264,7 @@ Friend Partial Class MeshTools
             Case ShapeType.WEDGE6 : Templates.applyTemplate(Model, elemID, Templates.Wedge6FaceIDtoTemplate("1"))
             Case ShapeType.WEDGE15 : Templates.applyTemplate(Model, elemID, Templates.Wedge15FaceIDtoTemplate("1"))
             Case ShapeType.HEX8 : Templates.applyTemplate(Model, elemID, Templates.Hex8FaceIDtoTemplate("1"))
-            Case ShapeType.MaxShape : Templates.applyTemplate(Model, elemID, Templates.MaxshapeFaceIDtoTemplate("1"))
+            Case ShapeType.HEX20 : Templates.applyTemplate(Model, elemID, Templates.MaxshapeFaceIDtoTemplate("1"))
         End Select
     End Sub
 

@@ -57,7 +57,7 @@ Partial Friend Class MeshTools
                 N(0, 0, 2 * NT) = Model.Element(ElemID).Links(4)
                 N(2 * NR, 0, 2 * NT) = Model.Element(ElemID).Links(5)
                 N(0, 2 * NS, 2 * NT) = Model.Element(ElemID).Links(6)
-            Case ShapeType.HEX8, ShapeType.MaxShape
+            Case ShapeType.HEX8, ShapeType.HEX20
                 N(0, 0, 0) = Model.Element(ElemID).Links(1)
                 N(2 * NR, 0, 0) = Model.Element(ElemID).Links(2)
                 N(2 * NR, 2 * NS, 0) = Model.Element(ElemID).Links(3)
@@ -94,7 +94,7 @@ Partial Friend Class MeshTools
                             If ((r = 2 And s > 0) Or (r > 0 And s = 2)) Then N(r, s, t) = -1
                         Case ShapeType.HEX8
                             If (r Mod 2 = 1 Or s Mod 2 = 1 Or t Mod 2 = 1) Then N(r, s, t) = -1
-                        Case ShapeType.MaxShape
+                        Case ShapeType.HEX20
                             ' For Second-Order Elements, Create Only Mid-Edge-Nodes,
                             ' Not Mid-Face- and Center-Nodes
                             If ((r Mod 2 = 1 And s Mod 2 = 1) Or (s Mod 2 = 1 And t Mod 2 = 1) Or (t Mod 2 = 1 And r Mod 2 = 1)) Then N(r, s, t) = -1
@@ -124,7 +124,7 @@ Partial Friend Class MeshTools
                         gt = GraduatedMeshFunction(gt, GradT)
                         ' Hex shapes map all three parameters to -1..1 and wedges map only t,
                         ' while lines and quads keep 0..1. Example: 0.25 becomes -0.5.
-                        If (Model.Element(ElemID).Shape = ShapeType.HEX8 Or Model.Element(ElemID).Shape = ShapeType.MaxShape) Then
+                        If (Model.Element(ElemID).Shape = ShapeType.HEX8 Or Model.Element(ElemID).Shape = ShapeType.HEX20) Then
                             gr = 2 * gr - 1
                             gs = 2 * gs - 1
                             gt = 2 * gt - 1
@@ -212,7 +212,7 @@ Partial Friend Class MeshTools
                             Model.ElementNode(Model.NEGESGlobal, 6) = N(r + 2, s + 0, t + 2)
                             Model.ElementNode(Model.NEGESGlobal, 7) = N(r + 2, s + 2, t + 2)
                             Model.ElementNode(Model.NEGESGlobal, 8) = N(r + 0, s + 2, t + 2)
-                        Case ShapeType.MaxShape
+                        Case ShapeType.HEX20
                             ' First-Order Nodes
                             Model.ElementNode(Model.NEGESGlobal, 1) = N(r + 0, s + 0, t + 0)
                             Model.ElementNode(Model.NEGESGlobal, 2) = N(r + 2, s + 0, t + 0)
@@ -275,7 +275,7 @@ Partial Friend Class MeshTools
                                     (FaceID = 4) Or
                                     (FaceID = 5)) Then tmp.Add(New AFace(j, FaceID))
 
-                            Case ShapeType.HEX8, ShapeType.MaxShape
+                            Case ShapeType.HEX8, ShapeType.HEX20
                                 If ((FaceID = 1 And t = 0) Or
                                     (FaceID = 2 And t = 2 * NT - 2) Or
                                     (FaceID = 3 And s = 0) Or
@@ -301,7 +301,7 @@ Partial Friend Class MeshTools
         If (Model.Element(ElemID).Shape = ShapeType.LINE3 Or
             Model.Element(ElemID).Shape = ShapeType.QUAD8 Or
             Model.Element(ElemID).Shape = ShapeType.WEDGE15 Or
-            Model.Element(ElemID).Shape = ShapeType.MaxShape) Then
+            Model.Element(ElemID).Shape = ShapeType.HEX20) Then
             ' For Second-OrderElements
             ' Determine, whether Nodes are in use in Other Elements
             For r = 1 To Model.NEGESGlobal
@@ -327,7 +327,7 @@ Partial Friend Class MeshTools
                     For edge = 7 To 15
                         NodesToDelete(Model.Element(ElemID).Links(edge)) = Model.Element(ElemID).Links(edge)
                     Next edge
-                Case ShapeType.MaxShape
+                Case ShapeType.HEX20
                     For edge = 9 To 20
                         NodesToDelete(Model.Element(ElemID).Links(edge)) = Model.Element(ElemID).Links(edge)
                     Next edge

@@ -353,7 +353,7 @@ Partial Friend Class ModelData
                 ' 13-16 become nodes 17-20.
                 If LineArray(2) = "VL" And LineArray(4) = "20" Then
 
-                    ElementShape(ElementCounter) = ShapeType.MaxShape
+                    ElementShape(ElementCounter) = ShapeType.HEX20
                     'Store the element nodes.
                     ElementNode(ElementCounter, 1) = TheNodeNumbers(CType(Val(LineArray(9)), Integer))
                     ElementNode(ElementCounter, 2) = TheNodeNumbers(CType(Val(LineArray(10)), Integer))

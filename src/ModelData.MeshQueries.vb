@@ -184,7 +184,7 @@ Partial Class ModelData
                     Case ShapeType.TRI6, ShapeType.QUAD4, ShapeType.QUAD8, ShapeType.QUAD9
                         Return "shell"
                     Case ShapeType.TET4, ShapeType.TET10, ShapeType.PYR5, ShapeType.PYR13, _
-                    ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.MaxShape
+                    ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.HEX20
                         Return "solid"
                 End Select
             Case AnalysisTypeType.EigenBeam2D
@@ -206,7 +206,7 @@ Partial Class ModelData
                 Select Case ShapeID
                     Case ShapeType.LINE2 : Return "truss"
                     Case ShapeType.TET4, ShapeType.TET10, ShapeType.PYR5, ShapeType.PYR13, _
-                    ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.MaxShape
+                    ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.HEX20
                         Return "solid"
                 End Select
             Case AnalysisTypeType.Eigen3D6
@@ -228,7 +228,7 @@ Partial Class ModelData
                 Select Case ShapeID
                     Case ShapeType.LINE2 : Return "truss"
                     Case ShapeType.TET4, ShapeType.TET10, ShapeType.PYR5, ShapeType.PYR13, _
-                    ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.MaxShape
+                    ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.HEX20
                         Return "solid"
                 End Select
             Case AnalysisTypeType.Modal3D6
@@ -257,7 +257,7 @@ Partial Class ModelData
                     Case ShapeType.TRI3, ShapeType.TRI6, ShapeType.QUAD4, ShapeType.QUAD8, ShapeType.QUAD9
                         Return "shell"
                     Case ShapeType.TET4, ShapeType.TET10, ShapeType.PYR5, ShapeType.PYR13, _
-                    ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.MaxShape
+                    ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.HEX20
                         Return "solid"
                 End Select
             Case AnalysisTypeType.ThermalTransient3D
@@ -296,7 +296,7 @@ Partial Class ModelData
                     Case ShapeType.TRI3, ShapeType.TRI6, ShapeType.QUAD4, ShapeType.QUAD8, ShapeType.QUAD9
                         Return "shell"
                     Case ShapeType.TET4, ShapeType.TET10, ShapeType.PYR5, ShapeType.PYR13, _
-                    ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.MaxShape
+                    ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.HEX20
                         Return "conductor"
                 End Select
             Case AnalysisTypeType.ElectroStatic2D
@@ -306,7 +306,7 @@ Partial Class ModelData
             Case AnalysisTypeType.ElectroStatic3D
                 Select Case ShapeID
                     Case ShapeType.TET4, ShapeType.TET10, ShapeType.PYR5, ShapeType.PYR13, ShapeType.WEDGE6, _
-                    ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.MaxShape
+                    ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.HEX20
                         Return "volume"
                 End Select
             Case AnalysisTypeType.MagnetoStatic2D
@@ -329,7 +329,7 @@ Partial Class ModelData
                 Select Case ShapeID
                     Case ShapeType.LINE2 : Return "truss"
                     Case ShapeType.TET4, ShapeType.TET10, ShapeType.PYR5, ShapeType.PYR13, _
-                     ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.MaxShape
+                     ShapeType.WEDGE6, ShapeType.WEDGE15, ShapeType.HEX8, ShapeType.HEX20
                         Return "solid"
                 End Select
         End Select

@@ -366,7 +366,7 @@ Partial Friend Class ModelData
                                 Case 11
                                     sym = ShapeType.TET10
                                 Case 17
-                                    sym = ShapeType.MaxShape
+                                    sym = ShapeType.HEX20
                                 Case 18
                                     sym = ShapeType.WEDGE15
                                 Case 19
@@ -519,7 +519,7 @@ Partial Friend Class ModelData
                     Case 10 : Return 9
                 End Select
 
-            Case ShapeType.MaxShape
+            Case ShapeType.HEX20
                 Select Case localNode
                     Case 1 : Return 1
                     Case 2 : Return 2
@@ -642,7 +642,7 @@ Partial Friend Class ModelData
                         sw.Write("18")
                     Case ShapeType.HEX8
                         sw.Write("5")
-                    Case ShapeType.MaxShape
+                    Case ShapeType.HEX20
                         sw.Write("17")
                 End Select
 

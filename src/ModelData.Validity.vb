@@ -488,7 +488,7 @@ Partial Class ModelData
                     CrossProductNodes(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(3, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(4, FaceID)), Nx, Ny, Nz)
                 End If
 
-            Case ShapeType.HEX8, ShapeType.MaxShape
+            Case ShapeType.HEX8, ShapeType.HEX20
                 CrossProductNodes(element(ElemID)(element(ElemID).FaceCornerNode(1, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(3, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(2, FaceID)), element(ElemID)(element(ElemID).FaceCornerNode(4, FaceID)), Nx, Ny, Nz)
 
         End Select

@@ -26,8 +26,8 @@ Public Class frmChangeShape
         If opt84.Checked = True Then fromshape = ShapeType.HEX8 : toshape = ShapeType.TET4
         If opt85.Checked = True Then fromshape = ShapeType.HEX8 : toshape = ShapeType.PYR5
         If opt86.Checked = True Then fromshape = ShapeType.HEX8 : toshape = ShapeType.WEDGE6
-        If opt820.Checked = True Then fromshape = ShapeType.HEX8 : toshape = ShapeType.MaxShape
-        If opt208.Checked = True Then fromshape = ShapeType.MaxShape : toshape = ShapeType.HEX8
+        If opt820.Checked = True Then fromshape = ShapeType.HEX8 : toshape = ShapeType.HEX20
+        If opt208.Checked = True Then fromshape = ShapeType.HEX20 : toshape = ShapeType.HEX8
         ' Command1's DialogResult is OK, so the dialog closes only after this conversion returns.
         MeshTools.ChangeShapes(CommonCode.Project.MDLmodel, CommonCode.Project.MDLmodel.SelectedElements(True, True), fromshape, toshape)
     End Sub

@@ -392,7 +392,7 @@ Partial Friend Class frmMaterial
            wShapeTable.ContainsKey(ShapeType.WEDGE6) Or
            wShapeTable.ContainsKey(ShapeType.WEDGE15) Or
            wShapeTable.ContainsKey(ShapeType.HEX8) Or
-           wShapeTable.ContainsKey(ShapeType.MaxShape) Or
+           wShapeTable.ContainsKey(ShapeType.HEX20) Or
            wShapeTable.Count = 0 Then
 
             Label47.Enabled = IsEnabled(MaterialProp.YoungsModulusW)
