@@ -911,12 +911,13 @@ Friend Class Table
     End Function
 
     Public Sub EditUI(ByVal model As ModelData)
-        Dim frm As New frmTable
+        Using frm As New frmTable
         frm.Setup(model, Me.Options)
         If frm.ShowDialog = DialogResult.OK Then
             ' Options are replaced only when the dialog returns OK.
             Me.Options = frm.ReadOptionsFromForm
         End If
+        End Using
     End Sub
 
     Public Function ManagerTreeNode(ByVal model As ModelData) As TreeNode
