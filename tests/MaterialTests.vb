@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 4: the model's materials, reached as the user reaches them, through the manager tree's
+''' The model's materials, reached as the user reaches them, through the manager tree's
 ''' Materials folder and material nodes, the component's material list, the .liml file, and the
 ''' rules the tree's error checks and the material dialog rest on.
 ''' </summary>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 6: the manager tree's folders, CAD geometry, the VRML export and the time graph, reached
+''' The manager tree's folders, CAD geometry, the VRML export and the time graph, reached
 ''' from the tree and from ProjectClass as the user reaches them.
 ''' </summary>
 Public Class ModelTreeTests

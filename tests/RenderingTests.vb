@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 8: the vertices the 3-D view is drawn from, and a model of mixed elements drawn through
+''' The vertices the 3-D view is drawn from, and a model of mixed elements drawn through
 ''' the main window with the view toggles, on the XNA stand-in.
 ''' </summary>
 Public Class RenderingTests
