@@ -89,6 +89,24 @@ Public Class MaterialTests
     End Sub
 
     <Fact>
+    Public Sub NewComponentOfMixedMaterialsGetsNone()
+        ' Elements 1 and 3 are of Steel, element 2 between them of Copper: no one material is
+        ' theirs, so the new component made of all three gets none.
+        CommonCode.Project = New ProjectClass(WriteFile("mixed.liml", "<liml8><analysis type=""S30"" />" & CubeNodes &
+            "<node nid=""9"" x=""2"" y=""0"" z=""0"" /><node nid=""10"" x=""2"" y=""1"" z=""0"" />" &
+            "<mat mid=""1"" name=""Steel"" /><mat mid=""2"" name=""Copper"" />" &
+            "<elset name=""A"" material=""Steel"">" & Hexahedron & "</elset>" &
+            "<elset name=""B"" material=""Copper""><elem eid=""2"" shape=""quad4"" nodes=""2 9 10 3"" /></elset>" &
+            "<elset name=""C"" material=""Steel""><elem eid=""3"" shape=""tri3"" nodes=""2 9 10"" /></elset></liml8>"))
+        Model = CommonCode.Project.MDLmodel
+        Model.NamedSelections.CurrentType(Model) = SelectionType.Elements
+        For elemId = 1 To 3 : Model.NamedSelections.AddElement(Nothing, elemId) : Next
+        ManagerTree.Click(ManagerTree.Node("Components & Materials"), "Add selected elements to new component")
+        Assert.Equal({"Steel", "Copper"}, NewMaterials(0))
+        Assert.True(Model.Element(3).Material.IsNothing)
+    End Sub
+
+    <Fact>
     Public Sub SavesAndReopensMaterials()
         NewMaterials(2)
         Dim steel = Model.Materials.GetByName("Material")
