@@ -573,7 +573,7 @@ Friend Class spFlexibleJoint
             fn.X = 0
             fn.Y = -Cone(i).position.Y
             fn.Z = -Cone(i).position.Z
-            Microsoft.Xna.Framework.Vector3.Normalize(fn)
+            fn = Microsoft.Xna.Framework.Vector3.Normalize(fn)
             Cone(i).normal = fn
         Next
 
