@@ -300,7 +300,7 @@ Friend Class Component
     End Function
 
     Public Sub ChangeMaterialUI(ByVal materials As MaterialCollection)
-        Dim frm As New frmComponentMaterial
+        Using frm As New frmComponentMaterial
         frm.Text = "Assign Material to Component " & Me.Name
         materials.PopulateListBox(frm.lstMaterials, Me.Material)
         ' If the dialog is cancelled or nothing is selected, the current material is kept.
@@ -309,6 +309,7 @@ Friend Class Component
                 Me.Material = CType(frm.lstMaterials.SelectedItem, MaterialWrapper).ActualMaterial
             End If
         End If
+        End Using
     End Sub
 
     Public Function DoesItNeedToRenderGraphics() As Boolean

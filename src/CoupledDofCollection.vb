@@ -243,7 +243,7 @@ Friend Class CoupledDofCollection
 
     'DialogBox
     Public Sub AddUI(model As ModelData)
-        Dim dlg As New frmCoupledDOFEdit
+        Using dlg As New frmCoupledDOFEdit
         dlg.StartUp(model)
         Dim rv As DialogResult = dlg.ShowDialog()
         If rv = DialogResult.OK Then
@@ -274,6 +274,7 @@ Friend Class CoupledDofCollection
                 Next
             End If
         End If
+        End Using
     End Sub
     ''' <summary>
     ''' True only for these seven analysis types and False for every other type.

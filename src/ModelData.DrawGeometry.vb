@@ -503,18 +503,20 @@ Partial Friend Class ModelData
 		'================================================================================================
 		Project.SaveForUndo()
         ' A new form is created per call, so nothing carries over from an earlier edit.
-        Dim frmObjectLoads = New frmSubObjectLoads
+        Using frmObjectLoads = New frmSubObjectLoads
         frmObjectLoads.Setup(NodeProperties.GetEditingRows(SelectedNodes(False, False), SelectedNodes(False, False)), "Node Loads & Constraints", New String() {"Type", "Node", "Value"})
         frmObjectLoads.ShowDialog()
+        End Using
 		WindowView.RefreshAll()
 	End Sub
 	'================================================================================================
 	Public Sub EditSelectedNodeCoupledDofs()
 		'================================================================================================
 		Project.SaveForUndo()
-        Dim frmObjectLoads = New frmSubObjectLoads
+        Using frmObjectLoads = New frmSubObjectLoads
         frmObjectLoads.Setup(CoupledDOFs.GetEditingRows(SelectedNodes(False, False), SelectedNodes(False, False)), "Coupled DOF", New String() {"Master Node", "Master DOF", "Slave Node", "Slave DOF"})
         frmObjectLoads.ShowDialog()
+        End Using
 		WindowView.RefreshAll()
 	End Sub
 #End Region

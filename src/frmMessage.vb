@@ -622,9 +622,10 @@ Friend Class NodePropertyOperations
         ' Edits happen inside the dialog, so the undo point is saved before it opens, whether or
         ' not anything is then changed.
         CommonCode.Project.SaveForUndo()
-        Dim f As New frmSubObjectLoads
+        Using f As New frmSubObjectLoads
         f.Setup(NodeProperties.GetEditingRows(Nothing, Model.SelectedNodes(False, False)), "Node Loads & Constraints", New String() {"Type", "Node", "Value"})
         f.ShowDialog()
+        End Using
         CommonCode.WindowView.RefreshAll()
     End Sub
 
@@ -721,11 +722,12 @@ Friend Class CoupledDofOperations
 
     Private Sub Edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         CommonCode.Project.SaveForUndo()
-        Dim f As New frmSubObjectLoads
+        Using f As New frmSubObjectLoads
         ' Rows cover only coupled DOFs related to the selected nodes; the four headers name the
         ' columns of each row.
         f.Setup(CoupledDofs.GetEditingRows(Nothing, Model.SelectedNodes(False, False)), "Coupled DOF", New String() {"Master Node", "Master DOF", "Slave Node", "Slave DOF"})
         f.ShowDialog()
+        End Using
         CommonCode.WindowView.RefreshAll()
     End Sub
 

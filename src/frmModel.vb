@@ -208,9 +208,10 @@ Partial Class frmModel
 
     Private Sub mnuElementList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuElementList.Click
         ' A new form each time, because its Load reads the model.
-        Dim list As New frmElementList
+        Using list As New frmElementList
         list.SetupForm(Project.MDLmodel)
         list.ShowDialog()
+        End Using
         WindowView.RefreshAll()
     End Sub
 
@@ -294,19 +295,22 @@ Partial Class frmModel
     End Sub
 
     Private Sub btnAnimate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAnimate.Click
-        Dim animate As New frmAnimate
+        Using animate As New frmAnimate
         animate.ShowDialog()
+        End Using
         WindowView.RefreshAll()
     End Sub
 
     Private Sub mnuCheckModel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCheckModel.Click
-        Dim errors As New frmErrorList
+        Using errors As New frmErrorList
         errors.ShowDialog()
+        End Using
     End Sub
 
     Private Sub mnuComRegistration_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuComRegistration.Click
-        Dim registration As New frmComRegistration
+        Using registration As New frmComRegistration
         registration.ShowDialog()
+        End Using
     End Sub
 #End Region
 

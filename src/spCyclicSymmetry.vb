@@ -81,7 +81,7 @@ Friend Class spCyclicSymmetry : Implements ISelectionProperty
         End Set
     End Property
     Public Function EditUI(ByVal allowTimeDependence As Boolean, ByVal namedSelections As NamedSelectionCollection) As Boolean Implements ISelectionProperty.EditUI
-        Dim UI As New frmCyclicSymmetry
+        Using UI As New frmCyclicSymmetry
         namedSelections.PopulateComboBox(UI.cboNsMaster, _MasterNamedSelection, spCyclicSymmetry.AllowedSelectionTypes)
         namedSelections.PopulateComboBox(UI.cboNsSlave, _SlaveNamedSelection, spCyclicSymmetry.AllowedSelectionTypes)
         Select Case Axis
@@ -117,6 +117,7 @@ Friend Class spCyclicSymmetry : Implements ISelectionProperty
             NumOutputSegments = CommonCode.valint(UI.txtOutputSegments.Text)
             Return True
         End If
+        End Using
         Return False
     End Function
     Public Function DeepCopy() As ISelectionProperty Implements ISelectionProperty.DeepCopy
