@@ -707,11 +707,13 @@ Module CommonCode
 
         Public Sub MatrixMatrixMultiply(ByVal left As LittleMatrix, ByVal right As LittleMatrix, ByVal factor As Double, ByVal transLeft As Boolean, ByVal transRight As Boolean)
             ' Me must already have the size of the result. m and n come from Me's rows and
-            ' columns, and k comes from right.NumRows. The product is added to Me's contents.
+            ' columns, and k comes from right's rows, or its columns when it is transposed. The
+            ' product is added to Me's contents.
             Dim mr, mc, ic As Integer
             mc = (UBound(Matrix1D) + 1) \ NumRows
             mr = NumRows
             ic = right.NumRows
+            If transRight Then ic = (UBound(right.Matrix1D) + 1) \ right.NumRows
             Dim trl, trr As Integer
             trl = 0 : If transLeft Then trl = 1
             trr = 0 : If transRight Then trr = 1
