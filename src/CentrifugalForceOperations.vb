@@ -18,7 +18,7 @@ Friend Class CentrifugalForceOperations
 
     Public Function GetMenu() As System.Windows.Forms.ContextMenuStrip Implements IManagerNodeOperations.GetMenu
         Dim contextMenu As ContextMenuStrip = New ContextMenuStrip
-        contextMenu.Items.Add("Edit", Nothing, AddressOf CentrifugalForce.Edit_Click)
+        contextMenu.Items.Add("Edit", Nothing, AddressOf Edit_Click)
         ' Marks Edit, the only item added so far, as the default item. It has to run before Delete
         ' is added so that Delete does not become the default.
         ManagerCustomTreeNode.SetLastMenuItemToDefault(contextMenu)
@@ -26,6 +26,12 @@ Friend Class CentrifugalForceOperations
         Return contextMenu
     End Function
 
+
+    Private Sub Edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ' Only an accepted dialog marks the model modified; the views refresh either way.
+        If CentrifugalForce.Edit_Click(sender, e) Then Model.SetModified()
+        WindowView.RefreshAll()
+    End Sub
 
     Private Sub Delete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' The undo snapshot is taken before the deletion so that undo can restore the load.

@@ -18,13 +18,19 @@ Friend Class GravityOperations
 
     Public Function GetMenu() As System.Windows.Forms.ContextMenuStrip Implements IManagerNodeOperations.GetMenu
         Dim contextMenu As ContextMenuStrip = New ContextMenuStrip
-        contextMenu.Items.Add("Edit", Nothing, AddressOf Gravity.Edit_Click)
+        contextMenu.Items.Add("Edit", Nothing, AddressOf Edit_Click)
         ' Called straight after Edit so that Edit, not Delete, is the default item.
         ManagerCustomTreeNode.SetLastMenuItemToDefault(contextMenu)
         contextMenu.Items.Add("Delete", My.Resources.DeleteIcon, AddressOf Delete_Click)
         Return contextMenu
     End Function
 
+
+    Private Sub Edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ' Only an accepted dialog marks the model modified; the views refresh either way.
+        If Gravity.Edit_Click(sender, e) Then Model.SetModified()
+        WindowView.RefreshAll()
+    End Sub
 
     Friend Sub Delete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' The snapshot must come before the deletion, or undo would bring back the state without

@@ -114,4 +114,17 @@ Public Class ModelTreeTests
         Assert.Null(CommonCode.Project.MDLmodel.Gravity)
         Assert.Null(ManagerTree.Node("Gravity"))
     End Sub
+
+    <Fact>
+    Public Sub CentrifugalNodeEditMarksTheModelChanged()
+        CommonCode.Project = New ProjectClass(WriteFile("spin.liml", Bar(1, False, "S30", "", "<centrifugal><angularvelocity><z>2</z></angularvelocity></centrifugal>")))
+        Dim answer As EventHandler = Sub(s, e) Lisa8.My.MyProject.Forms.frmCustomInputBox.cmdOK.PerformClick()
+        AddHandler Lisa8.My.MyProject.Forms.frmCustomInputBox.Shown, answer
+        Try
+            ManagerTree.Click(ManagerTree.Node("Centrifugal Force"), "Edit")
+        Finally
+            RemoveHandler Lisa8.My.MyProject.Forms.frmCustomInputBox.Shown, answer
+        End Try
+        Assert.True(CommonCode.Project.SaveChanges)
+    End Sub
 End Class
