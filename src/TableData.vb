@@ -110,10 +110,10 @@ Friend Class TableData
                 If Not first Then
                     Writer.Write(",")
                 End If
-                ' Every column up to the last one written needs a header, or a missing key
-                ' throws KeyNotFoundException. Headers are quoted and values are written as
-                ' shown, quoted only when they hold a comma, quote or line break.
-                Writer.Write("""" & Headers(H).Replace("""", """""") & """")
+                ' A column with no header gets an empty one, as in the list view. Headers are
+                ' quoted and values are written as shown, quoted only when they hold a comma,
+                ' quote or line break.
+                Writer.Write("""" & If(Headers.ContainsKey(H), Headers(H), "").Replace("""", """""") & """")
                 first = False
             Next H
             For R As Integer = 1 To NumberOfRows
