@@ -4,23 +4,23 @@
 Friend Class frmCyNoz
     Private Sub Command2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command2.Click
         On Error GoTo LocalErr
-        ' Each TryParse below sets its value to 0 on blank or bad text and raises no error, so
-        ' such input builds zero-size parts rather than reaching LocalErr.
+        ' Blank or bad text in a size field raises an error here and reaches LocalErr before any
+        ' part is built. The pressure box starts blank, and blank there means no pressure.
         Dim Dshell, D_external, Dnozzle, thicknessNozzle, heightNozzle, PadNozzle, FlangeD, PadThickness, ShellThic, Flange_Thickness, pressure As Double
         ' reading a flange parameters
-        Double.TryParse(Text2.Text, Dshell) ' Mean shell diameter
+        Dshell = Double.Parse(Text2.Text) ' Mean shell diameter
         D_external = 2 * Dshell
-        Double.TryParse(Text7.Text, Dnozzle)  ' Mean nozzle diameter
-        Double.TryParse(Text17.Text, thicknessNozzle) ' thichness of Nozzle
-        Double.TryParse(Text3.Text, heightNozzle) ' height of Nozzle
-        Double.TryParse(Text9.Text, PadNozzle) ' width of reinforcing pad
+        Dnozzle = Double.Parse(Text7.Text)  ' Mean nozzle diameter
+        thicknessNozzle = Double.Parse(Text17.Text) ' thichness of Nozzle
+        heightNozzle = Double.Parse(Text3.Text) ' height of Nozzle
+        PadNozzle = Double.Parse(Text9.Text) ' width of reinforcing pad
         ' Defaults give 2*1 + 6 + 0.1 = 8.1; this is also the hole diameter for the shell, even
         ' with the pad unchecked.
         PadNozzle = PadNozzle * 2 + Dnozzle + thicknessNozzle ' pad external diameter
-        Double.TryParse(Text16.Text, PadThickness) ' reinforcing pas thickness
-        Double.TryParse(Text8.Text, FlangeD) ' flange diameter
-        Double.TryParse(Text1.Text, Flange_Thickness) ' flange thichness
-        Double.TryParse(Text6.Text, ShellThic) ' thickness of shell
+        PadThickness = Double.Parse(Text16.Text) ' reinforcing pas thickness
+        FlangeD = Double.Parse(Text8.Text) ' flange diameter
+        Flange_Thickness = Double.Parse(Text1.Text) ' flange thichness
+        ShellThic = Double.Parse(Text6.Text) ' thickness of shell
 
         Double.TryParse(Text18.Text, pressure) 'surface pressure
 

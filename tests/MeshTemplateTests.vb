@@ -183,4 +183,36 @@ Public Class MeshTemplateTests
             Assert.Equal(Enumerable.Range(1, c.Item2), model.SelectedElements(False, False).OrderBy(Function(e) e))
         Next
     End Sub
+
+    <Fact>
+    Public Sub CylinderNozzleTemplateAsksToCheckABlankField()
+        ' With the shell diameter blank, the dialog says to check the input and builds nothing;
+        ' with its value back, it builds the merged mesh and closes.
+        Dim boxes As New List(Of String)
+        Dim closer As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler closer.Tick, Sub(s, e)
+                                    For Each box In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList
+                                        boxes.Add(box.Text)
+                                        box.Close()
+                                    Next
+                                End Sub
+        Dim elementsAfterBlank As Integer = -1
+        closer.Start()
+        Try
+            ClickAndDrive(Of frmCyNoz)(AddressOf Window.mnuCylinderNozzle.PerformClick,
+                                       Sub(dialog)
+                                           Dim diameter = dialog.Text2.Text
+                                           dialog.Text2.Text = ""
+                                           dialog.Command2.PerformClick()
+                                           elementsAfterBlank = Project.MDLmodel.NEGESGlobal
+                                           dialog.Text2.Text = diameter
+                                           dialog.Command2.PerformClick()
+                                       End Sub)
+        Finally
+            closer.Dispose()
+        End Try
+        Assert.Equal(1, boxes.Count)
+        Assert.Equal(0, elementsAfterBlank)
+        Assert.True(Project.MDLmodel.NEGESGlobal > 0)
+    End Sub
 End Class
