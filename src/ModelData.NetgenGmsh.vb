@@ -130,8 +130,9 @@ Partial Friend Class ModelData
                 beginIndex = beginIndex + 1
                 ncel = valint(dummyarr(beginIndex))
                 If SubDomains IsNot Nothing Then
-                    ' ReDim drops any earlier contents, and the array gets indices 0 to ncel.
-                    ReDim SubDomains(ncel)
+                    ' ReDim drops any earlier contents. The array is indexed by element number,
+                    ' so it also covers the volume elements read above.
+                    ReDim SubDomains(d.NEGESGlobal + ncel)
                 End If
                 For SurfaceToElement = 1 To ncel
                     beginIndex = beginIndex + 1
