@@ -1191,15 +1191,6 @@ Friend Class OutFileWriter
         ' The three compare-and-swap steps below always leave S1 >= S2 >= S3. For example (1, 3,
         ' 2) becomes (3, 1, 2), then (3, 2, 1), and the last check changes nothing.
         Dim SWAPP As Double
-        Dim NWK1X As Double
-        Dim NWK1Y As Double
-        Dim NWK1Z As Double
-        Dim NWK2X As Double
-        Dim NWK2Y As Double
-        Dim NWK2Z As Double
-        Dim NWK3X As Double
-        Dim NWK3Y As Double
-        Dim NWK3Z As Double
 
         'Sort the principal stresses
         If S1 < S2 Then
@@ -1218,61 +1209,20 @@ Friend Class OutFileWriter
             S2 = SWAPP
         End If
 
-        Dim LAMBDA As Double
-        Dim AK1 As Double
-        Dim BK1 As Double
-        Dim AK2 As Double
-        Dim BK2 As Double
-        Dim AK3 As Double
-        Dim BK3 As Double
-
-        Dim pval As Double
-        'Find the eigenvector belonging to S1
-        LAMBDA = S1
-        AK1 = SXX - LAMBDA - SXY ^ 2 / SYZ
-        BK1 = SYY - SXY / SYZ * (SYY - LAMBDA)
-        NWK1X = 1.0#
-        NWK1Y = -AK1 / BK1
-
-        NWK1Z = -SXX / SYZ * NWK1X - (SYY - LAMBDA) / SYZ * NWK1Y
-
-        ' pval is the Euclidean length of the trial vector. Each component is divided by it so the
-        ' printed direction has unit length.
-        pval = Math.Sqrt(NWK1X ^ 2.0# + NWK1Y ^ 2.0# + NWK1Z ^ 2.0#)
-
-        'Write in the Eigenvectors in the appropriate direction
-        NX1 = NWK1X / pval
-        NY1 = NWK1Y / pval
-        NZ1 = NWK1Z / pval
-
-        'Find the eigenvector belonging to S2
-
-        LAMBDA = S2
-        AK2 = SXX - LAMBDA - SXY ^ 2 / SYZ
-        BK2 = SYY - SXY / SYZ * (SYY - LAMBDA)
-        NWK2X = 1.0#
-        NWK2Y = -AK2 / BK2
-
-        NWK2Z = -SXX / SYZ * NWK2X - (SYY - LAMBDA) / SYZ * NWK2Y
-        pval = Math.Sqrt(NWK2X ^ 2.0# + NWK2Y ^ 2.0# + NWK2Z ^ 2.0#)
-
-        NX2 = NWK2X / pval
-        NY2 = NWK2Y / pval
-        NZ2 = NWK2Z / pval
-
-        'Find the eigenvector belonging to S3
-
-        LAMBDA = S3
-        AK3 = SXX - LAMBDA - SXY ^ 2 / SYZ
-        BK3 = SYY - SXY / SYZ * (SYY - LAMBDA)
-        NWK3X = 1.0#
-        NWK3Y = -AK3 / BK3
-
-        NWK3Z = -SXX / SYZ * NWK3X - (SYY - LAMBDA) / SYZ * NWK3Y
-        pval = Math.Sqrt(NWK3X ^ 2.0# + NWK3Y ^ 2.0# + NWK3Z ^ 2.0#)
-        NX3 = NWK3X / pval
-        NY3 = NWK3Y / pval
-        NZ3 = NWK3Z / pval
+        ' The direction vectors are the unit eigenvectors of the stress tensor. The symmetric
+        ' decomposition lists its eigenvalues in ascending order, so column 2 belongs to S1 and
+        ' column 0 to S3. It also gives directions when shear stresses are zero or principal
+        ' stresses coincide, as in uniaxial stress.
+        Dim vectors = MathNet.Numerics.LinearAlgebra.Matrix(Of Double).Build.DenseOfArray({{SXX, SXY, SXZ}, {SXY, SYY, SYZ}, {SXZ, SYZ, SZZ}}).Evd(MathNet.Numerics.LinearAlgebra.Symmetricity.Symmetric).EigenVectors
+        NX1 = vectors(0, 2)
+        NY1 = vectors(1, 2)
+        NZ1 = vectors(2, 2)
+        NX2 = vectors(0, 1)
+        NY2 = vectors(1, 1)
+        NZ2 = vectors(2, 1)
+        NX3 = vectors(0, 0)
+        NY3 = vectors(1, 0)
+        NZ3 = vectors(2, 0)
     End Sub
 
     Private Shared Sub StaticHooke(ByRef ThisElement As ElementWrapper, ByRef elemId As Integer, ByVal OutFileNum As Integer, ByVal material As MaterialWrapper)

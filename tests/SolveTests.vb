@@ -68,6 +68,9 @@ Public Class SolveTests
         Dim lastCase = File.ReadAllText(Path.Combine(Folder, "bar.out")).Split({"Loadcase: 2"}, StringSplitOptions.None).Last
         Dim tip = lastCase.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).First(Function(line) line.StartsWith(" 12 "))
         Assert.Equal(0.06, Val(tip.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(1)), 6)
+        ' In uniaxial stress the first principal direction is the bar's axis.
+        Dim direction = lastCase.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).First(Function(line) line.StartsWith("Vector components: NX1="))
+        Assert.Equal(1.0, Math.Abs(Val(direction.Split("="c)(1))), 6)
     End Sub
 
     <Fact>
