@@ -1481,8 +1481,10 @@ Friend Class OutFileWriter
                 Select Case Model.AnalysisType
                     Case ModelDataBase.AnalysisTypeType.PotentialFlow2D, ModelDataBase.AnalysisTypeType.PotentialFlow3D
                         value = Model.NodeFieldValue(FieldValueType.VelocityPotential, node)
-                    Case ModelDataBase.AnalysisTypeType.DCCurrent3D
+                    Case ModelDataBase.AnalysisTypeType.DCCurrent3D, ModelDataBase.AnalysisTypeType.ElectroStatic2D, ModelDataBase.AnalysisTypeType.ElectroStatic3D
                         value = Model.NodeFieldValue(FieldValueType.ElectricVoltage, node)
+                    Case ModelDataBase.AnalysisTypeType.MagnetoStatic2D
+                        value = Model.NodeFieldValue(FieldValueType.MagneticFluxLines, node)
                     Case ModelDataBase.AnalysisTypeType.NonNewtonianVelocity
                         value = Model.NodeFieldValue(FieldValueType.VelocityZ, node)
                     Case ModelDataBase.AnalysisTypeType.ThermalSteady3D

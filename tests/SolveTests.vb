@@ -190,6 +190,8 @@ Public Class SolveTests
     Public Sub BatchSolveWritesTheSolutionFiles()
         WriteFile("a.liml", Bar(2, False, "S30", Steel, "<solutionfile filename=""a.out"" />" & TipDown))
         WriteFile("b.liml", Bar(2, False, "T30", "<thermal type=""Isotropic"" thermalconductivity=""1"" />", "<solutionfile filename=""b.out"" /><temperature2 selection=""root""><value>1</value></temperature2>"))
+        ' Root at 0 V and a charge of 1 at the tip: the tip's voltage is Q L / e A = 10.
+        WriteFile("c.liml", Bar(2, False, "E33", "<em type=""Isotropic"" permittivity=""1"" />", "<solutionfile filename=""c.out"" /><physics e0=""1"" /><voltage selection=""root""><value>0</value></voltage><electriccharge selection=""tip""><value>1</value></electriccharge>"))
 
         Dim output = RunBatch("solve")
 
@@ -198,6 +200,7 @@ Public Class SolveTests
         Assert.Contains("Finished", output)
         Assert.Contains("Displ in Z", File.ReadAllText(Path.Combine(Folder, "a.out")))
         Assert.True(File.Exists(Path.Combine(Folder, "b.out")))
+        Assert.Equal({"12", "10"}, File.ReadAllLines(Path.Combine(Folder, "c.out")).First(Function(line) line.StartsWith(" 12 ")).Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
     End Sub
 
     <Fact>
