@@ -118,12 +118,11 @@ Public Class ModelTreeTests
     <Fact>
     Public Sub CentrifugalNodeEditMarksTheModelChanged()
         CommonCode.Project = New ProjectClass(WriteFile("spin.liml", Bar(1, False, "S30", "", "<centrifugal><angularvelocity><z>2</z></angularvelocity></centrifugal>")))
-        Dim answer As EventHandler = Sub(s, e) Lisa8.My.MyProject.Forms.frmCustomInputBox.cmdOK.PerformClick()
-        AddHandler Lisa8.My.MyProject.Forms.frmCustomInputBox.Shown, answer
         Try
-            ManagerTree.Click(ManagerTree.Node("Centrifugal Force"), "Edit")
+            ClickAndDrive(Of frmCustomInputBox)(Sub() ManagerTree.Click(ManagerTree.Node("Centrifugal Force"), "Edit"), Sub(dialog) dialog.cmdOK.PerformClick())
         Finally
-            RemoveHandler Lisa8.My.MyProject.Forms.frmCustomInputBox.Shown, answer
+            ' A new input box raises Shown again for the tests that answer it there.
+            Lisa8.My.MyProject.Forms.frmCustomInputBox = Nothing
         End Try
         Assert.True(CommonCode.Project.SaveChanges)
     End Sub
