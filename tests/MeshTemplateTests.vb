@@ -188,11 +188,11 @@ Public Class MeshTemplateTests
     Public Sub CylinderNozzleTemplateAsksToCheckABlankField()
         ' With the shell diameter blank, the dialog says to check the input and builds nothing;
         ' with its value back, it builds the merged mesh and closes.
-        Dim boxes As New List(Of String)
+        Dim boxes As Integer = 0
         Dim closer As New System.Windows.Forms.Timer With {.Interval = 50}
         AddHandler closer.Tick, Sub(s, e)
                                     For Each box In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList
-                                        boxes.Add(box.Text)
+                                        boxes += 1
                                         box.Close()
                                     Next
                                 End Sub
@@ -211,7 +211,7 @@ Public Class MeshTemplateTests
         Finally
             closer.Dispose()
         End Try
-        Assert.Equal(1, boxes.Count)
+        Assert.Equal(1, boxes)
         Assert.Equal(0, elementsAfterBlank)
         Assert.True(Project.MDLmodel.NEGESGlobal > 0)
     End Sub

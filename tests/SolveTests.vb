@@ -8,6 +8,9 @@ Public Class SolveTests
     Private Const Steel As String = "<mechanical type=""Isotropic"" youngsmodulus=""1000"" poissonratio=""0"" density=""1"" />"
     Private Const Fixed As String = "<fix selection=""root"" />"
     Private Const TipDown As String = Fixed & "<force selection=""tip""><z>-1</z></force>"
+    ' Root at 0 V and a charge of 1 at the tip of a column of permittivity 1: Q L / e A = 10 V at the tip.
+    Private Const Dielectric As String = "<em type=""Isotropic"" permittivity=""1"" />"
+    Private Const Charge As String = "<physics e0=""1"" /><voltage selection=""root""><value>0</value></voltage><electriccharge selection=""tip""><value>1</value></electriccharge>"
 
     <Fact>
     Public Sub AnalysisDialogSetsTypeAndSettings()
@@ -66,10 +69,11 @@ Public Class SolveTests
 
         ' The displacement table of the last case follows its last heading (the first is in the reactions).
         Dim lastCase = File.ReadAllText(Path.Combine(Folder, "bar.out")).Split({"Loadcase: 2"}, StringSplitOptions.None).Last
-        Dim tip = lastCase.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).First(Function(line) line.StartsWith(" 12 "))
+        Dim lines = lastCase.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Dim tip = lines.First(Function(line) line.StartsWith(" 12 "))
         Assert.Equal(0.06, Val(tip.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(1)), 6)
         ' In uniaxial stress the first principal direction is the bar's axis.
-        Dim direction = lastCase.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).First(Function(line) line.StartsWith("Vector components: NX1="))
+        Dim direction = lines.First(Function(line) line.StartsWith("Vector components: NX1="))
         Assert.Equal(1.0, Math.Abs(Val(direction.Split("="c)(1))), 6)
     End Sub
 
@@ -190,8 +194,7 @@ Public Class SolveTests
     Public Sub BatchSolveWritesTheSolutionFiles()
         WriteFile("a.liml", Bar(2, False, "S30", Steel, "<solutionfile filename=""a.out"" />" & TipDown))
         WriteFile("b.liml", Bar(2, False, "T30", "<thermal type=""Isotropic"" thermalconductivity=""1"" />", "<solutionfile filename=""b.out"" /><temperature2 selection=""root""><value>1</value></temperature2>"))
-        ' Root at 0 V and a charge of 1 at the tip: the tip's voltage is Q L / e A = 10.
-        WriteFile("c.liml", Bar(2, False, "E33", "<em type=""Isotropic"" permittivity=""1"" />", "<solutionfile filename=""c.out"" /><physics e0=""1"" /><voltage selection=""root""><value>0</value></voltage><electriccharge selection=""tip""><value>1</value></electriccharge>"))
+        WriteFile("c.liml", Bar(2, False, "E33", Dielectric, "<solutionfile filename=""c.out"" />" & Charge))
 
         Dim output = RunBatch("solve")
 
@@ -244,11 +247,10 @@ Public Class SolveTests
     <Fact>
     Public Sub BatchSaveV7KeepsConvectionAndCharge()
         ' Fin: root held at 100, convection h = 0.2 to 0 at the tip; k A / L = 0.2 in series with h A = 0.2
-        ' puts the tip half way, at 50. Column: root at 0 V, a charge of 1 at the tip gives Q L / e A = 10 V.
+        ' puts the tip half way, at 50. The charged column's tip is at 10 V.
         Dim convection = "<temperature2 selection=""root""><value>100</value></temperature2><convectionbc selection=""tip""><ambienttemp>0</ambienttemp><coefficient>0.2</coefficient></convectionbc>"
         WriteFile("fin.liml", Bar(2, False, "T30", "<thermal type=""Isotropic"" thermalconductivity=""2"" />", convection))
-        Dim charge = "<physics e0=""1"" /><voltage selection=""root""><value>0</value></voltage><electriccharge selection=""tip""><value>1</value></electriccharge>"
-        WriteFile("column.liml", Bar(2, False, "E33", "<em type=""Isotropic"" permittivity=""1"" />", charge))
+        WriteFile("column.liml", Bar(2, False, "E33", Dielectric, Charge))
 
         RunBatch("savev7")
 
